@@ -1,0 +1,116 @@
+Imports System.Data.OleDb
+Imports System.Drawing.Font
+
+
+Namespace eBook.BusinessLayer
+
+
+    ''' <summary>
+    ''' Template for "RH_Expertise_Sist": a mandatory integer key followed by two optional free-text
+    ''' columns.
+    ''' </summary>
+    Public Class CLS_RH_Campos_Expertise
+        Inherits CLS_InternalBook
+
+
+        ''' <summary>
+        ''' getBookName and BookName repeat this literal. A rename must change all three.
+        ''' </summary>
+        Public Const m_BookName As String = "RH_Expertise_Sist"
+
+
+        Public Shared Function getBookName() As String
+
+            Return "RH_Expertise_Sist"
+
+        End Function
+
+        Public ReadOnly Property BookName As String
+            Get
+
+                Return "RH_Expertise_Sist"
+
+            End Get
+        End Property
+
+
+        ''' <summary>
+        ''' Returns a fresh collection on each call. Failures are logged and rethrown, with no
+        ''' partial result.
+        ''' </summary>
+        Public Shared Function GetTemplateFieldStruct() As CLS_Template_Field_Collection
+            Dim aux As CLS_Template_Field_Collection = Nothing
+            Try
+
+                aux = New CLS_Template_Field_Collection
+
+                Dim _Template_Fields As CLS_Template_Fields
+
+                _Template_Fields = New CLS_Template_Fields
+                _Template_Fields.Coord_X = 5
+                _Template_Fields.Coord_Y = 5
+                _Template_Fields.Description = "Clave Expertise"
+                _Template_Fields.FieldName = "CveExpertise"
+                _Template_Fields.FieldType = "Integer"
+                ' The key is the only mandatory column. The text columns allow 250 characters.
+                _Template_Fields.isMandatory = True
+                _Template_Fields.Length = 50
+                _Template_Fields.Letter = String.Empty
+                _Template_Fields.Read_Only = False
+                _Template_Fields.SectionType = "E"
+
+                _Template_Fields.TabIndex = 0
+
+                aux.Add(_Template_Fields)
+
+                _Template_Fields = New CLS_Template_Fields
+                _Template_Fields.Coord_X = 5
+                _Template_Fields.Coord_Y = 25
+                _Template_Fields.Description = "Descripcion"
+                _Template_Fields.FieldName = "Descripcion"
+                _Template_Fields.FieldType = "String"
+                _Template_Fields.isMandatory = False
+                _Template_Fields.Length = 250
+                _Template_Fields.Letter = String.Empty
+                _Template_Fields.Read_Only = False
+                _Template_Fields.SectionType = "E"
+
+                ' Tab stops 0, 4, 8 match Y positions 5, 25, 45, so tabbing runs top to bottom.
+                _Template_Fields.TabIndex = 4
+
+                aux.Add(_Template_Fields)
+
+                _Template_Fields = New CLS_Template_Fields
+                _Template_Fields.Coord_X = 5
+                _Template_Fields.Coord_Y = 45
+                _Template_Fields.Description = "Observaciones"
+                _Template_Fields.FieldName = "Observaciones"
+                _Template_Fields.FieldType = "String"
+                _Template_Fields.isMandatory = False
+                _Template_Fields.Length = 250
+                _Template_Fields.Letter = String.Empty
+                _Template_Fields.Read_Only = False
+                _Template_Fields.SectionType = "E"
+
+                _Template_Fields.TabIndex = 8
+
+                aux.Add(_Template_Fields)
+
+                Return aux
+
+            Catch ex As Exception
+
+
+                ' The error is written to the console, then rethrown.
+                Console.WriteLine("Error en la estructura de la plantilla de excel: " & ex.Message)
+
+                Throw ex
+            End Try
+
+        End Function
+
+
+    End Class
+
+
+End Namespace

@@ -1,0 +1,114 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
+
+Namespace eBook.BusinessLayer
+''' <summary>
+''' Record book for companies. Its name is fixed by m_BookName and its field layout comes from
+''' GetTemplateFieldStruct.
+''' </summary>
+Public Class CLS_RH_Empresa
+    Inherits CLS_InternalBook
+
+    Public Const m_BookName As String = "RH_Empresa_Sist"
+
+    Public Shared Function getBookName() As String
+        Return m_BookName
+    End Function
+
+    Public ReadOnly Property BookName As String
+        Get
+            Return m_BookName
+        End Get
+    End Property
+
+    Public Shared Function GetTemplateFieldStruct() As CLS_Template_Field_Collection
+
+        Try
+            Dim st As New CLS_Template_Field_Collection
+            Dim tf As CLS_Template_Fields
+
+            ' Nombre is the only mandatory field in this book.
+            tf = New CLS_Template_Fields
+            tf.Coord_X = 5
+            tf.Coord_Y = 5
+            tf.Description = "Nombre"
+            tf.FieldName = "Nombre"
+            tf.FieldType = "Texto"
+            tf.isMandatory = True
+            tf.Length = 50
+            tf.Letter = String.Empty
+            tf.Read_Only = False
+            tf.SectionType = "E"c
+            tf.TabIndex = 0
+            st.Add(tf)
+
+            tf = New CLS_Template_Fields
+            tf.Coord_X = 5
+            tf.Coord_Y = 25
+            tf.Description = "Descripcion"
+            tf.FieldName = "Descripcion"
+            tf.FieldType = "Catálogo"
+            tf.isMandatory = False
+            tf.Length = 250
+            tf.Letter = String.Empty
+            tf.Read_Only = False
+            tf.SectionType = "E"c
+            tf.TabIndex = 4
+            st.Add(tf)
+
+            tf = New CLS_Template_Fields
+            tf.Coord_X = 5
+            tf.Coord_Y = 45
+            tf.Description = "Provante_de"
+            tf.FieldName = "Provante_de"
+            tf.FieldType = "Catálogo"
+            tf.isMandatory = False
+            tf.Length = 250
+            tf.Letter = String.Empty
+            tf.Read_Only = False
+            tf.SectionType = "E"c
+            tf.TabIndex = 8
+            st.Add(tf)
+
+            ' Destino is a catalog field like Descripcion and Provante_de, but its Length is 50
+            ' rather than 250.
+            tf = New CLS_Template_Fields
+            tf.Coord_X = 5
+            tf.Coord_Y = 65
+            tf.Description = "Destino"
+            tf.FieldName = "Destino"
+            tf.FieldType = "Catálogo"
+            tf.isMandatory = False
+            tf.Length = 50
+            tf.Letter = String.Empty
+            tf.Read_Only = False
+            tf.SectionType = "E"c
+            tf.TabIndex = 12
+            st.Add(tf)
+
+            ' This is the fifth field, so Y = 5 + 20·4 = 85 and TabIndex = 4·4 = 16.
+            tf = New CLS_Template_Fields
+            tf.Coord_X = 5
+            tf.Coord_Y = 85
+            tf.Description = "Titular Interino"
+            tf.FieldName = "Titular_Interino"
+            tf.FieldType = "Texto"
+            tf.isMandatory = False
+            tf.Length = 50
+            tf.Letter = String.Empty
+            tf.Read_Only = False
+            tf.SectionType = "E"c
+            tf.TabIndex = 16
+            st.Add(tf)
+
+            Return st
+
+        Catch ex As Exception
+            ' Logged to the console, then rethrown to the caller.
+            Console.WriteLine("Error en GetTemplateFieldStruct()" & ex.Message)
+            Throw ex
+        End Try
+
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,71 @@
+Imports LORVAVEX.PROCNASA
+Imports LORVAVEX.PROCNASA.Classes
+
+Namespace eBook.BusinessLayer.Sinf
+
+    ''' <summary>
+    ''' Creates and reads permissions tied to the "eBookSinf" system record.
+    ''' </summary>
+    Public Class CLS_PermissionBAL
+
+        Public Function VerifySinfPermissions() As Boolean
+            Try
+                Dim bookObj As New ABCP.BusinessLayer.CLS_System
+                Dim bookI As ABCP.EntityObjects.CLS_SystemInfo = bookObj.GetEntityObject("eBookSinf")
+                Dim bookId As Integer = 0
+
+                ' A missing record, or one with Id 0 or less, counts as absent. It is then created
+                ' with code and description "eBookSinf".
+                If (bookI Is Nothing) OrElse (bookI.Id <= 0) Then
+                    bookI = New ABCP.EntityObjects.CLS_SystemInfo
+                    bookI.Code = "eBookSinf"
+                    bookI.Description = "eBookSinf"
+                    bookId = bookObj.Save(bookI)
+                Else
+                    bookId = bookI.Id
+                End If
+
+                ' If Save does not return a positive id, no permissions are created.
+                If bookId > 0 Then
+                    Dim per As New ABCP.BusinessLayer.CLS_Permission
+                    ' CreateSystemPermission runs only when the lookup for that index returns
+                    ' Nothing, so repeated calls add nothing for 0 "Generales" and 1 "Respaldos"
+                    ' once they exist.
+                    If (per.GetEntityObject(bookI.Id, 0) Is Nothing) Then
+                        per.CreateSystemPermission(bookId, 0, "Generales", True)
+                    End If
+                    If (per.GetEntityObject(bookI.Id, 1) Is Nothing) Then
+                        per.CreateSystemPermission(bookId, 1, "Respaldos", True)
+                    End If
+                End If
+
+            Catch ex As Exception
+                Dim msg As String = String.Format("Error trying to VerifySinfPermissions. {0}", ex.Message)
+                Console.WriteLine(msg)
+                Throw New Exception(msg)
+            End Try
+        End Function
+
+        ''' <summary>
+        ''' Returns Nothing when the "eBookSinf" record does not exist, so callers must handle that.
+        ''' Permissions are those of the global current user, by ID, Puesto and GroupId.
+        ''' </summary>
+        Public Function GetUserPermissionsOverSinf() As CLS_PERMISOS
+            Try
+                Dim bookObj As New ABCP.BusinessLayer.CLS_System
+                Dim bookI As ABCP.EntityObjects.CLS_SystemInfo = bookObj.GetEntityObject("eBookSinf")
+                If Not bookI Is Nothing AndAlso bookI.Id > 0 Then
+                    Return CLS_PERMISOS.GetAllPerms_(bookI.Id, [GLOBAL].gUsuario.ID, [GLOBAL].gUsuario.Puesto, [GLOBAL].gUsuario.GroupId)
+                Else
+                    Return Nothing
+                End If
+            Catch ex As Exception
+                Dim msg As String = String.Format("Error trying to GetUserPermissionsOverSinf. {0}", ex.Message)
+                Console.WriteLine(msg)
+                Throw New Exception(msg)
+            End Try
+        End Function
+
+    End Class
+
+End Namespace
