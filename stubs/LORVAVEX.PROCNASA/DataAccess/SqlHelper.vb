@@ -1,0 +1,107 @@
+' Stand-in for the vendor framework's SQL Server helper (LORVAVEX.PROCNASA.DataAccess.SqlHelper).
+' No SQL Server runs here: the statements run on SQLite through Mono.Data.Sqlite. Only the T-SQL
+' forms the project's statements use are rewritten, each by one small rule in Translate; whatever
+' SQLite cannot run fails with SQLite's own error.
+Imports System.Configuration
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports Mono.Data.Sqlite
+
+Namespace DataAccess
+
+    Public Class SqlHelper
+
+        ''' <summary>
+        ''' Folder of the SQLite files that stand for the catalogs named in SQL Server-style
+        ''' connection strings (setting "CatalogFolder"; the temporary folder when unset).
+        ''' </summary>
+        Public Shared Property CatalogFolder As String = If(ConfigurationManager.AppSettings("CatalogFolder"), Path.GetTempPath())
+
+        ''' <summary>
+        ''' "Data Source=file" names the SQLite file itself; a string with "Initial Catalog" or
+        ''' "Database" names the file of that catalog in CatalogFolder.
+        ''' </summary>
+        Public Shared Function GetDatabaseFile(ConnectionString As String) As String
+            Dim builder As New Common.DbConnectionStringBuilder With {.ConnectionString = ConnectionString}
+            For Each key As String In {"Initial Catalog", "Database"}
+                If builder.ContainsKey(key) AndAlso builder(key).ToString <> String.Empty Then
+                    Return Path.Combine(CatalogFolder, builder(key).ToString & ".db")
+                End If
+            Next
+            Return builder("Data Source").ToString
+        End Function
+
+        Friend Shared Function OpenConnection(ConnectionString As String) As SqliteConnection
+            Dim cn As New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5")
+            cn.Open()
+            Return cn
+        End Function
+
+        Private Shared ReadOnly Rules As (Pattern As Regex, Replacement As String)() = {
+            (New Regex("\b(?:big)?int\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)(\s+NOT\s+NULL)?(\s+PRIMARY\s+KEY)?", RegexOptions.IgnoreCase), "INTEGER PRIMARY KEY AUTOINCREMENT"),
+            (New Regex("\b(n?varchar|n?char|n?text|varchar)\s*\(\s*max\s*\)", RegexOptions.IgnoreCase), "ntext"),
+            (New Regex("\b(n?varchar|n?char|n?text)\b(\s*\(\s*\d+\s*\))?(?!\s*\(|\s+COLLATE)", RegexOptions.IgnoreCase), "$1$2 COLLATE NOCASE"),
+            (New Regex("\s*(?:WITH\s*)?\(\s*nolock\s*\)", RegexOptions.IgnoreCase), ""),
+            (New Regex("\[?\bdbo\]?\.", RegexOptions.IgnoreCase), ""),
+            (New Regex("\bSCOPE_IDENTITY\s*\(\s*\)|@@IDENTITY\b", RegexOptions.IgnoreCase), "last_insert_rowid()"),
+            (New Regex("\bGETDATE\s*\(\s*\)", RegexOptions.IgnoreCase), "datetime('now','localtime')"),
+            (New Regex("\bISNULL\s*\(", RegexOptions.IgnoreCase), "IFNULL("),
+            (New Regex("\bN'", RegexOptions.None), "'"),
+            (New Regex("('(?:[^']|'')*')\s*\+(?!\+)", RegexOptions.None), "$1 ||"),
+            (New Regex("(?<!\+)\+\s*('(?:[^']|'')*')", RegexOptions.None), "|| $1")
+        }
+
+        Private Shared ReadOnly TopRule As New Regex("^(\s*SELECT\s+(?:DISTINCT\s+)?)TOP\s*\(?\s*(\d+)\s*\)?\s+(.*?);?\s*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+
+        ''' <summary>Rewrites the T-SQL forms SQLite lacks; column types are only touched in DDL.</summary>
+        Public Shared Function Translate(Sql As String) As String
+            Dim isDdl As Boolean = Regex.IsMatch(Sql, "\b(CREATE|ALTER)\s+TABLE\b", RegexOptions.IgnoreCase)
+            For i As Integer = 0 To Rules.Length - 1
+                If i < 3 AndAlso Not isDdl Then Continue For
+                Sql = Rules(i).Pattern.Replace(Sql, Rules(i).Replacement)
+            Next
+            Return TopRule.Replace(Sql, "$1$3 LIMIT $2")
+        End Function
+
+        Friend Shared Function CreateCommand(cn As SqliteConnection, Sql As String, Parameters As IEnumerable(Of SqlParameter)) As SqliteCommand
+            Dim cmd As New SqliteCommand(Translate(Sql), cn)
+            If Parameters IsNot Nothing Then
+                For Each p As SqlParameter In Parameters
+                    If p Is Nothing Then Continue For
+                    Dim name As String = If(p.ParameterName.StartsWith("@"), p.ParameterName, "@" & p.ParameterName)
+                    cmd.Parameters.Add(New SqliteParameter(name, If(p.Value Is Nothing, DBNull.Value, p.Value)))
+                Next
+            End If
+            Return cmd
+        End Function
+
+        Friend Shared Function Fill(cmd As SqliteCommand) As DataTable
+            Dim table As New DataTable
+            Using adapter As New SqliteDataAdapter(cmd)
+                adapter.Fill(table)
+            End Using
+            Return table
+        End Function
+
+        Public Shared Function ExecuteNonQuery(Sql As String, ConnectionString As String, ParamArray Parameters() As SqlParameter) As Integer
+            Using cn = OpenConnection(ConnectionString), cmd = CreateCommand(cn, Sql, Parameters)
+                Return cmd.ExecuteNonQuery()
+            End Using
+        End Function
+
+        Public Shared Function ExecuteDatatable(Sql As String, ConnectionString As String, ParamArray Parameters() As SqlParameter) As DataTable
+            Using cn = OpenConnection(ConnectionString), cmd = CreateCommand(cn, Sql, Parameters)
+                Return Fill(cmd)
+            End Using
+        End Function
+
+        Public Shared Function ExecuteScalar(Sql As String, ConnectionString As String, ParamArray Parameters() As SqlParameter) As Object
+            Using cn = OpenConnection(ConnectionString), cmd = CreateCommand(cn, Sql, Parameters)
+                Return cmd.ExecuteScalar()
+            End Using
+        End Function
+
+    End Class
+
+End Namespace
