@@ -47,3 +47,87 @@ CREATE TABLE DOC_NUM03 (
     Dato_Num nvarchar(250) NULL,
     Idx_Tab int NULL
 );
+
+-- Estuder: activity log (ST: sent as statistics; SCC: taken by the change control).
+CREATE TABLE Bitacora (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    CreationDate datetime NOT NULL,
+    UserId int NULL,
+    UsrNameBita nvarchar(50) NULL,
+    LogType int NOT NULL,
+    Message nvarchar(max) NULL,
+    StationName nvarchar(100) NULL,
+    ModuBita nvarchar(100) NULL,
+    FormBita nvarchar(100) NULL,
+    ElmtBita nvarchar(50) NULL,
+    Version nvarchar(50) NULL,
+    ST bit NOT NULL DEFAULT 0,
+    SCC bit NOT NULL DEFAULT 0
+);
+
+-- Estuder: client configuration; SendingStatistics is held while an upload runs.
+CREATE TABLE CONFIG99 (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserName nvarchar(50) NOT NULL DEFAULT '',
+    Image varbinary(max) NULL,
+    ImageName nvarchar(260) NULL,
+    LogoFileData varbinary(max) NULL,
+    LogoFileName nvarchar(260) NULL,
+    SendStatistics bit NOT NULL DEFAULT 0,
+    SendingStatistics bit NOT NULL DEFAULT 0,
+    TrainingProjectId int NULL,
+    OptionTypeId int NULL
+);
+
+-- Estuder: menu option types.
+CREATE TABLE EXEC02 (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    OptionType nvarchar(10) NOT NULL,
+    Description nvarchar(100) NULL
+);
+
+-- Corporate statistics log (Sent: taken by the statistics service).
+CREATE TABLE BitacoraEstadisticas (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    CreationDate datetime NOT NULL,
+    LogType int NOT NULL,
+    Message nvarchar(max) NULL,
+    StationName nvarchar(100) NULL,
+    ModuBita nvarchar(100) NULL,
+    FormBita nvarchar(100) NULL,
+    ElmtBita nvarchar(50) NULL,
+    Version nvarchar(50) NULL,
+    UsrNameBita nvarchar(50) NULL,
+    ProjectId int NULL,
+    License nvarchar(100) NULL,
+    Sent bit NOT NULL DEFAULT 0
+);
+
+-- ABCP: users and their group memberships.
+CREATE TABLE Users (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Initials nvarchar(10) NOT NULL,
+    Login nvarchar(50) NOT NULL,
+    Name nvarchar(100) NULL,
+    Email nvarchar(100) NULL,
+    Password nvarchar(100) NULL,
+    Code nvarchar(20) NULL,
+    Days nvarchar(100) NULL,
+    ChiefId int NULL,
+    Level int NULL,
+    PositionId int NULL,
+    InitialDay int NULL,
+    FinalDay int NULL,
+    InitialHour datetime NULL,
+    FinalHour datetime NULL,
+    UseMail bit NULL
+);
+
+CREATE TABLE RelGroupUser (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UserId int NOT NULL,
+    GroupId int NOT NULL,
+    CreateUser int NULL,
+    CreateDate datetime NULL,
+    Status int NOT NULL
+);

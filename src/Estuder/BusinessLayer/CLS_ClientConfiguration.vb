@@ -176,7 +176,7 @@ Public Class CLS_ClientConfiguration
     End Function
 
     Public Function GetPublishedLogoImageName(ByVal ConfigInfo As CLS_EstuderConfigurationInfo) As String
-        Dim result As String = "Lorvavex.jpg"
+        Dim result As String = "LorvavexLogo.gif"
         Try
             If ConfigInfo IsNot Nothing Then
                 ' Unlike the background, there is no working-directory fallback: missing logo

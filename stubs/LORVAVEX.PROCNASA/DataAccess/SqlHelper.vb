@@ -40,13 +40,14 @@ Namespace DataAccess
 
         Private Shared ReadOnly Rules As (Pattern As Regex, Replacement As String)() = {
             (New Regex("\b(?:big)?int\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)(\s+NOT\s+NULL)?(\s+PRIMARY\s+KEY)?", RegexOptions.IgnoreCase), "INTEGER PRIMARY KEY AUTOINCREMENT"),
-            (New Regex("\b(n?varchar|n?char|n?text|varchar)\s*\(\s*max\s*\)", RegexOptions.IgnoreCase), "ntext"),
+            (New Regex("\b(\w+)\s*\(\s*max\s*\)", RegexOptions.IgnoreCase), "$1"),
             (New Regex("\b(n?varchar|n?char|n?text)\b(\s*\(\s*\d+\s*\))?(?!\s*\(|\s+COLLATE)", RegexOptions.IgnoreCase), "$1$2 COLLATE NOCASE"),
             (New Regex("\s*(?:WITH\s*)?\(\s*nolock\s*\)", RegexOptions.IgnoreCase), ""),
             (New Regex("\[?\bdbo\]?\.", RegexOptions.IgnoreCase), ""),
             (New Regex("\bSCOPE_IDENTITY\s*\(\s*\)|@@IDENTITY\b", RegexOptions.IgnoreCase), "last_insert_rowid()"),
             (New Regex("\bGETDATE\s*\(\s*\)", RegexOptions.IgnoreCase), "datetime('now','localtime')"),
             (New Regex("\bISNULL\s*\(", RegexOptions.IgnoreCase), "IFNULL("),
+            (New Regex("\bLEN\s*\(", RegexOptions.IgnoreCase), "length("),
             (New Regex("\bN'", RegexOptions.None), "'"),
             (New Regex("('(?:[^']|'')*')\s*\+(?!\+)", RegexOptions.None), "$1 ||"),
             (New Regex("(?<!\+)\+\s*('(?:[^']|'')*')", RegexOptions.None), "|| $1")

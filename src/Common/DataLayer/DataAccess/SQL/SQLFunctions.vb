@@ -43,6 +43,12 @@ Namespace Common.DataLayer.DataAccess.SQL
             Return list
         End Function
 
+        Friend Shared Function ToEntity(Of T As New)(Row As DataRow) As T
+            Dim table As DataTable = Row.Table.Clone
+            table.ImportRow(Row)
+            Return ToEntities(Of T)(table)(0)
+        End Function
+
         Private Shared Function Run(Sql As String, ConnectionString As String, Transaction As CLS_SqlCommandWithTransaction, Parameters As List(Of SqlParameter)) As DataTable
             If Transaction IsNot Nothing Then Return Transaction.ExecuteDatatable(Sql, Parameters.ToArray)
             Return SqlHelper.ExecuteDatatable(Sql, ConnectionString, Parameters.ToArray)
