@@ -47,3 +47,62 @@ CREATE TABLE DOC_NUM03 (
     Dato_Num nvarchar(250) NULL,
     Idx_Tab int NULL
 );
+
+-- Satellites (add-on modules) registered in the system; without a date given, one expires when registered.
+CREATE TABLE Satellite (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ProgramCode nvarchar(50) NOT NULL,
+    Version nvarchar(50) NULL,
+    ExpirationDate datetime NOT NULL DEFAULT (GETDATE()),
+    VerificationDate datetime NULL,
+    SerialKey nvarchar(100) NULL,
+    LicenseEnabled bit NOT NULL DEFAULT (1)
+);
+
+-- Version record of the installed product.
+CREATE TABLE ProductInfo (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    EstuderVersion nvarchar(50) NULL
+);
+
+-- Corporate database: projects (server, user and password of each database stored encrypted), users and groups.
+CREATE TABLE t_Project (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ClientId int NULL,
+    IdSerial int NULL,
+    LicenseObjectId int NULL,
+    LicenseSerial nvarchar(100) NULL,
+    ProjectKey nvarchar(50) NULL,
+    ConfigurationName nvarchar(100) NULL,
+    Comment nvarchar(250) NULL,
+    CreationDate datetime NULL,
+    Exe_Version nvarchar(50) NULL,
+    PasswordServer nvarchar(250) NULL,
+    PasswordUser nvarchar(250) NULL,
+    PasswordPassword nvarchar(250) NULL,
+    PasswordDatabase nvarchar(100) NULL,
+    EstuderServer nvarchar(250) NULL,
+    EstuderUser nvarchar(250) NULL,
+    EstuderPassword nvarchar(250) NULL,
+    EstuderDatabase nvarchar(100) NULL,
+    EbookServer nvarchar(250) NULL,
+    EbookUser nvarchar(250) NULL,
+    EbookPassword nvarchar(250) NULL,
+    EbookDatabase nvarchar(100) NULL,
+    LibraryCategory nvarchar(100) NULL,
+    LibraryName nvarchar(100) NULL,
+    LibraryPrice decimal(18,2) NULL
+);
+
+CREATE TABLE T_USER (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Login nvarchar(50) NOT NULL,
+    Iniciales nvarchar(10) NULL,
+    GroupCode nvarchar(20) NULL
+);
+
+CREATE TABLE T_GROUP (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Code nvarchar(20) NOT NULL,
+    Name nvarchar(100) NULL
+);

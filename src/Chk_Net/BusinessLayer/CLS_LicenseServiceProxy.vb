@@ -545,7 +545,7 @@ Public Class CLS_LicenseServiceProxy
                 .EbookPassword = sProject.EbookPassword,
                 .EbookServer = sProject.EbookServer,
                 .EbookUser = sProject.EbookUser,
-                .EstuderDatabase = sProject.EstuderDatabase,
+                .EstuderDatabase = sProject.EstuderDatabsase,
                 .EstuderPassword = sProject.EstuderPassword,
                 .EstuderServer = sProject.EstuderServer,
                 .EstuderUser = sProject.EstuderUser,

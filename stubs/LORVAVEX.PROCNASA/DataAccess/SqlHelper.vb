@@ -32,6 +32,11 @@ Namespace DataAccess
             Return builder("Data Source").ToString
         End Function
 
+        ''' <summary>Drops a catalog: removes the SQLite file that stands for it.</summary>
+        Public Shared Sub DropDatabase(Server As String, UserName As String, Password As String, Database As String)
+            File.Delete(GetDatabaseFile("Initial Catalog=" & Database))
+        End Sub
+
         Friend Shared Function OpenConnection(ConnectionString As String) As SqliteConnection
             Dim cn As New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5")
             cn.Open()

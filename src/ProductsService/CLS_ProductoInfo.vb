@@ -1,0 +1,12 @@
+Namespace ProductsService
+
+    ''' <summary>
+    ''' A product of the licence, as the products service sends it. The library reads none of its members.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/")>  _
+    Public Class CLS_ProductoInfo
+    End Class
+
+End Namespace

@@ -1,0 +1,29 @@
+Namespace ProductsService
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>  _
+    Public Delegate Sub GetLastProductsCompletedEventHandler(ByVal sender As Object, ByVal e As GetLastProductsCompletedEventArgs)
+
+    ''' <summary>
+    ''' Outcome of GetLastProductsAsync: Result throws when the call failed (see Error) or was cancelled.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute()>  _
+    Partial Public Class GetLastProductsCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+
+        Private results() As Object
+
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+
+        Public ReadOnly Property Result() As CLS_ProductoInfo()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),CLS_ProductoInfo())
+            End Get
+        End Property
+    End Class
+
+End Namespace
