@@ -182,10 +182,10 @@ Public Class LicensingTests
     <Fact>
     Public Sub ProductVersionIsSavedAndTheRefusedLicenceUpdateSwallowed()
         Using db As New TestDatabase
-            [GLOBAL].CONFIG.ProjectCode = "7"
             Dim product As New Estuder.BusinessLayer.CLS_ProductInfo
             Assert.Equal(0, product.GetEntityObject().Id)
-            Dim output As New StringWriter, previous As TextWriter = Console.Out
+            Dim output As New StringWriter, previous As TextWriter = Console.Out, projectCode As String = [GLOBAL].CONFIG.ProjectCode
+            [GLOBAL].CONFIG.ProjectCode = "7"
             Console.SetOut(output)
             Try
                 Dim info As New Estuder.EntityObjects.CLS_ProductInfo With {.EstuderVersion = "5.0"}
@@ -200,6 +200,7 @@ Public Class LicensingTests
                 Assert.Equal(ea.aox(1960342434), Assert.Throws(Of Exception)(Sub() product.Save(Nothing)).Message)
             Finally
                 Console.SetOut(previous)
+                [GLOBAL].CONFIG.ProjectCode = projectCode
             End Try
             Assert.Contains("No es posible crear un proyecto en el servidor de licencias: Operación UpdateProjectVersion rechazada", output.ToString())
         End Using
