@@ -5,8 +5,38 @@ Imports LORVAVEX.PROCNASA.BusinessLayer
 Imports LORVAVEX.PROCNASA.Classes
 
 Public Class ActivityLogTests
+    Implements IClassFixture(Of VendorServicesHost)
 
     Private Shared ReadOnly User As New CLS_USUARIO With {.ID = 5, .Login = "ana", .Iniciales = "AN"}
+
+    Public Sub New(Services As VendorServicesHost)
+        CLS_SupportServiceModel.Addresses("Support") = Services.Url & "/Statistics"
+    End Sub
+
+    Private Shared Function SentFlags(db As TestDatabase) As Boolean()
+        Return SqlHelper.ExecuteDatatable("SELECT ST FROM Bitacora ORDER BY ID", db.ConnectionString).Rows.Cast(Of DataRow).Select(Function(r) CBool(r(0))).ToArray
+    End Function
+
+    <Fact>
+    Public Sub StatisticsAreSentOnlyWhenAllowedAndNotAlreadyUnderway()
+        Using db As New TestDatabase
+            Dim log As New CLS_Bitacora
+            log.PushBitacora(User, CLS_BitacoraInfo.eType.Agregar, "uno")
+            log.PushBitacora(User, CLS_BitacoraInfo.eType.Agregar, "dos")
+            Dim config As New CLS_ClientConfiguration
+            Dim id = config.Save(New CLS_EstuderConfigurationInfo With {.SendStatistics = False})
+            log.SendStatistics()
+            Assert.Equal({False, False}, SentFlags(db))
+            config.Save(New CLS_EstuderConfigurationInfo With {.Id = id, .SendStatistics = True})
+            SqlHelper.ExecuteNonQuery("UPDATE CONFIG99 SET SendingStatistics = 1", db.ConnectionString)
+            log.SendStatistics()
+            Assert.Equal({False, False}, SentFlags(db))
+            SqlHelper.ExecuteNonQuery("UPDATE CONFIG99 SET SendingStatistics = 0", db.ConnectionString)
+            log.SendStatistics()
+            Assert.Equal({True, True}, SentFlags(db))
+            Assert.Equal(False, SqlHelper.ExecuteScalar("SELECT SendingStatistics FROM CONFIG99", db.ConnectionString))
+        End Using
+    End Sub
 
     <Fact>
     Public Sub PushWritesTheEntryAndItsStatisticsRow()

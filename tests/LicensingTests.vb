@@ -160,7 +160,7 @@ Public Class LicensingTests
     <Fact>
     Public Sub SatelliteRegistryKeepsItsRows()
         Using db As New TestDatabase
-            Dim dal As New CLS_SatelliteDAL
+            Dim dal As New CLS_SatelliteBAL
             Assert.True(dal.RegisterSatellite("SAT1", "1.0"))
             Assert.True(dal.RegisterSatellite("SAT2", "2.0", New Date(2030, 1, 31)))
             ' Without a date a satellite expires the day it is registered; codes compare case-insensitively.
@@ -173,11 +173,33 @@ Public Class LicensingTests
             Assert.Equal(New Date(2032, 1, 31), dal.GetSatellite("SAT2").ExpirationDate)
             Assert.Equal({"SAT1"}, dal.GetSatellites().Select(Function(s) s.ProgramCode))
             Assert.Equal({"SAT1", "SAT2"}, dal.GetAllSatellites().Select(Function(s) s.ProgramCode))
-            Assert.True(dal.UnRegisterSatellite("SAT1"))
+            Assert.True(dal.UnregisterSatellite("SAT1"))
             Assert.Null(dal.GetSatellite("SAT1"))
             Assert.False(dal.RegisterSatelliteSerialKey("SAT1", "KEY-1"))
+            AssertRefused("", "GetSatelliteSerialKey", Assert.ThrowsAny(Of Exception)(Function() dal.GetSatelliteSerialKey("SAT2", "KEY-2")))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ExpiredProductWarnsThreeTimesThenIsRefused()
+        Using db As New TestDatabase, boxes As New MessageBoxCloser
+            Dim satellites As New CLS_SatelliteBAL
+            satellites.RegisterSatellite("VIGENTE", "1.0", Today.AddDays(5))
+            satellites.RegisterSatellite("GRACIA", "1.0", Today.AddDays(-10))
+            satellites.RegisterSatellite("CONSERIE", "1.0", Today.AddDays(-30))
+            satellites.RegisterSatelliteSerialKey("CONSERIE", "KEY")
+            satellites.RegisterSatellite("VENCIDO", "1.0", Today.AddDays(-11))
+            Assert.True(satellites.VerifyProductExpiration("vigente") AndAlso satellites.VerifyProductExpiration("GRACIA") AndAlso satellites.VerifyProductExpiration("CONSERIE"))
+            Dim log As New Estuder.BusinessLayer.CLS_Bitacora
+            For i = 1 To 3
+                Assert.True(satellites.VerifyProductExpiration("VENCIDO"))
+            Next
+            Assert.False(satellites.VerifyProductExpiration("VENCIDO"))
+            Assert.Equal(4, log.GetBitacora(Today.AddDays(-11), Now, Estuder.EntityObjects.CLS_BitacoraInfo.eType.VencimientoProductoSNA, "Vencimiento del producto VENCIDO").Count)
+            Assert.Equal(3, boxes.Count)
+        End Using
+    End Sub
+
 
     <Fact>
     Public Sub ProductVersionIsSavedAndTheRefusedLicenceUpdateSwallowed()

@@ -5,7 +5,7 @@ Public Module [GLOBAL]
     Public CONFIG As New BusinessLayer.CLS_Config99
 
     ''' <summary>Configuration of the corporate database, read from its XML file.</summary>
-    Public CONFIG_CORP As BusinessLayer.CLS_ConfigCorp
+    Public CONFIG_CORP As New BusinessLayer.CLS_ConfigCorp(String.Empty)
 
     ''' <summary>True when the configuration comes from the corporate database (DbMinetra).</summary>
     Public LoadFromDbMinetra As Boolean

@@ -1,4 +1,4 @@
-' Stand-in for the vendor's web services (the two licence services and the products service): serves
+' Stand-in for the vendor's web services (the two licence services, the products service and the statistics service): serves
 ' them over HTTP on 127.0.0.1 at the port given as the only argument, until it is stopped. The first
 ' segment of a request's path names the service.
 
@@ -8,7 +8,8 @@ Module Program
     ReadOnly Services As New Dictionary(Of String, Action(Of HttpListenerContext))(StringComparer.OrdinalIgnoreCase) From {
         {"MinetraLicenseService", AddressOf RefusingService.Serve},
         {"MinetraMxLicenseService", AddressOf RefusingService.Serve},
-        {"ProductsService", AddressOf RefusingService.Serve}
+        {"ProductsService", AddressOf RefusingService.Serve},
+        {"Statistics", AddressOf StatisticsService.Serve}
     }
 
     Function Main(args As String()) As Integer

@@ -1,9 +1,9 @@
-' Stand-in for the vendor's statistics service: SaveStatistics takes the Base64 GZip payload of log
-' rows and answers with the ids of the rows it carries (the first <id> after each <bit>).
+' Part of the vendor web-services stand-in: the statistics service (SOAP 1.2 with WS-Addressing, as its
+' WCF client sends it). SaveStatistics unpacks the Base64 GZip payload of log rows and answers with the
+' ids of the rows it carries (the first <id> after each <bit>).
 Imports System.IO
 Imports System.IO.Compression
 Imports System.Text.RegularExpressions
-Imports System.Xml.Linq
 
 Module StatisticsService
 
@@ -12,21 +12,22 @@ Module StatisticsService
     Private ReadOnly Tempuri As XNamespace = "http://tempuri.org/"
     Private ReadOnly Arrays As XNamespace = "http://schemas.microsoft.com/2003/10/Serialization/Arrays"
 
-    ''' <summary>The SOAP 1.2 reply to a SaveStatistics request.</summary>
-    Function Answer(Request As String) As String
-        Dim envelope = XDocument.Parse(Request)
-        Dim data As String = envelope.Descendants(Tempuri + "data").First.Value
+    Sub Serve(context As HttpListenerContext)
+        Dim request = XDocument.Load(context.Request.InputStream)
         Dim text As String
-        Using zip As New GZipStream(New MemoryStream(Convert.FromBase64String(data)), CompressionMode.Decompress), reader As New StreamReader(zip)
+        Using zip As New GZipStream(New MemoryStream(Convert.FromBase64String(request.Descendants(Tempuri + "data").First.Value)), CompressionMode.Decompress), reader As New StreamReader(zip)
             text = reader.ReadToEnd
         End Using
         Dim ids = Regex.Matches(text, "<bit><id>(\d+)</id>").Cast(Of Match).Select(Function(m) New XElement(Arrays + "int", m.Groups(1).Value))
-        Dim messageId = envelope.Descendants(Addressing + "MessageID").FirstOrDefault
-        Return New XDocument(New XElement(Soap12 + "Envelope", New XAttribute(XNamespace.Xmlns + "s", Soap12.NamespaceName), New XAttribute(XNamespace.Xmlns + "a", Addressing.NamespaceName),
+        Dim reply As New XElement(Soap12 + "Envelope", New XAttribute(XNamespace.Xmlns + "s", Soap12), New XAttribute(XNamespace.Xmlns + "a", Addressing),
             New XElement(Soap12 + "Header",
                 New XElement(Addressing + "Action", New XAttribute(Soap12 + "mustUnderstand", "1"), "http://tempuri.org/IService/SaveStatisticsResponse"),
-                If(messageId Is Nothing, Nothing, New XElement(Addressing + "RelatesTo", messageId.Value))),
-            New XElement(Soap12 + "Body", New XElement(Tempuri + "SaveStatisticsResponse", New XElement(Tempuri + "SaveStatisticsResult", ids))))).ToString(SaveOptions.DisableFormatting)
-    End Function
+                New XElement(Addressing + "RelatesTo", request.Descendants(Addressing + "MessageID").First.Value)),
+            New XElement(Soap12 + "Body", New XElement(Tempuri + "SaveStatisticsResponse", New XElement(Tempuri + "SaveStatisticsResult", ids))))
+        context.Response.ContentType = "application/soap+xml; charset=utf-8"
+        Using writer As New StreamWriter(context.Response.OutputStream, New Text.UTF8Encoding(False))
+            reply.Save(writer)
+        End Using
+    End Sub
 
 End Module

@@ -38,7 +38,7 @@ Namespace DataAccess
         End Sub
 
         Friend Shared Function OpenConnection(ConnectionString As String) As SqliteConnection
-            Dim cn As New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5")
+            Dim cn As New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5;Enlist=N")
             cn.Open()
             Return cn
         End Function
