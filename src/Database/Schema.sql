@@ -47,3 +47,55 @@ CREATE TABLE DOC_NUM03 (
     Dato_Num nvarchar(250) NULL,
     Idx_Tab int NULL
 );
+
+-- Books: templates, book records, helps and the relation of each saved document. Each book's
+-- header and detail tables are created by CLS_Book.CreateNormalBookTables.
+CREATE TABLE TEMPLATES (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Description nvarchar(250) NULL,
+    Version nvarchar(50) NULL,
+    TemplateType int NOT NULL,
+    LastPassword nvarchar(50) NULL
+);
+
+CREATE TABLE CONF_BLOQ (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Name nvarchar(100) NOT NULL,
+    Description nvarchar(250) NULL,
+    TemplateId int NOT NULL,
+    HeaderTableName nvarchar(100) NULL,
+    DetailTableName nvarchar(100) NULL,
+    Status int NOT NULL,
+    LastUser nvarchar(50) NULL,
+    InitialFolio int NULL,
+    ActualFolio int NULL,
+    IsInternalBook bit NULL,
+    IsWorkSpace bit NULL,
+    IsForModule bit NULL,
+    ModuleName nvarchar(100) NULL,
+    MandatoryProcess nvarchar(250) NULL,
+    MandatoryParameters nvarchar(max) NULL
+);
+
+CREATE TABLE TAB_EST (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Description nvarchar(250) NULL,
+    Code nvarchar(250) NULL,
+    TableName nvarchar(100) NULL,
+    Field1 nvarchar(100) NULL,
+    Field2 nvarchar(100) NULL,
+    Field3 nvarchar(100) NULL,
+    Field4 nvarchar(100) NULL,
+    Header1 nvarchar(100) NULL,
+    Header2 nvarchar(100) NULL,
+    Header3 nvarchar(100) NULL,
+    Header4 nvarchar(100) NULL,
+    Status int NOT NULL
+);
+
+CREATE TABLE IDRELACIONAL (
+    ID int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    cve_libro int NOT NULL,
+    nu_doc_enc int NOT NULL,
+    cve_doc int NULL
+);

@@ -33,6 +33,10 @@ Namespace eBook.DataLayer
             Return SQLFunctions.Insert(TableName, Field, "Id", ConnectionString)
         End Function
 
+        Public Function Update(Field As CLS_TemplateFieldInfo) As Integer
+            Return SQLFunctions.Update(TableName, Field, "Id", ConnectionString)
+        End Function
+
     End Class
 
 End Namespace

@@ -57,6 +57,10 @@ Namespace eBook.DataLayer
             Return SQLFunctions.Insert(TableName, Me, "Id_Dato01", ConnectionString)
         End Function
 
+        Public Function Update(ConnectionString As String) As Integer
+            Return SQLFunctions.Update(TableName, Me, "Id_Dato01", ConnectionString)
+        End Function
+
     End Class
 
 End Namespace

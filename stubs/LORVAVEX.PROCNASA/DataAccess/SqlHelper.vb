@@ -44,6 +44,7 @@ Namespace DataAccess
             (New Regex("\b(n?varchar|n?char|n?text)\b(\s*\(\s*\d+\s*\))?(?!\s*\(|\s+COLLATE)", RegexOptions.IgnoreCase), "$1$2 COLLATE NOCASE"),
             (New Regex("\s*(?:WITH\s*)?\(\s*nolock\s*\)", RegexOptions.IgnoreCase), ""),
             (New Regex("\[?\bdbo\]?\.", RegexOptions.IgnoreCase), ""),
+            (New Regex("\bINFORMATION_SCHEMA\.TABLES\b", RegexOptions.IgnoreCase), "(SELECT name COLLATE NOCASE AS TABLE_NAME FROM sqlite_master WHERE type = 'table')"),
             (New Regex("\bSCOPE_IDENTITY\s*\(\s*\)|@@IDENTITY\b", RegexOptions.IgnoreCase), "last_insert_rowid()"),
             (New Regex("\bGETDATE\s*\(\s*\)", RegexOptions.IgnoreCase), "datetime('now','localtime')"),
             (New Regex("\bISNULL\s*\(", RegexOptions.IgnoreCase), "IFNULL("),

@@ -96,6 +96,11 @@ Namespace Common.DataLayer.DataAccess.SQL
             Return SqlHelper.ExecuteNonQuery(sql, ConnectionString, parameters.ToArray)
         End Function
 
+        ''' <summary>The value column of the row with the highest key; DBNull when the table is empty.</summary>
+        Friend Shared Function GetLastAssignedKey(TableName As String, KeyName As String, ColumnName As String, ConnectionString As String) As Object
+            Return SqlHelper.ExecuteScalar(String.Format("SELECT (SELECT [{2}] FROM {0} WHERE [{1}] = (SELECT MAX([{1}]) FROM {0}))", TableName, KeyName, ColumnName), ConnectionString)
+        End Function
+
     End Class
 
 End Namespace
