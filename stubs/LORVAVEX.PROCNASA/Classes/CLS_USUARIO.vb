@@ -5,7 +5,7 @@ Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace Classes
 
-    Public Class CLS_USUARIO
+    Public Class CLS_USUARIO : Inherits CLS_ELEMENTO
         Public Property ID As Integer
         Public Property Login As String
         Public Property Iniciales As String
