@@ -131,3 +131,125 @@ CREATE TABLE RelGroupUser (
     CreateDate datetime NULL,
     Status int NOT NULL
 );
+
+-- eBook: files attached to records (ProgramSec: kind of record, IdSec: its key) and to single fields.
+CREATE TABLE FileAttach (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ProgramSec nvarchar(50) NOT NULL,
+    IdSec int NOT NULL,
+    FileName nvarchar(260) NULL,
+    ContentType nvarchar(50) NULL,
+    FileSize bigint NOT NULL DEFAULT 0,
+    FileData varbinary(max) NULL
+);
+
+CREATE TABLE FileFieldAttachment (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    BookId int NOT NULL,
+    SectionType nvarchar(1) NOT NULL,
+    RowId int NOT NULL,
+    FieldName nvarchar(100) NOT NULL,
+    FileName nvarchar(260) NOT NULL,
+    ContentType nvarchar(50) NOT NULL,
+    FileSize int NOT NULL,
+    FileData varbinary(max) NOT NULL,
+    UserInitials nvarchar(10) NOT NULL,
+    UploadDate datetime NOT NULL
+);
+
+-- eBook: stored data of report queries.
+CREATE TABLE Ef_TempCrystal (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    FileData varbinary(max) NULL
+);
+
+-- eBook: notes on a field of a record, and a record's note.
+CREATE TABLE NOTAS_CAMPO (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Cve_Bloq int NOT NULL,
+    Num_Doc int NOT NULL,
+    Campo nvarchar(100) NULL,
+    Tipo_Sec nchar(1) NULL,
+    Renglon int NULL,
+    Nota nvarchar(max) NULL
+);
+
+CREATE TABLE NOTAS (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TabName nvarchar(100) NOT NULL,
+    Num_Doc int NOT NULL,
+    Nota nvarchar(max) NULL
+);
+
+-- eBook: session variables and the saved state of report workspaces.
+CREATE TABLE SESSVARS_HDR (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Create_Date datetime NOT NULL,
+    Create_User nvarchar(10) NULL,
+    Session_Status int NOT NULL
+);
+
+CREATE TABLE SESSVARS_DET (
+    Session_Id int NOT NULL,
+    Var_Name nvarchar(100) NOT NULL,
+    Var_Value nvarchar(max) NULL,
+    PRIMARY KEY (Session_Id, Var_Name)
+);
+
+CREATE TABLE SessWorkSpace (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    WsReport_Id int NOT NULL,
+    User_Ini nvarchar(10) NULL,
+    Chain nvarchar(max) NULL,
+    SqlStatement nvarchar(max) NULL,
+    Actual_Prompts nvarchar(max) NULL,
+    Filter_Selection nvarchar(max) NULL,
+    Aditional_Info1 nvarchar(max) NULL,
+    Aditional_Info2 nvarchar(max) NULL,
+    Aditional_Info3 nvarchar(max) NULL
+);
+
+-- eBook: import settings of a book's virtual file (one row per column) and of its virtual transfer.
+CREATE TABLE FILE_VIRTUAL_CNF (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    bookCode int NOT NULL,
+    templateCode int NOT NULL,
+    BookName nvarchar(100) NULL,
+    WorkSheetName nvarchar(100) NULL,
+    lastImportDate datetime NULL,
+    lastFileImported nvarchar(260) NULL,
+    IncludeColumn nvarchar(10) NULL,
+    KeyColumn nvarchar(10) NULL,
+    ColumnName nvarchar(100) NULL,
+    ColumnType nvarchar(50) NULL,
+    ColumnCode int NOT NULL,
+    OriginalName nvarchar(100) NULL
+);
+
+CREATE TABLE CONF_TRANSFVIRTUAL (
+    UId int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    UseFile int NOT NULL DEFAULT 0,
+    UCve_bloq int NOT NULL,
+    UServidor nvarchar(100) NULL,
+    UUsuario nvarchar(100) NULL,
+    UPassword nvarchar(100) NULL,
+    UDatabase nvarchar(100) NULL,
+    UTableSchema nvarchar(100) NULL,
+    UTable nvarchar(100) NULL,
+    UKeyCol nvarchar(250) NULL,
+    UTabEquiv nvarchar(100) NULL,
+    UStoredProcedure nvarchar(100) NULL,
+    UAvanceAct int NULL,
+    FileName nvarchar(260) NULL,
+    WorkSheet nvarchar(100) NULL,
+    Protocolo nvarchar(20) NULL,
+    Puerto int NULL,
+    Service_Name nvarchar(100) NULL,
+    ProveedorBD int NULL
+);
+
+-- Accounting module: general configuration (one record).
+CREATE TABLE eConfigGral (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    CtaBajaAldevia nvarchar(50) NULL
+);

@@ -200,6 +200,7 @@ Namespace eBook.BusinessLayer
                     ' 10485760 = 10 × 1024 × 1024 bytes. Larger files throw with an empty message
                     ' and are never saved.
                     If (TargetStream.Length > 10485760) Then  ' 10mb
+                        TargetStream.Close()
                         Throw New Exception("")
                     End If
 

@@ -32,8 +32,12 @@ Namespace DataAccess
             Return builder("Data Source").ToString
         End Function
 
+        Friend Shared Function NewConnection(ConnectionString As String) As SqliteConnection
+            Return New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5")
+        End Function
+
         Friend Shared Function OpenConnection(ConnectionString As String) As SqliteConnection
-            Dim cn As New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5")
+            Dim cn = NewConnection(ConnectionString)
             cn.Open()
             Return cn
         End Function
