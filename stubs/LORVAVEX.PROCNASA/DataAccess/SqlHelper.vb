@@ -37,8 +37,12 @@ Namespace DataAccess
             File.Delete(GetDatabaseFile("Initial Catalog=" & Database))
         End Sub
 
+        Friend Shared Function NewConnection(ConnectionString As String) As SqliteConnection
+            Return New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5;Enlist=N")
+        End Function
+
         Friend Shared Function OpenConnection(ConnectionString As String) As SqliteConnection
-            Dim cn As New SqliteConnection("Data Source=" & GetDatabaseFile(ConnectionString) & ";Version=3;Default Timeout=5;Enlist=N")
+            Dim cn = NewConnection(ConnectionString)
             cn.Open()
             Return cn
         End Function
