@@ -381,6 +381,44 @@ Public Class RecordDataTests
         End Using
     End Sub
 
+    ' ---- Integrator helper ----
+
+    <Fact>
+    Public Sub IntegratorSaveReportsItsStepsThroughTheCallback()
+        Dim steps As New List(Of String)
+        Dim callback As New BackgroundTask.CLS_BackgroundCallBack
+        AddHandler callback.StepReported, Sub(info) steps.Add(info.StepCustom & If(info.MssgError Is Nothing, "", " | " & info.MssgError))
+        Call New CLS_INTEGRATOR().Save(callback)
+        Assert.Equal({"Guardar...", "Guardado Finalizado...", "Termino la Tarea"}, steps)
+        ' A listener throwing on the first step makes Save report the error instead of the finish; the last step still comes.
+        steps.Clear()
+        AddHandler callback.StepReported, Sub(info) If info.StepCustom = "Guardar..." Then Throw New InvalidOperationException("sin espacio")
+        Call New CLS_INTEGRATOR().Save(callback)
+        Assert.Equal({"Guardar...", "Error al Guardar | Error al Guardar sin espacio", "Termino la Tarea"}, steps)
+    End Sub
+
+    <Fact>
+    Public Sub IntegratorFindsADocumentAndWritesItsRelationalFields()
+        Using db As New TestDatabase
+            Dim template As New CLS_Template
+            For Each name In {"Cliente", "Pais"}
+                template.Fields.Add(New CLS_Template_Fields With {.FieldName = name, .FieldType = CLS_FIELD_TYPES.TEXTO, .SectionType = "E"c})
+            Next
+            Dim books As New CLS_Book, changed As Boolean
+            Dim book = books.GetBook(books.VerifyBookStruct(New CLS_BookInfo With {.Name = "Clientes"}, template, changed))
+            SqlHelper.ExecuteNonQuery("INSERT INTO " & book.HeaderTableName & " (nu_doc_enc, Cliente) VALUES (1, 'ACME'), (2, 'Beta')", db.ConnectionString)
+            Dim integrator As New CLS_INTEGRATOR
+            Assert.Equal(2, integrator.GetDocumentId("Clientes", "Cliente = 'Beta'"))
+            Assert.Equal(0, integrator.GetDocumentId("Clientes", "Cliente = 'Gamma'"))
+            Dim values As New DataTable
+            values.Columns.Add("nu_doc_enc", GetType(Integer))
+            values.Columns.Add("Pais", GetType(String))
+            values.Rows.Add(2, "AR")
+            integrator.SaveRelationalFieldValue("Clientes", values)
+            Assert.Equal({"", "AR"}, SqlHelper.ExecuteDatatable("SELECT Pais FROM " & book.HeaderTableName & " ORDER BY nu_doc_enc", db.ConnectionString).Rows.Cast(Of DataRow).Select(Function(r) r("Pais").ToString))
+        End Using
+    End Sub
+
     ' ---- General configuration ----
 
     <Fact>
