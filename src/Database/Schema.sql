@@ -364,3 +364,30 @@ CREATE TABLE eConfigGral (
     Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     CtaBajaAldevia nvarchar(50) NULL
 );
+
+-- eBook: books installed by each add-on (satellite) assembly, with the code and documentation it declared.
+CREATE TABLE AppExtAssemblyBookConfig (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    AssemblyName nvarchar(250) NOT NULL,
+    BookId int NOT NULL,
+    IdentificationCode nvarchar(100) NULL,
+    BookDocumentation nvarchar(max) NULL
+);
+
+-- eBook: transaction log.
+CREATE TABLE eBookBitacora (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    CreationDate datetime NOT NULL,
+    UserName nvarchar(50) NULL,
+    BookId int NULL,
+    Message nvarchar(max) NULL
+);
+
+-- Estuder: menu items (ProgramCode: the program or satellite an item belongs to).
+CREATE TABLE MENU (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ParentId int NOT NULL DEFAULT 0,
+    Code nvarchar(100) NULL,
+    ProgramCode nvarchar(250) NULL,
+    IsActive bit NOT NULL DEFAULT 1
+);

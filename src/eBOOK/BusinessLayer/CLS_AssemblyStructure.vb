@@ -1,7 +1,6 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Datasets
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.PROCNASA.BusinessLayer

@@ -18,6 +18,9 @@ Namespace eBook.DataLayer
         ''' <summary>A condition the rows must also meet; applied when Num_Doc is next set.</summary>
         Public Property PredefinedFilter As String
 
+        ''' <summary>When set, Update writes through this transaction.</summary>
+        Public Property Transaction As CLS_SqlCommandWithTransaction
+
         ''' <summary>Starts on document 0, i.e. on the table's columns with no rows.</summary>
         Public Sub New(ByVal TableName As String, ByVal ConnectionString As String)
             mTableName = TableName
@@ -54,14 +57,13 @@ Namespace eBook.DataLayer
                 Select Case row.RowState
                     Case DataRowState.Added
                         If IsHeader AndAlso IsDBNull(row(eBOOKFields.nu_doc_enc)) Then
-                            row(eBOOKFields.nu_doc_enc) = SqlHelper.ExecuteScalar(String.Format("SELECT ISNULL(MAX(ABS([{0}])), 0) + 1 FROM [{1}]", eBOOKFields.nu_doc_enc, mTableName), mConnectionString)
+                            row(eBOOKFields.nu_doc_enc) = Scalar(String.Format("SELECT ISNULL(MAX(ABS([{0}])), 0) + 1 FROM [{1}]", eBOOKFields.nu_doc_enc, mTableName))
                         End If
                         row(eBOOKFields.ID) = Write(row)
                     Case DataRowState.Modified
                         Write(row)
                     Case DataRowState.Deleted
-                        SqlHelper.ExecuteNonQuery(String.Format("DELETE FROM [{0}] WHERE [{1}] = @ID", mTableName, eBOOKFields.ID), mConnectionString,
-                                                  New SqlParameter("@ID", row(eBOOKFields.ID, DataRowVersion.Original)))
+                        NonQuery(String.Format("DELETE FROM [{0}] WHERE [{1}] = @ID", mTableName, eBOOKFields.ID), New SqlParameter("@ID", row(eBOOKFields.ID, DataRowVersion.Original)))
                     Case Else
                         Continue For
                 End Select
@@ -80,12 +82,22 @@ Namespace eBook.DataLayer
                 parameters.Add(New SqlParameter("@p" & parameters.Count, Row(column)))
             Next
             If Row.RowState = DataRowState.Added Then
-                Return SqlHelper.ExecuteScalar(String.Format("INSERT INTO [{0}] ([{1}]) VALUES ({2}); SELECT SCOPE_IDENTITY()", mTableName, String.Join("], [", names),
-                                                             String.Join(", ", parameters.Select(Function(p) p.ParameterName))), mConnectionString, parameters.ToArray)
+                Return Scalar(String.Format("INSERT INTO [{0}] ([{1}]) VALUES ({2}); SELECT SCOPE_IDENTITY()", mTableName, String.Join("], [", names),
+                                            String.Join(", ", parameters.Select(Function(p) p.ParameterName))), parameters.ToArray)
             End If
             parameters.Add(New SqlParameter("@ID", Row(eBOOKFields.ID)))
-            Return SqlHelper.ExecuteNonQuery(String.Format("UPDATE [{0}] SET {1} WHERE [{2}] = @ID", mTableName,
-                                                           String.Join(", ", names.Select(Function(n, i) String.Format("[{0}] = @p{1}", n, i))), eBOOKFields.ID), mConnectionString, parameters.ToArray)
+            Return NonQuery(String.Format("UPDATE [{0}] SET {1} WHERE [{2}] = @ID", mTableName,
+                                          String.Join(", ", names.Select(Function(n, i) String.Format("[{0}] = @p{1}", n, i))), eBOOKFields.ID), parameters.ToArray)
+        End Function
+
+        Private Function Scalar(ByVal Sql As String, ByVal ParamArray Parameters() As SqlParameter) As Object
+            If Transaction IsNot Nothing Then Return Transaction.ExecuteScalar(Sql, Parameters)
+            Return SqlHelper.ExecuteScalar(Sql, mConnectionString, Parameters)
+        End Function
+
+        Private Function NonQuery(ByVal Sql As String, ByVal ParamArray Parameters() As SqlParameter) As Integer
+            If Transaction IsNot Nothing Then Return Transaction.ExecuteNonQuery(Sql, Parameters)
+            Return SqlHelper.ExecuteNonQuery(Sql, mConnectionString, Parameters)
         End Function
 
     End Class

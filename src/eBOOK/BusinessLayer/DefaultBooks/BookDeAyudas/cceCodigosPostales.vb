@@ -126,7 +126,7 @@ Namespace eBook.BusinessLayer.DefaultBooks.BookDeAyudas
 
         Public Function FillHelpBook() As Boolean
             Dim _HeaderRow As DataRow
-            Dim _Dataset As New eBook.CLS_BookDataset(Me.m_BookName)
+            Dim _Dataset As New eBook.BusinessLayer.CLS_BookDataset(Me.m_BookName)
             ' Rows are seeded only while the header table is empty, so repeated calls never
             ' duplicate or overwrite data.
             If _Dataset IsNot Nothing AndAlso _Dataset.HeaderTable IsNot Nothing AndAlso _Dataset.HeaderTable.Rows.Count = 0 Then

@@ -106,7 +106,7 @@ Namespace eBook.BusinessLayer.DefaultBooks.BookDeAyudas
 
         Public Function FillHelpBook() As Boolean
             Dim _Scripts() As String
-            Dim _Dataset As New eBook.CLS_BookDataset(Me.m_BookName)
+            Dim _Dataset As New eBook.BusinessLayer.CLS_BookDataset(Me.m_BookName)
             Dim _TableName As String
             Dim _BookId As Integer
             Dim _SqlCmd As LORVAVEX.PROCNASA.DataAccess.CLS_SqlCommandWithTransaction
