@@ -391,3 +391,77 @@ CREATE TABLE MENU (
     ProgramCode nvarchar(250) NULL,
     IsActive bit NOT NULL DEFAULT 1
 );
+
+-- Estuder: options of the menu items (ItemType: EXEC02; LongDescription: the object the option opens).
+CREATE TABLE MENU_FILE (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    MenuId int NOT NULL,
+    ItemType int NOT NULL,
+    ShortDescription nvarchar(250) NULL,
+    LongDescription nvarchar(max) NULL,
+    Parameters nvarchar(max) NULL,
+    FileFullPath nvarchar(260) NULL
+);
+
+-- Estuder: ribbon layout (ItemType 0 page, 1 group, 2 item; MenuOptionId: the menu item an item opens).
+CREATE TABLE RibbonConfiguration (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ParentId int NOT NULL DEFAULT 0,
+    [Order] int NOT NULL DEFAULT 0,
+    ItemType int NOT NULL,
+    Descripcion nvarchar(250) NOT NULL,
+    ProgramCode nvarchar(250) NULL,
+    MenuOptionId int NOT NULL DEFAULT 0
+);
+
+-- Estuder: task lists, their steps (in ItemOrder), and their execution log.
+CREATE TABLE TASKLIST_HDR (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Code nvarchar(50) NOT NULL,
+    Name nvarchar(250) NOT NULL,
+    Description nvarchar(max) NULL,
+    CurrentStep int NOT NULL DEFAULT 0,
+    IsSilenceMode bit NOT NULL DEFAULT 0,
+    CreationUser nvarchar(10) NULL
+);
+
+CREATE TABLE TASKLIST_DET (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TaskListId int NOT NULL,
+    ItemOrder int NOT NULL,
+    ItemId int NOT NULL DEFAULT 0,
+    ItemTypeId int NOT NULL DEFAULT 0,
+    ItemDescription nvarchar(250) NULL,
+    ItemParam nvarchar(max) NULL,
+    InputVariables nvarchar(max) NULL,
+    OutputVariables nvarchar(max) NULL,
+    NextItemSucc int NOT NULL DEFAULT 0,
+    NextItemFail int NOT NULL DEFAULT 0,
+    ExecutionStatus int NOT NULL DEFAULT 0,
+    LastExecution datetime NULL
+);
+
+CREATE TABLE TASKLIST_LOG (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    TaskList_id int NOT NULL,
+    TaskList_Name nvarchar(250) NULL,
+    Item_Id int NOT NULL,
+    Item_Desc nvarchar(250) NULL,
+    Item_Order int NOT NULL,
+    Event_Type int NOT NULL,
+    Event_Date datetime NOT NULL,
+    Event_User nvarchar(10) NULL,
+    Event_Desc nvarchar(max) NULL,
+    Event_Result int NOT NULL
+);
+
+-- Estuder: catalogue of the session variables of each module (Var_Mode: how the module uses it), offered to the task list steps.
+CREATE TABLE SESS_VARS_CAT (
+    Var_Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Module_Name nvarchar(100) NOT NULL,
+    Var_Mode nvarchar(10) NOT NULL,
+    Var_Name nvarchar(100) NOT NULL,
+    Var_Desc nvarchar(250) NULL,
+    Var_Type nvarchar(50) NULL,
+    Create_Date datetime NOT NULL
+);

@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
-Imports LORVAVEX.MINETRA.CoreFoundation.eBook
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.PROCNASA
 
 Namespace Estuder.BusinessLayer
@@ -326,6 +326,7 @@ Namespace Estuder.BusinessLayer
                     updatedStatus = ItemRunStatusError
                     statusStr = StringItemRunStatusError
                 End If
+                status = updatedStatus
 
                 ' ItemSeq is a zero-based index into ListDetail, not the stored ItemOrder.
                 Dim taskItemInfo As CLS_TaskItemInfo = ListDetail.Item(ItemSeq)
