@@ -364,3 +364,137 @@ CREATE TABLE eConfigGral (
     Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
     CtaBajaAldevia nvarchar(50) NULL
 );
+
+-- eBook: reports (Tablero: workspace book; Tipo: CLS_ReportInfo.eReportType; Estatus A/E), their
+-- questions, and views.
+CREATE TABLE CONF_REPORTES (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Nombre nvarchar(100) NOT NULL,
+    Descripcion nvarchar(250) NULL,
+    SentenciaSql nvarchar(max) NULL,
+    Tipo int NOT NULL,
+    Tablero int NOT NULL DEFAULT 0,
+    Estatus nchar(1) NOT NULL
+);
+
+CREATE TABLE ReportQuestions (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ReportId int NOT NULL,
+    FilterName nvarchar(100) NULL,
+    FilterPrompt nvarchar(250) NULL,
+    CompareOperator nvarchar(20) NULL,
+    FieldType nvarchar(50) NULL,
+    HelpId int NOT NULL DEFAULT 0
+);
+
+CREATE TABLE VIEWS (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Description nvarchar(250) NULL,
+    BookId int NOT NULL DEFAULT 0,
+    ParentTemplate int NOT NULL DEFAULT 0
+);
+
+-- eBook: sub-sets and their process lists.
+CREATE TABLE SUBSET (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Code nvarchar(100) NOT NULL,
+    Title nvarchar(250) NULL,
+    SourceType int NOT NULL,
+    SourceId int NOT NULL,
+    AllowEdit bit NULL,
+    AllowNew bit NULL,
+    DisplayEmailButton bit NULL,
+    DisplayExcelButton bit NULL,
+    DisplayPreviewButton bit NULL
+);
+
+CREATE TABLE SUBSET_PROCESS (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    SubsetId int NOT NULL,
+    ProcessId int NOT NULL
+);
+
+-- Dashboards (ForRep20 M/P, Estatus A/E) and their columns; CONSTXBL18 is their help list. Each
+-- dashboard's operation list is the table its NomRep20 names.
+CREATE TABLE EFCONF20 (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Nombre20 nvarchar(100) NULL,
+    Prompt20 nvarchar(250) NULL,
+    NomRep20 nvarchar(100) NULL,
+    Menu20 int NULL,
+    ForRep20 nchar(1) NULL,
+    Estatus nchar(1) NULL,
+    Cvebloq20 int NULL,
+    Procedure20 nvarchar(100) NULL,
+    BloqDet20 int NULL,
+    VistaDet20 int NULL,
+    ColNumDoc20 nvarchar(100) NULL,
+    RutaXls20 nvarchar(260) NULL,
+    XlsFormateado20 nvarchar(260) NULL,
+    AttachFormateado20 bit NULL,
+    crystalReports nvarchar(260) NULL,
+    maximoDetalleCaroneERP bit NULL,
+    idReportCaroneERP int NULL,
+    AllowZeros bit NULL
+);
+
+CREATE TABLE CONF_NIVEL (
+    IdTablero int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Tablero int NOT NULL,
+    Columna nvarchar(100) NOT NULL,
+    Tipo nvarchar(50) NULL,
+    Col_Descri nvarchar(250) NULL,
+    Ocultar bit NULL,
+    Orden int NULL,
+    ShowPercentage bit NULL,
+    Estatus nchar(1) NULL
+);
+
+CREATE VIEW CONSTXBL18 AS SELECT Id, Nombre20, Prompt20, ForRep20, Menu20 FROM EFCONF20 WHERE (Estatus IS NULL OR Estatus <> 'E');
+
+-- CRM: the list books with their master book and fields, and the companies, contacts,
+-- activities and business lines the base reports read.
+CREATE TABLE CRM_LISTCATALOG (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ListId int NOT NULL,
+    MasterBookId int NOT NULL
+);
+
+CREATE TABLE CRM_LISTMASTERFIELDS (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ListId int NOT NULL,
+    [key] nvarchar(100) NOT NULL,
+    langvalue nvarchar(100) NULL
+);
+
+CREATE TABLE CRM_GIROS (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Clave nvarchar(20) NOT NULL,
+    Descripcion nvarchar(250) NULL
+);
+
+CREATE TABLE CRM_EMPRESAS (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Nombre nvarchar(250) NOT NULL,
+    Giro nvarchar(20) NULL,
+    Iniciales nvarchar(10) NULL
+);
+
+CREATE TABLE CRM_CONTACTOS (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    IdEmpresa int NOT NULL,
+    Nombre nvarchar(250) NOT NULL,
+    Puesto nvarchar(100) NULL,
+    Telefono nvarchar(50) NULL,
+    Email nvarchar(250) NULL
+);
+
+CREATE TABLE CRM_ACTIVIDADES (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    IdEmpresa int NOT NULL,
+    IdContacto int NULL,
+    Iniciales nvarchar(10) NOT NULL,
+    Descripcion nvarchar(max) NULL,
+    Fecha datetime NULL,
+    Terminada bit NOT NULL DEFAULT 0
+);

@@ -7,4 +7,9 @@ Public Module Funciones
         Return Path & IO.Path.DirectorySeparatorChar
     End Function
 
+    ''' <summary>The text with each single quote doubled, to stand inside a quoted literal.</summary>
+    Public Function sqlEscape(Value As String) As String
+        Return If(Value, String.Empty).Replace("'", "''")
+    End Function
+
 End Module

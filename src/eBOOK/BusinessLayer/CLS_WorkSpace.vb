@@ -42,7 +42,7 @@ Namespace eBook.BusinessLayer
                         Me.TableName = Me.TableName & "_" & gUsuario.Iniciales
                     End If
                     'Obtener la sentencia Sql del Reporte
-                    Me.m_Report = New DataLayer.CLS_Report()
+                    Me.m_Report = New DataLayer.CLS_CONF_REPORTES()
                     Me.m_Report.Tablero = Me.Id
                     Dim _reports As List(Of DataLayer.CLS_CONF_REPORTES)
                     _reports = DataLayer.CLS_CONF_REPORTES.FindBy(Me.m_Report)
@@ -168,8 +168,8 @@ Namespace eBook.BusinessLayer
                         'del libro asociado y se deben borrar para que se actualize el Libro
                         Dim _TemplateFields As CLS_Template_Field_Collection
                         _TemplateFields = CLS_Template_Fields.GetFieldCollection(LORVAVEX.PROCNASA.DataAccess.SqlHelper.GetSchemaTable(SQLStatement, CONFIG.SystemConnectionString))
-                        For Each field As CLS_Template_Fields In _TemplateFields
-                            If DataLayer.CLS_Book.isReservedName(field.FieldName) Then
+                        For Each field As CLS_Template_Fields In _TemplateFields.Cast(Of CLS_Template_Fields).ToList
+                            If DataLayer.Functions.isReservedName(field.FieldName) Then
                                 _TemplateFields.Remove(field)
                             End If
                         Next

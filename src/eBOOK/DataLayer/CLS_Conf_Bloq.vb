@@ -41,6 +41,16 @@ Namespace eBook.DataLayer
             Return SQLFunctions.ToEntities(Of CLS_BookInfo)(table).FirstOrDefault
         End Function
 
+        ''' <summary>Query by example over the books that are not deleted.</summary>
+        Public Function SimpleHelp_FindBy(ByVal Filter As CLS_BookInfo) As List(Of CLS_BookInfo)
+            Return SQLFunctions.FindBy(TableName, Filter, ConnectionString).Where(Function(b) b.Status <> CLS_BookInfo.eStatus.Deleted).ToList
+        End Function
+
+        ''' <summary>The Id the next book added will get.</summary>
+        Public Function GetNextAvailableBookId() As Integer
+            Return CInt(SqlHelper.ExecuteScalar("SELECT ISNULL(MAX(Id), 0) + 1 FROM CONF_BLOQ", ConnectionString))
+        End Function
+
         Public Function Insert(ByVal Book As CLS_BookInfo) As Integer
             Return SQLFunctions.Insert(TableName, Book, "Id", ConnectionString)
         End Function
