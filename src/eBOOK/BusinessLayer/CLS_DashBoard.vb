@@ -1116,7 +1116,7 @@ Namespace eBook.BusinessLayer
             '' Si el array tiene mas de una dimension armar la condicion
             For IX = 0 To _levels_.Length - 1
               _GroupBy_ &= LevelColumns(IX).ColumnName.Trim & ", "
-              _SOALAC_ &= " + '|" & LevelColumns(IX).ColumnName.Trim & "' "
+              _SOALAC_ &= IIf(IX = 0, String.Empty, " + '|' + ") & LevelColumns(IX).ColumnName.Trim
 
               ' Obtiene los datos del Schema para establecer el tipo de dato
               _Datatype_ = tmpDT.Columns(LevelColumns(IX).ColumnName.Trim).DataType.ToString.Trim
@@ -1180,16 +1180,16 @@ Namespace eBook.BusinessLayer
 
           ''agrega columna para conocer el nivel
           If IX <= LevelColumns.Count - 1 Then
-            _SOALAC_ &= " + '|" & LevelColumns(IX).ColumnName.Trim & "' "
+            _SOALAC_ &= " + '|' + " & LevelColumns(IX).ColumnName.Trim
             _GroupBy_ &= LevelColumns(IX).ColumnName.Trim
 
             _CCodi_ = LevelColumns(IX).ColumnName.Trim
             _CCodi2_ = LevelColumns(IX).DescriptionColumn.Trim
             If _CCodi2_ <> String.Empty Then
-              NivelDescripcionCol &= " + '|" & _CCodi_ & "' + '|'+CONVERT(VARCHAR(50)," & _CCodi2_ & ")"
+              NivelDescripcionCol &= _CCodi_ & " + '. ' + CONVERT(VARCHAR(50)," & _CCodi2_ & ") AS Encabezado, "
               _GroupBy_ &= ", " & _CCodi2_
             Else
-              NivelDescripcionCol &= " + '|" & _CCodi_ & "' "
+              NivelDescripcionCol &= _CCodi_ & " AS Encabezado, "
             End If
           Else
             Return _output_
@@ -1218,7 +1218,7 @@ Namespace eBook.BusinessLayer
             Next
           End If
 
-          _ResultTable_ = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT " & NivelDescripcionCol & _SOALAC_ & _SUM_ & " FROM " & WorkSpace.TableName & " WHERE " & _FilterString_ & " GROUP BY " & _GroupBy_, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+          _ResultTable_ = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT " & NivelDescripcionCol & _SOALAC_ & " AS Nivel, " & _SOALAC_ & " AS C100" & _SUM_ & " FROM " & WorkSpace.TableName & " WHERE " & _FilterString_ & " GROUP BY " & _GroupBy_, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
           If _ResultTable_.Rows.Count > 0 Then
             '' verifica si es un total por departamento
             If _ResultTable_.Rows.Count = 1 Then
@@ -1264,7 +1264,7 @@ Namespace eBook.BusinessLayer
             For IX = 0 To _ResultInstr_.Length - 1
               _By_Level_DtAcum_.Clear()
               _RowIX_TBL = _TableOutput_.NewRow
-              _RowIX_TBL("Encabezado") = IIf(_ResultInstr_(IX)("Encabezado").ToString.Trim <> String.Empty, " + '. ' + " & _ResultInstr_(IX)("Encabezado").ToString.Trim, "Sin definir")
+              _RowIX_TBL("Encabezado") = IIf(_ResultInstr_(IX)("Encabezado").ToString.Trim <> String.Empty, _ResultInstr_(IX)("Encabezado").ToString.Trim, "Sin definir")
               _RowIX_TBL("Nivel") = _ResultInstr_(IX)("Nivel").ToString.Trim
               _RowIX_TBL("Depto") = Depto.Trim
 
