@@ -187,6 +187,7 @@ Public Class ReportsDashboardTests
             Dim data = Column.FindBy(New Column With {.DashBoardId = id, .ColumnType = Column.eConfigurationType.Data})
             Assert.Equal({"Importe", "Presupuesto"}, data.Select(Function(c) c.ColumnName))
             Assert.Equal(CType(-1, Column.eConfigurationType), data(0).ColumnType)
+            Assert.False(New CLS_DashBoard(id).GetInitialPresentation.Columns.Contains("Importe"))
 
             Dim typed As New CLS_DashBoard(id) With {.ColumnsConfiguration = TypedColumns(id)}
             Assert.Equal({"Cuenta", "SubCuenta"}, typed.LevelColumns.Select(Function(c) c.ColumnName))
