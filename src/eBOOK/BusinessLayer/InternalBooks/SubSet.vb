@@ -20,7 +20,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 Return "Conjuntos de Tareas"
             End Get
         End Property
-        Public Property ConnectionString As String Implements IInternalBook.ConnectionString
+        Public Property ConnectionString As String
             Get
                 ' Reads and writes pass straight through to the data-layer object. This class
                 ' keeps no copy of its own.
@@ -34,7 +34,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' This is the interface entry point for loading a set by Id. The overload below does the
         ''' same lookup by Code.
         ''' </summary>
-        Public Function GetSubSetConfiguration(ByVal Id As Integer) As CLS_SubsetInfo Implements IInternalBook.GetSubSetConfiguration
+        Public Function GetSubSetConfiguration(ByVal Id As Integer) As CLS_SubsetInfo
             Return Me.cln.GetSubSetConfiguration(Id)
         End Function
         Public Function GetSubsetProcessList(ByVal SubsetId As Integer) As List(Of CLS_SubsetProcessInfo)
@@ -47,7 +47,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         Public Function GetSubSetConfiguration(ByVal Code As String) As CLS_SubsetInfo
             Return Me.cln.GetSubSetConfiguration(Code)
         End Function
-        Public Function Save(ByVal SubSetInfo As CLS_SubsetInfo) As Integer Implements IInternalBook.Save
+        Public Function Save(ByVal SubSetInfo As CLS_SubsetInfo) As Integer
             ' Only an empty, non-null Processes list triggers the process delete; a list left as
             ' Nothing leaves stored processes untouched. The delete is issued before validation,
             ' so it has already run when ConfigurationIsValid throws below.
@@ -70,7 +70,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             End If
             Return 0
         End Function
-        Public Function Delete(ByVal ConfigurationID As Integer) As Integer Implements IInternalBook.Delete
+        Public Function Delete(ByVal ConfigurationID As Integer) As Integer
             Return Me.cln.Delete(ConfigurationID)
         End Function
 
@@ -104,11 +104,11 @@ Namespace eBook.BusinessLayer.InternalBooks
             Return Me.cln.FindBy(SubSet)
         End Function
 
-        Public Function GetSimpleHelpTable() As DataTable Implements IInternalBook.GetSimpleHelpTable
+        Public Function GetSimpleHelpTable() As DataTable
             Return Me.cln.GetSimpleHelpTable
         End Function
 
-        Public Function GetParameterOptions() As System.Collections.Hashtable Implements IInternalBook.GetParameterOptions
+        Public Function GetParameterOptions() As System.Collections.Hashtable
             Try
                 ' Keys are the labels offered as search options, and values are the field names
                 ' they map to.

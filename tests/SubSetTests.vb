@@ -1,0 +1,58 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks
+
+Public Class SubSetTests
+
+    <Fact>
+    Public Sub SubSetIsSavedFoundAndDeletedWithItsProcesses()
+        Using db As New TestDatabase
+            Dim subsets As New CLS_SubSet
+            Dim info As New CLS_SubsetInfo With {.Code = "VENTAS", .Title = "Ventas", .SourceType = CLS_SubsetInfo.eSubSetSourceType.Book, .SourceId = 4,
+                .Processes = New List(Of CLS_SubsetProcessInfo) From {New CLS_SubsetProcessInfo With {.ProcessId = 7}, New CLS_SubsetProcessInfo With {.ProcessId = 8}}}
+            Dim id = subsets.Save(info)
+            Assert.True(id > 0)
+            Assert.Equal({7, 8}, subsets.GetSubsetProcessList(id).Select(Function(p) p.ProcessId))
+            info = subsets.GetSubSetConfiguration("ventas")
+            Assert.Equal(id, info.Id)
+            info.Title = "Ventas del mes"
+            info.Processes = New List(Of CLS_SubsetProcessInfo)
+            Assert.Equal(id, subsets.Save(info))
+            Assert.Empty(subsets.GetSubsetProcessList(id))
+            Assert.Equal("Ventas del mes", subsets.GetSubSetConfiguration(id).Title)
+            Assert.Single(subsets.FindBy(New CLS_SubsetInfo With {.SourceId = 4}))
+            Assert.Equal(1, subsets.GetSimpleHelpTable().Rows.Count)
+            Assert.Equal("SubSet_Name", subsets.GetParameterOptions()("Nombre"))
+            subsets.Delete(id)
+            Assert.Empty(subsets.FindBy(New CLS_SubsetInfo))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveNamesTheFirstMissingPart()
+        Dim subsets As New CLS_SubSet
+        Assert.Equal("No se Puede Validar un objeto NORMA NULO", Assert.Throws(Of Exception)(Function() subsets.ConfigurationIsValid(Nothing)).Message)
+        Assert.Equal("No puede estar sin el codigo de Subset", Assert.Throws(Of Exception)(Function() subsets.Save(New CLS_SubsetInfo With {.SourceId = 1, .Title = "t"})).Message)
+        Assert.Equal("Debe seleccionar una fuente", Assert.Throws(Of Exception)(Function() subsets.Save(New CLS_SubsetInfo With {.Code = "c", .Title = "t"})).Message)
+        Assert.Equal("Debe Digitar titulo del SubSet", Assert.Throws(Of Exception)(Function() subsets.Save(New CLS_SubsetInfo With {.Code = "c", .SourceId = 1})).Message)
+    End Sub
+
+    <Fact>
+    Public Sub SourceIdsComeFromBooksReportsAndViews()
+        Using db As New TestDatabase
+            Dim template As New CLS_Template With {.Description = "Pedidos"}
+            template.Fields.Add(New CLS_Template_Fields With {.FieldName = "Cliente", .FieldType = CLS_FIELD_TYPES.TEXTO, .SectionType = "E"c})
+            Dim changed As Boolean
+            Dim bookId = New CLS_Book().VerifyBookStruct(New CLS_BookInfo With {.Name = "Pedidos"}, template, changed)
+            Dim reportId = New CLS_ReportBAL().Save(New CLS_ReportInfo With {.Name = "Cartera", .Description = "Cartera", .SQLStatement = "SELECT 1", .ReportType = CLS_ReportInfo.eReportType.Standard}, New List(Of CLS_ReportQuestionInfo))
+            Dim viewId = New CLS_View With {.Description = "Vista pedidos", .BookId = bookId}.Save()
+            Dim subsets As New CLS_SubSet
+            Assert.Equal(bookId, subsets.GetSourceId_BySourceTypeSourceName(CLS_SubsetInfo.eSubSetSourceType.Book, "Pedidos"))
+            Assert.Equal(reportId, subsets.GetSourceId_BySourceTypeSourceName(CLS_SubsetInfo.eSubSetSourceType.Report, "Cartera"))
+            Assert.Equal(viewId, subsets.GetSourceId_BySourceTypeSourceName(CLS_SubsetInfo.eSubSetSourceType.view, "Vista pedidos"))
+            Assert.Equal(0, subsets.GetSourceId_BySourceTypeSourceName(CLS_SubsetInfo.eSubSetSourceType.None, "Pedidos"))
+        End Using
+    End Sub
+
+End Class
