@@ -599,3 +599,70 @@ CREATE TABLE CRM_ACTIVIDADES (
     Fecha datetime NULL,
     Terminada bit NOT NULL DEFAULT 0
 );
+
+-- ABCP: systems and their permissions (numbered within each system).
+CREATE TABLE Systems (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Code nvarchar(50) NOT NULL,
+    Description nvarchar(250) NULL
+);
+
+CREATE TABLE Permissions (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    SystemId int NOT NULL,
+    PermissionIndex int NOT NULL,
+    Description nvarchar(250) NULL,
+    DefaultValue bit NOT NULL DEFAULT 0
+);
+
+-- Process buttons of the programs (the integrator configurations' among them).
+CREATE TABLE Buttons (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ProgramName nvarchar(100) NOT NULL,
+    ProgramSectionName nvarchar(100) NULL,
+    IdConfiguracion int NULL,
+    Code nvarchar(50) NULL,
+    Prompt nvarchar(250) NULL
+);
+
+-- Header/detail imports and their field relations (HFR, DFR, SRC).
+CREATE TABLE HEADERDETAIL_IMPORT (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    HeaderBook int NOT NULL,
+    DetailBook int NOT NULL,
+    ImportBook int NOT NULL,
+    Deleted bit NOT NULL DEFAULT 0
+);
+
+CREATE TABLE HEADERDETAIL_IMPORT_FIELDCONFIG (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ConfigId int NOT NULL,
+    ConfigType nvarchar(3) NOT NULL,
+    SourceField nvarchar(100) NULL,
+    TargetField nvarchar(100) NULL
+);
+
+-- Journal-policy configurations (a negative Id marks one deleted) and their linked fields.
+CREATE TABLE PolicyConfig (
+    Id int NOT NULL PRIMARY KEY,
+    Code nvarchar(50) NOT NULL,
+    Libro nvarchar(250) NULL,
+    Descripcion nvarchar(250) NULL
+);
+
+CREATE TABLE PolicyFieldConfig (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    ConfigurationId int NOT NULL,
+    Campo nvarchar(100) NOT NULL,
+    IsGroup bit NOT NULL DEFAULT 0,
+    IsCharge bit NOT NULL DEFAULT 0,
+    IsCredit bit NOT NULL DEFAULT 0,
+    IsIdCaptura bit NOT NULL DEFAULT 0
+);
+
+-- Folio series: the next folio each gives.
+CREATE TABLE Matriculas (
+    Serie nvarchar(50) NOT NULL PRIMARY KEY,
+    Descripcion nvarchar(250) NULL,
+    NextFol int NOT NULL
+);

@@ -12,4 +12,11 @@ Public Module Funciones
         Return If(Value, String.Empty).Replace("'", "''")
     End Function
 
+    ''' <summary>The text of the value's Description attribute; its name when it has none.</summary>
+    Public Function GetEnumDescription(Value As [Enum]) As String
+        Dim field As Reflection.FieldInfo = Value.GetType.GetField(Value.ToString)
+        Dim description = If(field Is Nothing, Nothing, CType(Attribute.GetCustomAttribute(field, GetType(ComponentModel.DescriptionAttribute)), ComponentModel.DescriptionAttribute))
+        Return If(description Is Nothing, Value.ToString, description.Description)
+    End Function
+
 End Module

@@ -10,6 +10,9 @@ Public Module [GLOBAL]
     ''' <summary>True when the configuration comes from the corporate database (DbMinetra).</summary>
     Public LoadFromDbMinetra As Boolean
 
+    ''' <summary>Ok when the host has reached the corporate database (DbMinetra).</summary>
+    Public ConnectionExistsDbMinetra As CLS_ENUMERATORS.eBoolean
+
     ''' <summary>Name of the product (satellite) the host runs as.</summary>
     Public SateliteProductName As String
 

@@ -232,7 +232,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' <summary>
         ''' Returns the result of Insert or Update on the underlying configuration.
         ''' </summary>
-        Public Function Save() As Integer Implements IInternalBook.Save
+        Public Function Save() As Integer
             Try
                 If IsValid() Then
                     If m_Config Is Nothing Then
@@ -306,7 +306,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             End Try
         End Function
 
-        Public Function Delete() As Integer Implements IInternalBook.Delete
+        Public Function Delete() As Integer
             Try
                 ' m_Config is Nothing only for an instance built with the parameterless
                 ' constructor that has not been saved. In that case nothing is deleted and -1 is
@@ -347,8 +347,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             End Try
         End Function
 
-        Public Function UpdateBook(TruncateBookTables As Boolean) As Integer _
-            Implements IInternalBook.UpdateBook
+        Public Function UpdateBook(TruncateBookTables As Boolean) As Integer
             Try
                 If IsValid() Then
 
@@ -494,13 +493,13 @@ Namespace eBook.BusinessLayer.InternalBooks
         End Property
 
 
-        Public ReadOnly Property BookName() As String
+        Public ReadOnly Property BookName() As String Implements IInternalBook.BookName
             Get
                 Return "Encabezado_Detalle_ImportData"
             End Get
         End Property
 
-        Public ReadOnly Property BookDescription() As String
+        Public ReadOnly Property BookDescription() As String Implements IInternalBook.BookDescription
             Get
                 Return "Relacion de encabezado y detalle."
             End Get

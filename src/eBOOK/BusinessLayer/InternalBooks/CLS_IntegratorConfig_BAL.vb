@@ -79,7 +79,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
         ''' eIntegratorConfig
         ''' </summary>
         ''' <returns></returns>
-        Public Function GetBookStructure(AssemblyName As String) As CLS_BookStructure Implements IInternalBook.GetBookStructure
+        Public Function GetBookStructure(AssemblyName As String) As CLS_BookStructure
             ' Assembles the book structure from the constant book name, this class's description
             ' and version, and the field template.
             Dim objRet As CLS_BookStructure
@@ -114,7 +114,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
         ''' Devuelve la estructura del eBook eIntegratorConfig para el proceso de importacion del Excel
         ''' </summary>
         ''' <returns></returns>
-        Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection
+        Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
             ' Builds the header-only field list for the data-entry template in display order. Each
             ' field after the first reads its position from the last field already added, so the
             ' Add calls must stay in sequence.
@@ -397,6 +397,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
 
                     End With
                 End If
+                Return system_data.Id > 0
             Catch ex As Exception
                 ' Any failure in the system or permission setup is written to the console and
                 ' rethrown with only the formatted message.

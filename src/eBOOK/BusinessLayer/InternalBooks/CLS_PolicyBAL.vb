@@ -257,7 +257,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 End If
 
             Catch ex As Exception
-                Dim m_ErrorMessage As String = String.Format("Ocurrió un error al obtener el siguiente numero de Folio. {0}", ex.Message)
+                Dim m_ErrorMessage As String = String.Format("Ocurrió un error al guardar la configuración del libro de pólizas. {0}", ex.Message)
                 Console.WriteLine(m_ErrorMessage)
                 Throw New Exception(m_ErrorMessage)
             End Try

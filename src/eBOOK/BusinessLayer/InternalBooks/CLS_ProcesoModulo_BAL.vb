@@ -40,12 +40,12 @@ Namespace eBOOK.BusinessLayer.InternalBooks
             End Get
         End Property
 
-        ReadOnly Property BookDescription() As String
+        ReadOnly Property BookDescription() As String Implements IInternalBook.BookDescription
             Get
                 Return ADMINISTRACIÓN_DE_PROCESOS
             End Get
         End Property
-        ReadOnly Property Version() As String
+        ReadOnly Property Version() As String Implements IInternalBook.Version
             Get
                 Return ""
             End Get
@@ -57,7 +57,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
             End Get
         End Property
 
-        Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection
+        Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
             Dim dtReturn As CLS_Template_Field_Collection = New CLS_Template_Field_Collection
 
             Dim helpTemplateRowInfo As CLS_Template_Fields
