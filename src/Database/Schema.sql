@@ -599,3 +599,17 @@ CREATE TABLE CRM_ACTIVIDADES (
     Fecha datetime NULL,
     Terminada bit NOT NULL DEFAULT 0
 );
+
+CREATE TABLE EnvironmentVariables (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Variable nvarchar(50) NOT NULL,
+    Value nvarchar(max) NULL
+);
+
+CREATE TABLE AlertasConfig (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Description nvarchar(250) NULL,
+    SECTION_ID nvarchar(50) NULL,
+    MesProceso int NULL,
+    AnioProceso int NULL
+);

@@ -32,7 +32,7 @@ Public Class CLS_ProgramParametersBAL
     ''' This is a pass-through. Both the getter and the setter act on the data-layer object, not on
     ''' a field of this class.
     ''' </summary>
-    Public Property ConnectionString() As String Implements IInternalBook.ConnectionString
+    Public Property ConnectionString() As String
         Get
             Return clf.ConnectionString
         End Get

@@ -18,7 +18,7 @@ Public Class CLS_ProjectVariableBAL
 
     Public Const m_FixedTableName As Boolean = True
 
-    Public Property ConnectionString() As String Implements IInternalBook.ConnectionString
+    Public Property ConnectionString() As String
         Get
             Return clh.ConnectionString
         End Get

@@ -45,30 +45,30 @@ Public Class CLS_TemplateFilters : Inherits CLS_InternalBook
     ''' <summary>
     ''' Retorna el Identificador de la configuración del filtro
     ''' </summary>
-    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indica el id de la configuración de este filtro."), System.ComponentModel.DisplayName("Id"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), ComponentModel.DesignOnly(False)>
+    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indica el id de la configuración de este filtro."), System.ComponentModel.DisplayName("Id"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), System.ComponentModel.DesignOnly(False)>
     Public Property FilterId As Integer
     ''' <summary>
     ''' Indicates the description of the filter.
     ''' </summary>
-    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates the description of the filter."), System.ComponentModel.DisplayName("Descripción"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), ComponentModel.DesignOnly(False)>
+    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates the description of the filter."), System.ComponentModel.DisplayName("Descripción"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), System.ComponentModel.DesignOnly(False)>
     Public Property FilterDescription As String = String.Empty
     ''' <summary>
     ''' template id used to generate this filter.
     ''' </summary>
-    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates the template id used to generate this filter."), System.ComponentModel.DisplayName("Plantilla"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), ComponentModel.DesignOnly(False)>
+    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates the template id used to generate this filter."), System.ComponentModel.DisplayName("Plantilla"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), System.ComponentModel.DesignOnly(False)>
     Public Property TemplateId As Integer
-    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates the filter string generated for this filter."), System.ComponentModel.DisplayName("Filtro"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), ComponentModel.DesignOnly(False)>
+    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates the filter string generated for this filter."), System.ComponentModel.DisplayName("Filtro"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), System.ComponentModel.DesignOnly(False)>
     Public Property FilterSelection As String = String.Empty
     ''' <summary>
     ''' Indicates if the filter query has been modified.
     ''' </summary>
-    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates if the filter query has been modified."), System.ComponentModel.DisplayName("Filtro Modificado"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), ComponentModel.DesignOnly(False)>
+    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indicates if the filter query has been modified."), System.ComponentModel.DisplayName("Filtro Modificado"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), System.ComponentModel.DesignOnly(False)>
     Public Property ModifiedQuery As Boolean = False
 
     ''' <summary>
     ''' Indica la colección de detalles del filtro.
     ''' </summary>
-    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indica la colección de detalles del filtro."), System.ComponentModel.DisplayName("Detalles"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), ComponentModel.DesignOnly(False)>
+    <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indica la colección de detalles del filtro."), System.ComponentModel.DisplayName("Detalles"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), System.ComponentModel.DesignOnly(False)>
     Public Property FilterCollection As List(Of CLS_TemplateFilters_Detail)
 
     Private Sub Fill(ByVal e As Integer)
@@ -275,7 +275,7 @@ Public Class CLS_TemplateFilters : Inherits CLS_InternalBook
                                 Item.Ask = False
                             Case "FECHA"
                                 If IsDate(value) Then
-                                    FilterSelection = Replace(FilterSelection, Item.VariableName, String.Format("'{0}'", Format(value, "yyyy-MM-dd")))
+                                    FilterSelection = Replace(FilterSelection, Item.VariableName, String.Format("'{0}'", Format(CDate(value), "yyyy-MM-dd")))
                                     Item.DefValue = value
                                     Item.Ask = False
                                 End If
@@ -511,7 +511,7 @@ Public Class CLS_TemplateFilters : Inherits CLS_InternalBook
     ''' <summary>
     ''' Retornar la estructura de la tabla de las TemplateFiedls
     ''' </summary>
-    Public Function GetTemplateFieldStruct() As BusinessLayer.CLS_Template_Field_Collection
+    Public Function GetTemplateFieldStruct() As BusinessLayer.CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
         Dim TemplateFieldStruct As BusinessLayer.CLS_Template_Field_Collection
 
         TemplateFieldStruct = Nothing

@@ -27,7 +27,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
         ''' Every lookup, save and delete in this class uses the connection string held by the data
         ''' layer object set here.
         ''' </summary>
-        Public Property ConnectionString As String Implements IInternalBook.ConnectionString
+        Public Property ConnectionString As String
             Get
                 Return m_eControlLayout_DAL.ConnectionString
             End Get
@@ -172,14 +172,14 @@ Namespace eBOOK.BusinessLayer.InternalBooks
         End Function
 
         ''' <summary>
-        ''' Keeps one user record per form and layout name: an existing one is overwritten,
+        ''' Keeps one user record per form, layout name and extra key: an existing one is overwritten,
         ''' otherwise a new record is built. IsDefault is always False here, which keeps it apart
         ''' from the default record.
         ''' </summary>
         Public Function SaveUserLayout(UserName As String, EntityObject As CLS_eControlLayout_Info) As Integer
             Try
                 With EntityObject
-                    Dim layoutUserInfo = GetUserLayout(UserName, .FormName, .LayoutName, String.Empty)
+                    Dim layoutUserInfo = GetUserLayout(UserName, .FormName, .LayoutName, .ExtraKey)
                     If layoutUserInfo Is Nothing Then
                         ' A fresh object goes through SaveLayout, which inserts only when its Id
                         ' is 0.
