@@ -666,3 +666,17 @@ CREATE TABLE Matriculas (
     Descripcion nvarchar(250) NULL,
     NextFol int NOT NULL
 );
+
+CREATE TABLE EnvironmentVariables (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Variable nvarchar(50) NOT NULL,
+    Value nvarchar(max) NULL
+);
+
+CREATE TABLE AlertasConfig (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Description nvarchar(250) NULL,
+    SECTION_ID nvarchar(50) NULL,
+    MesProceso int NULL,
+    AnioProceso int NULL
+);
