@@ -599,3 +599,35 @@ CREATE TABLE CRM_ACTIVIDADES (
     Fecha datetime NULL,
     Terminada bit NOT NULL DEFAULT 0
 );
+
+-- Default books: integration screens and their tabs; the production and statistics a hotel
+-- records per client (code CtaCliente of the client book).
+CREATE TABLE IntegradorConfig (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Clave nvarchar(100) NOT NULL,
+    Nombre nvarchar(250) NULL,
+    Descripcion nvarchar(250) NULL,
+    BookId int NOT NULL,
+    ScheduleId int NULL,
+    UsarAgenda bit NULL
+);
+
+CREATE TABLE IntegradorPestanas (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    IdConfiguracion int NOT NULL,
+    BookId int NOT NULL,
+    OrderIndex int NULL,
+    PageName nvarchar(100) NULL,
+    PageDescription nvarchar(250) NULL,
+    RelationFieldName nvarchar(100) NULL,
+    RelationType int NULL
+);
+
+CREATE TABLE ClientStatistics (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    HotelId int NOT NULL,
+    CtaCliente nvarchar(100) NOT NULL,
+    StatCode nvarchar(50) NOT NULL,
+    StatDate datetime NOT NULL,
+    Amount decimal(18, 4) NOT NULL
+);

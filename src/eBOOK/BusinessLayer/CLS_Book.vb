@@ -111,6 +111,11 @@ Namespace eBook.BusinessLayer
             End Try
         End Function
 
+        ''' <summary>Verifies the book of a book structure on its template (see above).</summary>
+        Public Function VerifyBookStruct(ByVal BookStructure As CLS_BookStructure, ByRef StructChanged As Boolean) As Integer
+            Return VerifyBookStruct(BookStructure.Book, BookStructure.Template, StructChanged)
+        End Function
+
         ''' <summary>
         ''' Creates the header table from the template's header fields and the detail table from
         ''' its detail fields, each with the system columns (eBOOKFields); a table that exists gets
