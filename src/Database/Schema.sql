@@ -631,3 +631,7 @@ CREATE TABLE ClientStatistics (
     StatDate datetime NOT NULL,
     Amount decimal(18, 4) NOT NULL
 );
+
+-- A general field's parent field and the column of its help filtered by the parent's value.
+ALTER TABLE DOC_GRL01 ADD Campo_Padre nvarchar(100) NULL;
+ALTER TABLE DOC_GRL01 ADD Campo_Filtro nvarchar(100) NULL;

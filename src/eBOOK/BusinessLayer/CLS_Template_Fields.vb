@@ -98,6 +98,8 @@ Namespace eBook.BusinessLayer
             HelpId = Field.Id_Ayuda
             BindingTable = Field.Tabla_Ayuda
             BindingField = Field.Campo_Ayuda
+            ParentField = Field.Campo_Padre
+            FilterField = Field.Campo_Filtro
             isKeyField = Field.Campo_Llave
             BaseField = Field.Campo_Base
             IsEmail = Field.Es_Email
@@ -144,7 +146,7 @@ Namespace eBook.BusinessLayer
                 .Tipo_Sec = Section(), .Idx_Tab = TabIndex, .Multiple = If(Multiple, "1", Nothing), .Coord_X = Coord_X, .Coord_Y = Coord_Y, .Longitud = Length,
                 .Ancho = Width, .Letra = Letter, .Obligatorio = isMandatory, .Solo_Lectura = Read_Only, .Oculto = Hide, .Valor_Def = DefaultValue,
                 .Id_Ayuda = HelpId, .Tabla_Ayuda = BindingTable, .Campo_Ayuda = BindingField, .Campo_Llave = isKeyField, .Campo_Base = BaseField,
-                .Es_Email = IsEmail, .Pagina = PageIndex, .Documentacion = Documentation}
+                .Es_Email = IsEmail, .Pagina = PageIndex, .Documentacion = Documentation, .Campo_Padre = ParentField, .Campo_Filtro = FilterField}
         End Function
 
         Private Function ToExtended() As CLS_TemplateFieldInfo

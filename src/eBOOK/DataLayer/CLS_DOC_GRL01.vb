@@ -31,6 +31,8 @@ Namespace eBook.DataLayer
         Public Property Id_Ayuda As Integer
         Public Property Tabla_Ayuda As Integer
         Public Property Campo_Ayuda As String
+        Public Property Campo_Padre As String
+        Public Property Campo_Filtro As String
         Public Property Campo_Llave As Boolean
         Public Property Campo_Base As Integer
         Public Property Es_Email As Boolean

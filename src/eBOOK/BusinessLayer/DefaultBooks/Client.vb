@@ -1385,13 +1385,13 @@ Public Class Client
     End Function
 
     ''' <summary>
-    ''' Hands out the next client code from the highest CTA_CLIENTE in eClientes. It reads over
+    ''' Hands out the next client code from the CtaCliente of the last client in eClient. It reads over
     ''' CONFIG.SystemConnectionString, not this class's ConnectionString, and being Shared it needs
     ''' no instance.
     ''' </summary>
     Public Shared Function GetNextClientCode() As String
         Try
-            Dim Result As Object = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLFunctions.GetLastAssignedKey("eClientes", "Id", "CTA_CLIENTE", CONFIG.SystemConnectionString)
+            Dim Result As Object = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLFunctions.GetLastAssignedKey("eClient", "Id", "CtaCliente", CONFIG.SystemConnectionString)
             Dim UltimoNumControl As Integer
             If Result IsNot Nothing Then
                 ' A DBNull result yields "1", without the four-digit padding used for later codes.
@@ -1561,7 +1561,7 @@ Public Class Client
     Public Function GetOrCreateDefaultSubset() As CLS_SubsetInfo
         Dim toReturn As CLS_SubsetInfo = Nothing
 
-        Dim Subset As New CLS_SubSet()
+        Dim Subset As New InternalBooks.CLS_SubSet()
 
         Dim SubsetEO As CLS_SubsetInfo = Subset.GetSubSetConfiguration(Client.m_DefaultSubsetCode)
 

@@ -7,7 +7,7 @@ Namespace eBOOK.DataLayer.DefaultBooks
 
     ''' <summary>
     ''' Clients: the rows of the client book's header table (eClient). The client tree is the
-    ''' clients by country and state (Pais, Estado); production and statistics are the amounts a
+    ''' clients by country and city (Pais, CteCiu); production and statistics are the amounts a
     ''' hotel records per client and statistic code (table ClientStatistics).
     ''' </summary>
     Public Class CLS_ClientDAL
@@ -81,19 +81,19 @@ Namespace eBOOK.DataLayer.DefaultBooks
             Return SqlHelper.ExecuteDatatable("SELECT * FROM eClient WHERE CtaCliente = @Clave", ConnectionString, New SqlParameter("@Clave", Clave))
         End Function
 
-        ''' <summary>The client tree: each client with its country and state.</summary>
+        ''' <summary>The client tree: each client with its country and city.</summary>
         Public Function GetSimpleTreeReport() As DataTable
-            Return SqlHelper.ExecuteDatatable("SELECT ID, Pais, Estado, CtaCliente, CteDes FROM eClient ORDER BY Pais, Estado, CtaCliente", ConnectionString)
+            Return SqlHelper.ExecuteDatatable("SELECT ID, Pais, CteCiu, CtaCliente, CteDes FROM eClient ORDER BY Pais, CteCiu, CtaCliente", ConnectionString)
         End Function
 
-        ''' <summary>Stores the country and state of rows of the client tree; False when there are none.</summary>
+        ''' <summary>Stores the country and city of rows of the client tree; False when there are none.</summary>
         Public Function UpdateClientTree(ByVal Rows() As DataRow) As Boolean
             If Rows Is Nothing OrElse Rows.Length = 0 Then Return False
             Dim transaction As New CLS_SqlCommandWithTransaction(ConnectionString)
             Try
                 For Each row As DataRow In Rows
-                    transaction.ExecuteNonQuery("UPDATE eClient SET Pais = @Pais, Estado = @Estado WHERE ID = @Id",
-                                                New SqlParameter("@Pais", row("Pais")), New SqlParameter("@Estado", row("Estado")), New SqlParameter("@Id", row("ID")))
+                    transaction.ExecuteNonQuery("UPDATE eClient SET Pais = @Pais, CteCiu = @CteCiu WHERE ID = @Id",
+                                                New SqlParameter("@Pais", row("Pais")), New SqlParameter("@CteCiu", row("CteCiu")), New SqlParameter("@Id", row("ID")))
                 Next
                 transaction.CommitTransaction()
                 Return True
@@ -119,16 +119,16 @@ Namespace eBOOK.DataLayer.DefaultBooks
                 where.Add(String.Format("{0} @p{1}", criteria(i, 0), parameters.Count))
                 parameters.Add(New SqlParameter("@p" & parameters.Count, value))
             Next
-            Dim sql As String = "SELECT ID, CtaCliente, RFC, CteDes, CteCont, Pais, Estado FROM eClient"
+            Dim sql As String = "SELECT ID, CtaCliente, RFC, CteDes, CteCont, Pais, CteCiu FROM eClient"
             If where.Count > 0 Then sql &= " WHERE " & String.Join(" AND ", where)
             Return SqlHelper.ExecuteDatatable(sql & " ORDER BY CteDes", ConnectionString, parameters.ToArray)
         End Function
 
         ''' <summary>The client tree with each client's production (amounts) at the hotel between the dates.</summary>
         Public Function GetClientTreeProduction(ByVal HotelId As Integer, ByVal InitialDate As Date, ByVal FinalDate As Date) As DataTable
-            Return SqlHelper.ExecuteDatatable("SELECT c.Pais, c.Estado, c.CtaCliente, c.CteDes, SUM(s.Amount) AS Produccion FROM eClient c " &
+            Return SqlHelper.ExecuteDatatable("SELECT c.Pais, c.CteCiu, c.CtaCliente, c.CteDes, SUM(s.Amount) AS Produccion FROM eClient c " &
                 "INNER JOIN ClientStatistics s ON s.CtaCliente = c.CtaCliente WHERE s.HotelId = @HotelId AND s.StatDate BETWEEN @InitialDate AND @FinalDate " &
-                "GROUP BY c.Pais, c.Estado, c.CtaCliente, c.CteDes ORDER BY c.Pais, c.Estado, c.CtaCliente", ConnectionString,
+                "GROUP BY c.Pais, c.CteCiu, c.CtaCliente, c.CteDes ORDER BY c.Pais, c.CteCiu, c.CtaCliente", ConnectionString,
                 New SqlParameter("@HotelId", HotelId), New SqlParameter("@InitialDate", InitialDate.Date), New SqlParameter("@FinalDate", FinalDate.Date))
         End Function
 
