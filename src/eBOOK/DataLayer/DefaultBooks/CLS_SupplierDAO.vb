@@ -6,8 +6,8 @@ Imports LORVAVEX.PROCNASA.DataAccess
 Namespace eBOOK.DataLayer.DefaultBooks
 
     ''' <summary>
-    ''' Suppliers: the rows of the header table of the supplier book (eSupplier). With a
-    ''' Transaction every statement runs in it.
+    ''' Suppliers: the rows of the header table of the supplier book (eSupplier). FindBy, Insert and
+    ''' Update run in the Transaction when there is one.
     ''' </summary>
     Public Class CLS_SupplierDAO
 
@@ -28,9 +28,7 @@ Namespace eBOOK.DataLayer.DefaultBooks
         Public Property Transaction As CLS_SqlCommandWithTransaction
 
         Private Function TableName() As String
-            Dim name As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-            If String.IsNullOrEmpty(name) Then Throw New Exception(String.Format("No existe el libro {0}.", BookName))
-            Return "[" & name & "]"
+            Return "[" & New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName) & "]"
         End Function
 
         ''' <summary>Nothing when there is no such supplier.</summary>
