@@ -233,6 +233,7 @@ CREATE TABLE TAB_EST (
     Header2 nvarchar(100) NULL,
     Header3 nvarchar(100) NULL,
     Header4 nvarchar(100) NULL,
+    FilterId int NOT NULL DEFAULT 0,
     Status int NOT NULL
 );
 
@@ -502,6 +503,11 @@ CREATE TABLE SUBSET (
     Title nvarchar(250) NULL,
     SourceType int NOT NULL,
     SourceId int NOT NULL,
+    SourceDetail bit NOT NULL DEFAULT 0,
+    SourceTypeDetail int NOT NULL DEFAULT 0,
+    SourceIdDetail int NOT NULL DEFAULT 0,
+    FilterId int NOT NULL DEFAULT 0,
+    EmailTemplate int NOT NULL DEFAULT 0,
     AllowEdit bit NULL,
     AllowNew bit NULL,
     DisplayEmailButton bit NULL,
@@ -598,4 +604,31 @@ CREATE TABLE CRM_ACTIVIDADES (
     Descripcion nvarchar(max) NULL,
     Fecha datetime NULL,
     Terminada bit NOT NULL DEFAULT 0
+);
+
+-- eBook: what the library copier carries along with menus and reports: OLAP cubes (built on a
+-- report), signature cycles (with their returns and batches reports), database procedures (their
+-- parameters are program parameters) and e-mail templates (sent by sub-sets).
+CREATE TABLE OLAPCube (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Name nvarchar(250) NOT NULL,
+    ReportSourceId int NOT NULL DEFAULT 0
+);
+
+CREATE TABLE CicloDeFirmas (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Clave nvarchar(50) NOT NULL,
+    ReporteDevolucion int NOT NULL DEFAULT 0,
+    ReporteLotes int NOT NULL DEFAULT 0
+);
+
+CREATE TABLE ProceduresDb (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Code nvarchar(50) NOT NULL,
+    Name nvarchar(250) NULL
+);
+
+CREATE TABLE EmailTemplate (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    Name nvarchar(250) NOT NULL
 );

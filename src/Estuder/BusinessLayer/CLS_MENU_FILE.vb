@@ -32,6 +32,17 @@ Namespace Estuder.BusinessLayer
             Return SQLFunctions.ToEntities(Of CLS_MenuOptionInfo)(table).FirstOrDefault
         End Function
 
+        ''' <summary>Query by example over the options; without IncludeParameters only Id, MenuId and ItemType are read.</summary>
+        Public Function FindBy(Filter As CLS_MenuOptionInfo, IncludeParameters As Boolean) As List(Of CLS_MenuOptionInfo)
+            Return SQLFunctions.FindBy("MENU_FILE", Filter, ConnectionString, If(IncludeParameters, "*", KeyColumns))
+        End Function
+
+        ''' <summary>The first option of the menu item, or Nothing when it has none.</summary>
+        Public Function GetMenuOption(MenuId As Integer) As CLS_MenuOptionInfo
+            Dim table = SqlHelper.ExecuteDatatable("SELECT * FROM MENU_FILE WHERE MenuId = @MenuId ORDER BY Id", ConnectionString, New SqlParameter("@MenuId", MenuId))
+            Return SQLFunctions.ToEntities(Of CLS_MenuOptionInfo)(table).FirstOrDefault
+        End Function
+
     End Class
 
 End Namespace

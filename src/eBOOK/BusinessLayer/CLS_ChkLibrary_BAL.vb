@@ -1628,13 +1628,13 @@ Public Class CLS_ChkLibrary_BAL
             End If
 
             'busco el subset en la libreria a migrar
-            Dim OldSubSet As Object = New CLS_SubSet With {.ConnectionString = OldConnectionString}
+            Dim OldSubSet As Object = New InternalBooks.CLS_SubSet With {.ConnectionString = OldConnectionString}
             ' OldSubSet and NewSubSet are Object, so their calls are bound at run time.
-            Dim SubsetInfo As CLS_SubsetInfo = OldSubSet.GetEntityObject(Id)
+            Dim SubsetInfo As CLS_SubsetInfo = OldSubSet.GetSubSetConfiguration(Id)
 
             ''buscar el subset en la libreria nueva
-            Dim NewSubSet As Object = New CLS_SubSet With {.ConnectionString = NewConnectionString}
-            Dim SubsetFound As Object = NewSubSet.GetEntityObjectByCode(SubsetInfo.Code)
+            Dim NewSubSet As Object = New InternalBooks.CLS_SubSet With {.ConnectionString = NewConnectionString}
+            Dim SubsetFound As Object = NewSubSet.GetSubSetConfiguration(SubsetInfo.Code)
             If SubsetFound IsNot Nothing AndAlso SubsetFound.Id > 0 Then
                 Return SubsetFound.Id
             End If
@@ -1664,7 +1664,7 @@ Public Class CLS_ChkLibrary_BAL
             End If
 
             ''buscamos el origen en la libreria nueva
-            Dim SourceId As Integer = NewSubSet.GetSourceId(SubsetInfo.SourceType, SourceName)
+            Dim SourceId As Integer = NewSubSet.GetSourceId_BySourceTypeSourceName(SubsetInfo.SourceType, SourceName)
             ' A source absent from the target is copied by treating SourceType as an option type
             ' id.
             If SourceId <= 0 Then
@@ -1681,7 +1681,7 @@ Public Class CLS_ChkLibrary_BAL
             End If
 
             SubsetInfo.Id = 0
-            Return NewSubSet.SaveSubset(SubsetInfo)
+            Return NewSubSet.Save(SubsetInfo)
         Catch ex As Exception
             Throw New Exception(String.Format("LORVAVEX.BEOPAL5.eBOOK.BusinessLayer.CLS_ChkLibrary_BAL.GetOrCreateDefaultSubset()>>{0}", ex.Message))
         End Try
@@ -1755,7 +1755,7 @@ Public Class CLS_ChkLibrary_BAL
 
             'Busco el Id de la tasklist en la Estudiar db
             PROCNASA.GLOBAL.CONFIG.EstuderConnectionString = OldConnectionString
-            Dim TasItemlist As New CLS_TaskList(Id)
+            Dim TasItemlist As New Estuder.BusinessLayer.CLS_TaskList(Id)
 
             If TasItemlist Is Nothing OrElse TasItemlist.Id <= 0 Then
                 Throw New Exception(String.Format("LORVAVEX.BEOPAL5.eBOOK.BusinessLayer.CLS_ChkLibrary_BAL.GetOrCreateTaskList()>> No exixte su Id en SQL {0}", Id))
@@ -1768,7 +1768,7 @@ Public Class CLS_ChkLibrary_BAL
             If OverWrite = False AndAlso Idtask > 0 Then
                 Return Idtask
             Else
-                Dim ItemTask As New CLS_TaskList
+                Dim ItemTask As New Estuder.BusinessLayer.CLS_TaskList
                 ' The target's id for the same Name is set before SaveTaskList.
                 TasItemlist.Id = ItemTask.GetTaskListId(TasItemlist.Name)
 

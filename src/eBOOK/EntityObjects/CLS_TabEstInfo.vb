@@ -2,7 +2,7 @@ Namespace eBook.EntityObjects
 
     ''' <summary>
     ''' A help (table TAB_EST): the master table a field looks its values up in, and the columns
-    ''' and headers the help shows.
+    ''' and headers the help shows, and the filter (FilterId) applied to its rows.
     ''' </summary>
     Public Class CLS_TabEstInfo
 
@@ -22,6 +22,7 @@ Namespace eBook.EntityObjects
         Public Property Header2 As String
         Public Property Header3 As String
         Public Property Header4 As String
+        Public Property FilterId As Integer
         Public Property Status As eStatus
     End Class
 

@@ -2,7 +2,8 @@ Namespace eBook.EntityObjects.InternalBooks
 
     ''' <summary>
     ''' A sub-set (table SUBSET): the records of a source (a book, a report or a view) shown
-    ''' under a title, with the buttons its screen offers and its list of processes.
+    ''' under a title (with, optionally, a detail source, a filter and an e-mail template), with the
+    ''' buttons its screen offers and its list of processes.
     ''' </summary>
     Public Class CLS_SubsetInfo
 
@@ -21,6 +22,11 @@ Namespace eBook.EntityObjects.InternalBooks
         Public Property Title As String
         Public Property SourceType As eSubSetSourceType
         Public Property SourceId As Integer
+        Public Property SourceDetail As Boolean
+        Public Property SourceTypeDetail As eSubSetSourceType
+        Public Property SourceIdDetail As Integer
+        Public Property FilterId As Integer
+        Public Property EmailTemplate As Integer
         Public Property AllowEdit As Boolean
         Public Property AllowNew As Boolean
         Public Property DisplayEmailButton As Boolean

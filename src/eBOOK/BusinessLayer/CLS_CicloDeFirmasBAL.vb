@@ -1,0 +1,54 @@
+Imports System.Data.SqlClient
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Imports LORVAVEX.PROCNASA.DataAccess
+
+Namespace eBook.BusinessLayer
+
+    ''' <summary>Signature cycles (table CicloDeFirmas), known by their Clave.</summary>
+    Public Class CLS_CicloDeFirmasBAL
+
+        Private Const TableName As String = "CicloDeFirmas"
+
+        Private mConnectionString As String
+
+        Public Property ConnectionString As String
+            Get
+                Return If(mConnectionString, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            End Get
+            Set(value As String)
+                mConnectionString = value
+            End Set
+        End Property
+
+        ''' <summary>The first row whose column holds the value.</summary>
+        Private Function Find(ByVal Column As String, ByVal Value As Object) As CLS_CicloDeFirmasInfo
+            Dim table As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE [{1}] = @Value ORDER BY Id", TableName, Column), ConnectionString, New SqlParameter("@Value", Value))
+            Return SQLFunctions.ToEntities(Of CLS_CicloDeFirmasInfo)(table).FirstOrDefault
+        End Function
+
+        ''' <summary>Nothing when there is no such cycle.</summary>
+        Public Function GetEntityObject(ByVal Id As Integer) As CLS_CicloDeFirmasInfo
+            Return Find("Id", Id)
+        End Function
+
+        ''' <summary>Nothing when there is no cycle with that Clave.</summary>
+        Public Function GetEntityObject(ByVal Clave As String) As CLS_CicloDeFirmasInfo
+            Return Find("Clave", Clave)
+        End Function
+
+        ''' <summary>Adds the cycle (Id 0) or rewrites it; returns its Id.</summary>
+        Public Function Save(ByVal Ciclo As CLS_CicloDeFirmasInfo) As Integer
+            Try
+                If Ciclo.Id > 0 Then SQLFunctions.Update(TableName, Ciclo, "Id", ConnectionString) Else SQLFunctions.Insert(TableName, Ciclo, "Id", ConnectionString)
+                Return Ciclo.Id
+            Catch ex As Exception
+                Dim msg As String = String.Format("Error al guardar el ciclo de firmas: {0}", ex.Message)
+                Console.WriteLine(msg)
+                Throw New Exception(msg)
+            End Try
+        End Function
+
+    End Class
+
+End Namespace

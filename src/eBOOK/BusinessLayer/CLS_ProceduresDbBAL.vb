@@ -1,0 +1,59 @@
+Imports System.Data.SqlClient
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+Imports LORVAVEX.PROCNASA.DataAccess
+
+Namespace eBook.BusinessLayer
+
+    ''' <summary>Database procedures run from the menu (table ProceduresDb), known by Code and by Name.</summary>
+    Public Class CLS_ProceduresDbBAL
+
+        Private Const TableName As String = "ProceduresDb"
+
+        Private mConnectionString As String
+
+        Public Property ConnectionString As String
+            Get
+                Return If(mConnectionString, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            End Get
+            Set(value As String)
+                mConnectionString = value
+            End Set
+        End Property
+
+        ''' <summary>The first row whose column holds the value.</summary>
+        Private Function Find(ByVal Column As String, ByVal Value As Object) As CLS_ProceduresDbInfo
+            Dim table As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE [{1}] = @Value ORDER BY Id", TableName, Column), ConnectionString, New SqlParameter("@Value", Value))
+            Return SQLFunctions.ToEntities(Of CLS_ProceduresDbInfo)(table).FirstOrDefault
+        End Function
+
+        ''' <summary>Nothing when there is no such procedure.</summary>
+        Public Function GetEntityObjects(ByVal Id As Integer) As CLS_ProceduresDbInfo
+            Return Find("Id", Id)
+        End Function
+
+        ''' <summary>Nothing when there is no procedure with that Code.</summary>
+        Public Function GetEntityObjects(ByVal Code As String) As CLS_ProceduresDbInfo
+            Return Find("Code", Code)
+        End Function
+
+        ''' <summary>Nothing when there is no procedure with that Name.</summary>
+        Public Function GetEntityObjectsByName(ByVal Name As String) As CLS_ProceduresDbInfo
+            Return Find("Name", Name)
+        End Function
+
+        ''' <summary>Adds the procedure (Id 0) or rewrites it; returns its Id.</summary>
+        Public Function Save(ByVal Procedure As CLS_ProceduresDbInfo) As Integer
+            Try
+                If Procedure.Id > 0 Then SQLFunctions.Update(TableName, Procedure, "Id", ConnectionString) Else SQLFunctions.Insert(TableName, Procedure, "Id", ConnectionString)
+                Return Procedure.Id
+            Catch ex As Exception
+                Dim msg As String = String.Format("Error al guardar el procedimiento: {0}", ex.Message)
+                Console.WriteLine(msg)
+                Throw New Exception(msg)
+            End Try
+        End Function
+
+    End Class
+
+End Namespace
