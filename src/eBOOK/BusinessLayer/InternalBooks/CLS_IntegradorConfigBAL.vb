@@ -27,6 +27,17 @@ Namespace eBook.BusinessLayer.InternalBooks
         End Function
 
         ''' <summary>Adds the screen (Id 0) or rewrites it; returns its Id.</summary>
+        Public Function GetEntityObject(ByVal Id As Integer) As CLS_IntegradorConfigInfo
+            If Id <= 0 Then Return Nothing
+            Return mDal.FindBy(New CLS_IntegradorConfigInfo With {.Id = Id}).FirstOrDefault
+        End Function
+
+        ''' <summary>0 when there is no screen with that key.</summary>
+        Public Function GetId(ByVal Clave As String) As Integer
+            Dim info = GetEntityObject(Clave)
+            Return If(info Is Nothing, 0, info.Id)
+        End Function
+
         Public Function Save(ByVal Integrador As CLS_IntegradorConfigInfo) As Integer
             If Integrador.Id > 0 Then mDal.Update(Integrador) Else mDal.Insert(Integrador)
             Return Integrador.Id
