@@ -139,7 +139,7 @@ Namespace eBOOK.BusinessLayer
                                 AyudaCrystal.InsertaRegistrosDefault()
                             Case New eBOOK.BusinessLayer.InternalBooks.CLS_iDigitalizador_DoctosBAL().BookName.ToString.Trim.ToUpper
                                 Dim AyudaCrystal As New eBOOK.BusinessLayer.InternalBooks.CLS_iDigitalizador_DoctosBAL()
-                                AyudaCrystal.AlterTable_iDigitalizador()
+                                If BookCreated Then AyudaCrystal.AlterTable_iDigitalizador()
                             Case New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks.CLS_Sender_BAL().BookName.ToString.Trim.ToUpper
                                 Dim AyudaCrystal As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks.CLS_Sender_BAL()
                                 AyudaCrystal.InsertaRegistrosDefault()

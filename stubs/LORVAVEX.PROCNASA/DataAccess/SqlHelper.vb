@@ -48,6 +48,9 @@ Namespace DataAccess
         End Function
 
         Private Shared ReadOnly Rules As (Pattern As Regex, Replacement As String)() = {
+            (New Regex("(\bADD\s+(\[\w+\])\s[^;]*?)\s*;?\s*ALTER\s+TABLE\s+\S+\s+ADD\s+CONSTRAINT\s+\[?\w+\]?\s+DEFAULT\s*\(\s*('(?:[^']|'')*'|-?[\d.]+)\s*\)\s+FOR\s+\2", RegexOptions.IgnoreCase), "$1 DEFAULT $3"),
+            (New Regex("(?<!;\s*)\n(?=\s*ALTER\s+TABLE\b)", RegexOptions.IgnoreCase), ";" & vbLf),
+            (New Regex("\[(n?varchar|n?char|n?text|int|bit|datetime)\]", RegexOptions.IgnoreCase), "$1"),
             (New Regex("(\bADD\s+\[?\w+\]?\s+)(?:big)?int\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)(\s+NOT\s+NULL)?(\s+PRIMARY\s+KEY)?", RegexOptions.IgnoreCase), "$1INTEGER"),
             (New Regex("\b(?:big)?int\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)(\s+NOT\s+NULL)?(\s+PRIMARY\s+KEY)?", RegexOptions.IgnoreCase), "INTEGER PRIMARY KEY AUTOINCREMENT"),
             (New Regex("\b(\w+)\s*\(\s*max\s*\)", RegexOptions.IgnoreCase), "$1"),
@@ -60,6 +63,7 @@ Namespace DataAccess
             (New Regex("\bISNULL\s*\(", RegexOptions.IgnoreCase), "IFNULL("),
             (New Regex("\bLEN\s*\(", RegexOptions.IgnoreCase), "length("),
             (New Regex("\bN'", RegexOptions.None), "'"),
+            (New Regex("\bCONVERT\s*\(\s*varbinary\s*\(\s*max\s*\)\s*,\s*([^()]*?)\s*\)", RegexOptions.IgnoreCase), "CAST($1 AS BLOB)"),
             (New Regex("\bCONVERT\s*\(\s*(\w+(?:\s*\(\s*\d+\s*\))?)\s*,\s*((?:[^()]|\([^()]*\))*?)\s*\)", RegexOptions.IgnoreCase), "CAST($2 AS $1)"),
             (New Regex("^\s*SELECT\s+([^;]*?)\s+INTO\s+(\[?\w+\]?)\s+FROM\s", RegexOptions.IgnoreCase), "CREATE TABLE $2 AS SELECT $1 FROM "),
             (New Regex("('(?:[^']|'')*')\s*\+(?!\+)", RegexOptions.None), "$1 ||"),
@@ -72,7 +76,7 @@ Namespace DataAccess
         Public Shared Function Translate(Sql As String) As String
             Dim isDdl As Boolean = Regex.IsMatch(Sql, "\b(CREATE|ALTER)\s+TABLE\b", RegexOptions.IgnoreCase)
             For i As Integer = 0 To Rules.Length - 1
-                If i < 4 AndAlso Not isDdl Then Continue For
+                If i < 7 AndAlso Not isDdl Then Continue For
                 Sql = Rules(i).Pattern.Replace(Sql, Rules(i).Replacement)
             Next
             Return TopRule.Replace(Sql, "$1$3 LIMIT $2")

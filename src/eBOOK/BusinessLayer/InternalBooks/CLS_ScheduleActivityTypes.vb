@@ -29,7 +29,7 @@ Public Class CLS_ScheduleActivityTypes
             Return m_BookDescription
         End Get
     End Property
-    Public Property ConnectionString() As String Implements IInternalBook.ConnectionString
+    Public Property ConnectionString() As String
         Get
             Return cli.ConnectionString
         End Get
@@ -89,6 +89,12 @@ Public Class CLS_ScheduleActivityTypes
             Console.WriteLine("No se pudo crear el Tipo de Actividad [GD]. Error: " & ex.Message)
             Throw ex
         End Try
+    End Function
+    ''' <summary>
+    ''' The book's default-data step that the verification calls: seeds the activity types.
+    ''' </summary>
+    Public Function CreateOrUpdateHelperMonths() As Integer
+        Return CreateInitialCatalog()
     End Function
     Public Function GetSimpleHelpTable() As System.Data.DataTable
         Return cli.GetSimpleHelpTable

@@ -458,8 +458,7 @@ Public Class CLS_ScheduleUserBookConfigurationBAL
     ''' calls leave existing user settings alone. Unlike Save, errors are written to the console and
     ''' rethrown to the caller.
     ''' </summary>
-    Public Function CreateInitialCatalog() As Integer _
-        Implements IInternalBook.CreateInitialCatalog
+    Public Function CreateInitialCatalog() As Integer
 
         Try
             Dim cls_Book As New CLS_Book
@@ -474,7 +473,7 @@ Public Class CLS_ScheduleUserBookConfigurationBAL
                     ' interval and 3 days of notice. The rest are colour integers in the
                     ' Color.ToArgb form.
                     SqlHelper.ExecuteNonQuery("insert into " & BookInfo.HeaderTableName & _
-                                                   " (m_InitialHour,m_FinalHour,m_Interval,m_AnticipationDays,m_DurationColor,m_TextColor,m_BackgroundColor,m_DurationInprocessColor,m_TextInProcessColor,m_BackgroundInProcessColor,m_DurationFinishedColor,m_TextFinishedColor,m_BackgroundFinishedColor,m_DurationCancelledColor,m_TextCancelledColor,m_BackgroundCancelledColor) " & _
+                                                   " (m_InitialHour,m_FinalHour,m_Interval,m_AnticipationDays,m_DurationColor,m_TextColor,m_BackgroundColor,m_DurationInprocessColor,m_TextInProcessColor,m_BackgroundInProcessColor,m_DurationFinishedColor,m_TextFinishedColor,m_BackgroundFinishedColor,m_DurationCancelledColor) " & _
                                                    "values" & _
                                                    "(8,19,15,3, -16777077,-1,-10185235,-256,-8355712,-8355712,-16777077,-5658199,-16777216,-65536)", CONFIG.CONN_STRING_BOOK)
 
@@ -487,6 +486,13 @@ Public Class CLS_ScheduleUserBookConfigurationBAL
             Throw ex
         End Try
 
+    End Function
+
+    ''' <summary>
+    ''' The book's default-data step that the verification calls: seeds the default settings.
+    ''' </summary>
+    Public Function CreateOrUpdateHelperMonths() As Integer
+        Return CreateInitialCatalog()
     End Function
 
 End Class

@@ -20,7 +20,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
 
 #Region "Propiedades"
 
-        Public Property ConnectionString As String Implements IInternalBook.ConnectionString
+        Public Property ConnectionString As String
             Get
                 ' The overloads without a connection string use the value kept on the data layer
                 ' object set here.
@@ -110,7 +110,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
         ''' </summary>
         Public Sub InsertaRegistrosDefault()
             Try
-                Dim bd As New CLS_BookDataset("Sender", "Sender Help Table")
+                Dim bd As New CLS_BookDataset("Sender")
                 If bd.HeaderTable IsNot Nothing AndAlso
                    bd.HeaderTable.Rows.Count = 0 Then
                     Dim r As DataRow = bd.HeaderTable.NewRow()
@@ -132,11 +132,11 @@ Namespace eBOOK.BusinessLayer.InternalBooks
 
 #Region "Metodos CRUD"
 
-        Public Function GetEntityObject(ByVal Id As Integer) As CLS_ProcesoModulo_Info
+        Public Function GetEntityObject(ByVal Id As Integer) As CLS_Sender_Info
             Return m_Sender_DAL.GetEntityObject(Id)
         End Function
 
-        Public Function GetEntityObject(ByVal Id As Integer, ByVal ConnectionString As String) As CLS_ProcesoModulo_Info
+        Public Function GetEntityObject(ByVal Id As Integer, ByVal ConnectionString As String) As CLS_Sender_Info
             Return m_Sender_DAL.GetEntityObject(Id, ConnectionString)
         End Function
 

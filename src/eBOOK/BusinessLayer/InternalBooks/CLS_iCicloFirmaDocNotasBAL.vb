@@ -17,7 +17,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         Implements IInternalBook
 
         Public Const m_BookName As String = "iCicloFirmaDocNotas"
-        Public Property ConnectionString() As String Implements IInternalBook.ConnectionString
+        Public Property ConnectionString() As String
             Get
                 Return cmi.ConnectionString
             End Get

@@ -28,7 +28,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         Public Const m_BookDescription As String = "Digitalizador de archivos adjuntos durante el ciclo de firmas."
         Public Const m_Version As String = "4.0.9.5"
         Public Const SubSetName As String = "SubSet-iPasosFlujoDeTrabajo"
-        Public Property ConnectionString() As String Implements IInternalBook.ConnectionString
+        Public Property ConnectionString() As String
             Get
                 Return cmj.ConnectionString
             End Get
