@@ -1,10 +1,16 @@
 Imports LORVAVEX.PROCNASA
+Imports LORVAVEX.PROCNASA.Classes
 Imports LORVAVEX.PROCNASA.DataAccess
+Imports LORVAVEX.MINETRA.CoreFoundation.ABCP.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.ABCP.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks
+Imports Estuder = LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
 
 ''' <summary>
-''' The library's example: usage "Example.exe database-file".
+''' The library's example: usage "Example.exe database-file". It configures the library on the file,
+''' signs in a user, installs or updates the internal books, saves a document and writes the activity log.
 ''' </summary>
 Module Program
 
@@ -22,21 +28,28 @@ Module Program
         [GLOBAL].CONFIG.EstuderConnectionString = connectionString
         [GLOBAL].CONFIG.CONN_STRING_BOOK = connectionString
 
-        Console.WriteLine("Layout of book {0}:", CLS_RH_HIST_ACADEMICO.getBookName())
-        Dim layout = CLS_RH_HIST_ACADEMICO.GetTemplateFieldStruct()
-        For Each f As CLS_Template_Fields In layout
-            Console.WriteLine("  {0,-12} {1,-12} type {2,-8} at ({3},{4}) tab {5} mandatory {6}", f.FieldName, f.Description, f.FieldType, f.Coord_X, f.Coord_Y, f.TabIndex, f.isMandatory)
-        Next
+        If CLS_USUARIO.GetUsuaurioByLogin_("admin") Is Nothing Then Call New CLS_User().Save(New CLS_UserInfo With {.Initials = "ADM", .Login = "admin", .Name = "Administrador"})
+        [GLOBAL].gUsuario = CLS_USUARIO.GetUsuaurioByLogin_("admin")
+        Console.WriteLine("Signed in as {0} (user {1})", [GLOBAL].gUsuario.Login, [GLOBAL].gUsuario.ID)
 
-        Const TemplateId As Integer = 1
-        If CLS_Template_Field_Collection.getTemplateFields(TemplateId).Count = 0 Then
-            For Each f As CLS_Template_Fields In layout
-                Call New CLS_DOC_GRL01 With {.Cve_Doc = TemplateId, .Tipo_Sec = f.SectionType, .Nombre = f.FieldName, .Dato_Gen = f.Description, .Idx_Tab = f.TabIndex, .Tipo_Campo = f.FieldType, .Longitud = f.Length, .Obligatorio = f.isMandatory}.Insert(connectionString)
-            Next
-        End If
-        Console.WriteLine("Fields of template {0} read back:", TemplateId)
-        For Each f As CLS_Template_Fields In CLS_Template_Field_Collection.getTemplateFields(TemplateId)
-            Console.WriteLine("  {0,-12} section {1} tab {2} length {3}", f.FieldName, f.SectionType, f.TabIndex, f.Length)
+        Dim verification As New CLS_InternalBook_StructVerification
+        verification.ExecuteBookVerification()
+        Console.WriteLine("Internal books installed or updated; last step: {0}", verification.ProgressTable.Rows(0)("Message"))
+        Console.WriteLine("  activity types: {0}", String.Join(", ", New CLS_ScheduleActivityTypes().GetSimpleHelpTable().Rows.Cast(Of DataRow).Select(Function(r) r("Name"))))
+        Console.WriteLine("  default agenda configuration: {0}", New CLS_ScheduleConfigBAL().GetOrInstallDefaultSchedule())
+
+        Dim agenda As New CLS_Book_Document(New CLS_Book().GetBook(CLS_iAgendaSistemaBAL.m_BookName))
+        Dim activity = agenda.dtEnc.NewRow
+        activity("Asunto") = "Revisión mensual"
+        activity("TipoActividad") = "Reunion"
+        activity("FechaInicio") = Today.AddHours(10)
+        agenda.dtEnc.Rows.Add(activity)
+        Console.WriteLine("Saved document {0} in book {1}", agenda.Save(), CLS_iAgendaSistemaBAL.m_BookName)
+
+        Call New Estuder.CLS_Bitacora().PushBitacora([GLOBAL].gUsuario, CLS_BitacoraInfo.eType.Agregar, "Ejemplo: libros internos instalados y documento guardado")
+        Console.WriteLine("Activity log:")
+        For Each entry As DataRow In SqlHelper.ExecuteDatatable("SELECT TOP 3 ID, UsrNameBita, Message FROM Bitacora ORDER BY ID DESC", connectionString).Rows
+            Console.WriteLine("  {0} {1}: {2}", entry("ID"), entry("UsrNameBita"), entry("Message"))
         Next
         Return 0
     End Function

@@ -1,5 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Drawing
+Imports LORVAVEX.MINETRA.CoreFoundation.ABCP.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.ABCP.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
@@ -97,9 +99,9 @@ Public Class InternalBooksTests
     <Fact>
     Public Sub TheNewBooksHoldTheirDefaultData()
         Using db As New TestDatabase
-            SqlHelper.ExecuteNonQuery("INSERT INTO TAB_PASS (Tabla, Clave, Descripcion) VALUES (1, 'secreto', 'Supervisor')", db.ConnectionString)
+            Call New CLS_User().Save(New CLS_UserInfo With {.Initials = "ANA", .Login = "ana", .Name = "Ana López"})
             Install()
-            Assert.Equal({"1", "secreto", "Supervisor"}, {CStr(CInt(Rows(db, "PasswordsTable").Rows(0)("Tabla"))), CStr(Rows(db, "PasswordsTable").Rows(0)("Clave")), CStr(Rows(db, "PasswordsTable").Rows(0)("Descripcion"))})
+            Assert.Equal({"ANA", "Ana López", "ana"}, {CStr(Rows(db, "PasswordsTable").Rows(0)("Initials")), CStr(Rows(db, "PasswordsTable").Rows(0)("Name")), CStr(Rows(db, "PasswordsTable").Rows(0)("Login"))})
             Assert.Equal({CLS_ContactDirectoryConfigBAL.m_DefaultDirectoryCode}, Column(Rows(db, "ContactDirectoryConfig"), "Code"))
             Assert.Equal({"General", "Sugerencias", "Soporte"}, Column(Rows(db, "ForumTopic"), "Title"))
             Assert.Equal({"ACTIVO", "PASIVO", "CAPITAL", "INGRESOS", "EGRESOS"}, Column(Rows(db, "TiposDeCuenta"), "Descripcion"))
@@ -119,9 +121,14 @@ Public Class InternalBooksTests
     Public Sub DefaultStepsAddOnlyWhatIsMissing()
         Using db As New TestDatabase
             Install()
-            SqlHelper.ExecuteNonQuery("INSERT INTO TAB_PASS (Tabla, Clave) VALUES (2, 'nueva')", db.ConnectionString)
-            Assert.Equal(1, New CLS_PasswordsTable().UpdateFromTabPass())
-            Assert.Equal(0, New CLS_PasswordsTable().UpdateFromTabPass())
+            Call New CLS_User().Save(New CLS_UserInfo With {.Initials = "LUI", .Login = "luis", .Name = "Luis"})
+            Dim users As New CLS_PasswordsTable
+            Assert.Equal(1, users.UpdateFromTabPass())
+            Assert.Equal(0, users.UpdateFromTabPass())
+            Dim byInitials = users.GetOrCreateHelpByInitials()
+            Assert.Equal(byInitials, users.GetOrCreateHelpByInitials())
+            Assert.Equal({"PasswordsTable", "Initials", "Name"}, {New CLS_HELP().GetHelp(byInitials).TableName, New CLS_HELP().GetHelp(byInitials).Field1, New CLS_HELP().GetHelp(byInitials).Field2})
+            Assert.Equal("Name", New CLS_HELP().GetHelp(users.GetOrCreateHelpByName()).Field1)
             SqlHelper.ExecuteNonQuery("DELETE FROM [Meses] WHERE Mes = 5", db.ConnectionString)
             Assert.Equal(1, New CLS_MesesBAL().InsertaRegistrosDefault())
             Dim directory = New CLS_ContactDirectoryConfigBAL().GetOrInstallDefaultDirectory()

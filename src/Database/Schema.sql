@@ -599,12 +599,3 @@ CREATE TABLE CRM_ACTIVIDADES (
     Fecha datetime NULL,
     Terminada bit NOT NULL DEFAULT 0
 );
-
--- eBook: password table (each password with the number of the table a password field names); the
--- internal book PasswordsTable takes its rows from it.
-CREATE TABLE TAB_PASS (
-    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
-    Tabla int NOT NULL,
-    Clave nvarchar(50) NOT NULL,
-    Descripcion nvarchar(250) NULL
-);
