@@ -38,13 +38,13 @@ Module Program
         Console.WriteLine("  activity types: {0}", String.Join(", ", New CLS_ScheduleActivityTypes().GetSimpleHelpTable().Rows.Cast(Of DataRow).Select(Function(r) r("Name"))))
         Console.WriteLine("  default agenda configuration: {0}", New CLS_ScheduleConfigBAL().GetOrInstallDefaultSchedule())
 
-        Dim agenda As New CLS_Book_Document(New CLS_Book().GetBook(CLS_iAgendaSistemaBAL.m_BookName))
+        Dim agenda As New CLS_Book_Document(New CLS_Book().GetBook(CLS_AgendaSistemaBAL.m_BookName))
         Dim activity = agenda.dtEnc.NewRow
         activity("Asunto") = "Revisión mensual"
         activity("TipoActividad") = "Reunion"
         activity("FechaInicio") = Today.AddHours(10)
         agenda.dtEnc.Rows.Add(activity)
-        Console.WriteLine("Saved document {0} in book {1}", agenda.Save(), CLS_iAgendaSistemaBAL.m_BookName)
+        Console.WriteLine("Saved document {0} in book {1}", agenda.Save(), CLS_AgendaSistemaBAL.m_BookName)
 
         Call New Estuder.CLS_Bitacora().PushBitacora([GLOBAL].gUsuario, CLS_BitacoraInfo.eType.Agregar, "Ejemplo: libros internos instalados y documento guardado")
         Console.WriteLine("Activity log:")

@@ -309,7 +309,7 @@ Public Class InternalBooksTests
             Assert.Equal(id, semaphores.GetEntityObject("VENTAS").Id)
             Assert.Equal("COBRANZA", semaphores.FindBy(New CLS_SemaphoreConfigInfo With {.Name = Nothing, .Code = "COBRANZA"}).Single.Code)
             Assert.Equal({"COBRANZA", "VENTAS"}, Column(semaphores.GetSimpleReport, "Code"))
-            Assert.Equal(0, semaphores.Delete(id))
+            Assert.Equal(1, semaphores.Delete(id))
             Assert.Null(semaphores.GetEntityObject(id))
             Assert.Equal(0, semaphores.GetId("VENTAS"))
             Assert.Equal("Se genero la siguiente excepcion. No se puede guardar un objeto vacío.", Assert.Throws(Of Exception)(Sub() semaphores.Save(Nothing)).Message)

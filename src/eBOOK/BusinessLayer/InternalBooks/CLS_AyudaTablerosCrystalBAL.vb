@@ -1,7 +1,8 @@
 Namespace eBook.BusinessLayer.InternalBooks
 
     ''' <summary>
-    ''' Internal book "AyudaTablerosCrystal". Help of the Crystal report dashboards: the reports the library carries.
+    ''' Internal book "AyudaTablerosCrystal". Help of the Crystal report dashboards: the reports the
+    ''' library carries.
     ''' </summary>
     Public Class CLS_AyudaTablerosCrystalBAL
         Inherits CLS_InternalBook

@@ -1,7 +1,8 @@
 Namespace eBook.BusinessLayer.InternalBooks
 
     ''' <summary>
-    ''' Internal book "AYUDA DE BUSQUEDA". Search keys of the advanced searches. Its name has blanks, so its tables take the engine's names (HEADER and DETAIL with its Id).
+    ''' Internal book "AYUDA DE BUSQUEDA". Search keys of the advanced searches. Its name has blanks, so
+    ''' its tables take the engine's names (HEADER and DETAIL with its Id).
     ''' </summary>
     Public Class CLS_ClaveBusquedaBAL
         Inherits CLS_InternalBook

@@ -1,7 +1,8 @@
 Namespace eBook.BusinessLayer.InternalBooks
 
     ''' <summary>
-    ''' Internal book "ContactDirectoryConfig". Contact directory configurations: each directory's code, name and description.
+    ''' Internal book "ContactDirectoryConfig". Contact directory configurations: each directory's code,
+    ''' name and description.
     ''' </summary>
     Public Class CLS_ContactDirectoryConfigBAL
         Inherits CLS_InternalBook

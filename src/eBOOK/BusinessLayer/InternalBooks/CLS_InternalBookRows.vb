@@ -33,7 +33,8 @@ Namespace eBook.BusinessLayer.InternalBooks
             Dim added As Integer
             For Each values As Object() In Rows
                 Dim key As Object() = values
-                If book.HeaderTable.Rows.Cast(Of DataRow).Any(Function(r) Enumerable.Range(0, KeyCount).All(Function(i) String.Compare(CStr(If(IsDBNull(r(Columns(i))), String.Empty, r(Columns(i)))).Trim, CStr(key(i)).Trim, True) = 0)) Then Continue For
+                Dim held = Function(r As DataRow) Enumerable.Range(0, KeyCount).All(Function(i) String.Compare(Text(r, Columns(i)), CStr(key(i)).Trim, True) = 0)
+                If book.HeaderTable.Rows.Cast(Of DataRow).Any(held) Then Continue For
                 Dim row As DataRow = book.HeaderTable.NewRow
                 For i As Integer = 0 To Columns.Length - 1
                     row(Columns(i)) = values(i)
@@ -45,11 +46,15 @@ Namespace eBook.BusinessLayer.InternalBooks
             Return added
         End Function
 
+        Private Shared Function Text(ByVal Row As DataRow, ByVal Column As String) As String
+            Return If(IsDBNull(Row(Column)), String.Empty, CStr(Row(Column)).Trim)
+        End Function
+
         ''' <summary>Id of the first row whose column holds the value; 0 when none.</summary>
         Friend Shared Function GetId(ByVal BookName As String, ByVal Column As String, ByVal Value As String) As Integer
             Dim book As New CLS_BookDataset(BookName)
             If book.HeaderTable Is Nothing Then Return 0
-            Dim row As DataRow = book.HeaderTable.Rows.Cast(Of DataRow).FirstOrDefault(Function(r) String.Compare(CStr(If(IsDBNull(r(Column)), String.Empty, r(Column))), Value, True) = 0)
+            Dim row As DataRow = book.HeaderTable.Rows.Cast(Of DataRow).FirstOrDefault(Function(r) String.Compare(Text(r, Column), Value, True) = 0)
             Return If(row Is Nothing, 0, CInt(row(DataLayer.eBOOKFields.ID)))
         End Function
 

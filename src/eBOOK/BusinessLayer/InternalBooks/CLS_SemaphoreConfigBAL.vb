@@ -80,7 +80,7 @@ Public Class CLS_SemaphoreConfigBAL
 
 
     Public Function Delete(ByVal ConfigurationID As Integer) As Integer
-        oCLS_SemaphoreConfigDAL.Delete(ConfigurationID)
+        Return oCLS_SemaphoreConfigDAL.Delete(ConfigurationID)
     End Function
 
     Public Function GetEntityObject(ByVal Id As Integer) As CLS_SemaphoreConfigInfo

@@ -1,9 +1,10 @@
 Namespace eBook.BusinessLayer.InternalBooks
 
     ''' <summary>
-    ''' Internal book "iAgendaSistema". The system agenda: the book whose activities the default agenda configuration (CLS_ScheduleConfigBAL.GetOrInstallDefaultSchedule) shows.
+    ''' Internal book "iAgendaSistema". The system agenda: the book whose activities the default agenda
+    ''' configuration (CLS_ScheduleConfigBAL.GetOrInstallDefaultSchedule) shows.
     ''' </summary>
-    Public Class CLS_iAgendaSistemaBAL
+    Public Class CLS_AgendaSistemaBAL
         Inherits CLS_InternalBook
         Implements IInternalBook
 
