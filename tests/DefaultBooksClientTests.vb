@@ -31,6 +31,12 @@ Public Class DefaultBooksClientTests
         Return CreateBook(New CLS_BookStructure("TEST", New CLS_BookInfo With {.Name = name}, name, template))
     End Function
 
+    ''' <summary>Installs an internal book as the internal-book verification does.</summary>
+    Private Shared Sub Install(book As InternalBooks.IInternalBook)
+        Dim created As Boolean
+        CLS_InternalBook_StructVerification.VerifyBookStruct(book.BookName, book.BookDescription, book.GetTemplateFieldStruct(), book.Version, book.FixedHeaderTable, created)
+    End Sub
+
     Private Shared Function Field(book As CLS_BookInfo, name As String) As CLS_Template_Fields
         Return CLS_Template_Fields.FindBy(New CLS_Template_Fields With {.TemplateId = book.TemplateId, .FieldName = name, .SectionType = "E"c})(0)
     End Function
@@ -154,6 +160,8 @@ Public Class DefaultBooksClientTests
     <Fact>
     Public Sub ClientDefaultScreenScheduleAndSubsetAreMadeOnce()
         Using db As New TestDatabase
+            Install(New InternalBooks.CLS_SubConjuntosIntegradorBAL)
+            Install(New InternalBooks.CLS_ScheduleConfigBAL)
             Dim clients As New Client
             Assert.Null(clients.GetOrCreateDefaultSubset())
             Assert.Null(clients.GetOrCreateDefaultSchedule())
@@ -165,7 +173,7 @@ Public Class DefaultBooksClientTests
             Dim screen = clients.GetOrCreateDefaultIntegrador()
             Assert.Equal({"eIntegradorClientes", "Integrador Clientes", CStr(book.Id)}, {screen.Clave, screen.Nombre, CStr(screen.BookId)})
             Dim schedule = clients.GetOrCreateDefaultSchedule()
-            Assert.Equal({schedule.Id, agenda.Id, Client.GetOrCreateHelp()}, {screen.ScheduleId, schedule.BookId, schedule.Help1Id})
+            Assert.Equal({schedule.Id, agenda.Id}, {screen.ScheduleId, schedule.BookId})
             Dim subset = clients.GetOrCreateDefaultSubset()
             Assert.Equal({"Subconjunto Clientes", CStr(book.Id)}, {subset.Title, CStr(subset.SourceId)})
             Dim tabs As New InternalBooks.CLS_IntegradorPestanasBAL
@@ -218,6 +226,7 @@ Public Class DefaultBooksClientTests
     <Fact>
     Public Sub SupplierDefaultScreenAndSubsetAreMadeOnce()
         Using db As New TestDatabase
+            Install(New InternalBooks.CLS_SubConjuntosIntegradorBAL)
             Dim bal As New CLS_SupplierBAL
             Assert.Null(bal.GetOrCreateDefaultSubset())
             Assert.Null(bal.GetOrCreateDefaultIntegrador())

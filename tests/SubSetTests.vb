@@ -56,3 +56,28 @@ Public Class SubSetTests
     End Sub
 
 End Class
+
+Public Class CrmBaseReportsTests
+
+    <Fact>
+    Public Sub BaseReportsAndTheirQuestionsAreCreatedOnce()
+        Using db As New TestDatabase
+            Dim created As Boolean
+            Dim passwords As New InternalBooks.CLS_PasswordsTable
+            CLS_InternalBook_StructVerification.VerifyBookStruct(passwords.BookName, passwords.BookDescription, passwords.GetTemplateFieldStruct(), passwords.Version, passwords.FixedHeaderTable, created)
+            Assert.True(CRM.BusinessLayer.CLS_BasicReportsBAL.VerifyBaseReports())
+            Dim reports = CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM CONF_REPORTES", db.ConnectionString))
+            Dim questions = CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM ReportQuestions", db.ConnectionString))
+            Assert.Equal(7, reports)
+            Assert.True(questions > 0)
+            Assert.Equal(0, CRM.BusinessLayer.CLS_BasicReportsBAL.VerifyPendingActivitiesReport())
+            Assert.True(CRM.BusinessLayer.CLS_BasicReportsBAL.VerifyBaseReports())
+            Assert.Equal(reports, CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM CONF_REPORTES", db.ConnectionString)))
+            Assert.Equal(questions, CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM ReportQuestions", db.ConnectionString)))
+            For Each statement As DataRow In SqlHelper.ExecuteDatatable("SELECT SentenciaSql FROM CONF_REPORTES", db.ConnectionString).Rows
+                SqlHelper.ExecuteDatatable(CStr(statement(0)), db.ConnectionString)
+            Next
+        End Using
+    End Sub
+
+End Class

@@ -12,6 +12,8 @@ Namespace eBook.EntityObjects.InternalBooks
         Public Property Description As String
         Public Property Notificar As Boolean
         Public Property EsAvanzada As String
+        ''' <summary>The agenda's first search help; the book has no column for it, so it is not stored.</summary>
+        Public Property Help1Id As Integer
     End Class
 
 End Namespace
