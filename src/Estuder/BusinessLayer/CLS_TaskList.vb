@@ -536,6 +536,7 @@ Namespace Estuder.BusinessLayer
                     _currentTaskList.CurrentStep = 0
                     _currentTaskList.IsSilenceMode = IsSilenceMode
                     _currentTaskList.CreationUser = [GLOBAL].gUsuario.Iniciales
+                    _currentTaskList.Id = Id
 
                     ' An Id of 0 marks a list never stored. The insert returns the new id, which
                     ' the items below need.
@@ -544,6 +545,7 @@ Namespace Estuder.BusinessLayer
                     Else
                         _TypeList.Update(_currentTaskList)
                     End If
+                    Id = _currentTaskList.Id
 
                     ' clear items detail before save
                     _TypeDetail.ClearItems(_currentTaskList.Id)

@@ -1664,6 +1664,7 @@ Public Class CLS_ChkLibrary_BAL
             End If
 
             ''buscamos el origen en la libreria nueva
+            LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString = NewConnectionString
             Dim SourceId As Integer = NewSubSet.GetSourceId_BySourceTypeSourceName(SubsetInfo.SourceType, SourceName)
             ' A source absent from the target is copied by treating SourceType as an option type
             ' id.
@@ -1731,8 +1732,8 @@ Public Class CLS_ChkLibrary_BAL
                 PROCNASA.GLOBAL.CONFIG.SystemConnectionString = NewConnectionString
                 FiltrosSql.Save()
 
-                ' Returns the id looked up before Save.
-                Return Idsql
+                ' Returns the id the filter was saved under in the target.
+                Return FiltrosSql.objFilter.FilterId
             End If
         Catch ex As Exception
             Throw New Exception(String.Format("LORVAVEX.BEOPAL5.eBOOK.BusinessLayer.CLS_ChkLibrary_BAL.GetOrCreateFilter()>>{0}", ex.Message))
