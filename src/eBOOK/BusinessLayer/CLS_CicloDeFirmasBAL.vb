@@ -1,7 +1,5 @@
-Imports System.Data.SqlClient
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace eBook.BusinessLayer
 
@@ -21,20 +19,14 @@ Namespace eBook.BusinessLayer
             End Set
         End Property
 
-        ''' <summary>The first row whose column holds the value.</summary>
-        Private Function Find(ByVal Column As String, ByVal Value As Object) As CLS_CicloDeFirmasInfo
-            Dim table As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE [{1}] = @Value ORDER BY Id", TableName, Column), ConnectionString, New SqlParameter("@Value", Value))
-            Return SQLFunctions.ToEntities(Of CLS_CicloDeFirmasInfo)(table).FirstOrDefault
-        End Function
-
         ''' <summary>Nothing when there is no such cycle.</summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_CicloDeFirmasInfo
-            Return Find("Id", Id)
+            Return SQLFunctions.FindFirst(Of CLS_CicloDeFirmasInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>Nothing when there is no cycle with that Clave.</summary>
         Public Function GetEntityObject(ByVal Clave As String) As CLS_CicloDeFirmasInfo
-            Return Find("Clave", Clave)
+            Return SQLFunctions.FindFirst(Of CLS_CicloDeFirmasInfo)(TableName, "Clave", Clave, ConnectionString)
         End Function
 
         ''' <summary>Adds the cycle (Id 0) or rewrites it; returns its Id.</summary>

@@ -1,7 +1,5 @@
-Imports System.Data.SqlClient
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace eBook.BusinessLayer
 
@@ -21,20 +19,14 @@ Namespace eBook.BusinessLayer
             End Set
         End Property
 
-        ''' <summary>The first row whose column holds the value.</summary>
-        Private Function Find(ByVal Column As String, ByVal Value As Object) As CLS_EmailTemplateInfo
-            Dim table As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE [{1}] = @Value ORDER BY Id", TableName, Column), ConnectionString, New SqlParameter("@Value", Value))
-            Return SQLFunctions.ToEntities(Of CLS_EmailTemplateInfo)(table).FirstOrDefault
-        End Function
-
         ''' <summary>Nothing when there is no such template.</summary>
         Public Function GetEmailTemplate(ByVal Id As Integer) As CLS_EmailTemplateInfo
-            Return Find("Id", Id)
+            Return SQLFunctions.FindFirst(Of CLS_EmailTemplateInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>Nothing when there is no template with that Name.</summary>
         Public Function GetEmailTemplate(ByVal Name As String) As CLS_EmailTemplateInfo
-            Return Find("Name", Name)
+            Return SQLFunctions.FindFirst(Of CLS_EmailTemplateInfo)(TableName, "Name", Name, ConnectionString)
         End Function
 
         ''' <summary>Adds the template (Id 0) or rewrites it; returns its Id.</summary>

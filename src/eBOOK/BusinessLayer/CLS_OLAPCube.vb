@@ -21,15 +21,9 @@ Namespace eBook.BusinessLayer
             End Set
         End Property
 
-        ''' <summary>The first row whose column holds the value.</summary>
-        Private Function Find(ByVal Column As String, ByVal Value As Object, Optional ByVal Columns As String = "*") As CLS_OLAPCubeInfo
-            Dim table As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT {0} FROM {1} WHERE [{2}] = @Value ORDER BY Id", Columns, TableName, Column), ConnectionString, New SqlParameter("@Value", Value))
-            Return SQLFunctions.ToEntities(Of CLS_OLAPCubeInfo)(table).FirstOrDefault
-        End Function
-
         ''' <summary>The cube, or Nothing when there is none; without IncludeSource only its Id and Name are read.</summary>
         Public Function GetEntityObject(ByVal Id As Integer, ByVal IncludeSource As Boolean) As CLS_OLAPCubeInfo
-            Return Find("Id", Id, If(IncludeSource, "*", "Id, Name"))
+            Return SQLFunctions.FindFirst(Of CLS_OLAPCubeInfo)(TableName, "Id", Id, ConnectionString, If(IncludeSource, "*", "Id, Name"))
         End Function
 
         ''' <summary>0 when there is no cube with that name.</summary>

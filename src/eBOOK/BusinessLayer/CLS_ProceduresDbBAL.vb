@@ -1,7 +1,5 @@
-Imports System.Data.SqlClient
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
-Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace eBook.BusinessLayer
 
@@ -21,25 +19,19 @@ Namespace eBook.BusinessLayer
             End Set
         End Property
 
-        ''' <summary>The first row whose column holds the value.</summary>
-        Private Function Find(ByVal Column As String, ByVal Value As Object) As CLS_ProceduresDbInfo
-            Dim table As DataTable = SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE [{1}] = @Value ORDER BY Id", TableName, Column), ConnectionString, New SqlParameter("@Value", Value))
-            Return SQLFunctions.ToEntities(Of CLS_ProceduresDbInfo)(table).FirstOrDefault
-        End Function
-
         ''' <summary>Nothing when there is no such procedure.</summary>
         Public Function GetEntityObjects(ByVal Id As Integer) As CLS_ProceduresDbInfo
-            Return Find("Id", Id)
+            Return SQLFunctions.FindFirst(Of CLS_ProceduresDbInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>Nothing when there is no procedure with that Code.</summary>
         Public Function GetEntityObjects(ByVal Code As String) As CLS_ProceduresDbInfo
-            Return Find("Code", Code)
+            Return SQLFunctions.FindFirst(Of CLS_ProceduresDbInfo)(TableName, "Code", Code, ConnectionString)
         End Function
 
         ''' <summary>Nothing when there is no procedure with that Name.</summary>
         Public Function GetEntityObjectsByName(ByVal Name As String) As CLS_ProceduresDbInfo
-            Return Find("Name", Name)
+            Return SQLFunctions.FindFirst(Of CLS_ProceduresDbInfo)(TableName, "Name", Name, ConnectionString)
         End Function
 
         ''' <summary>Adds the procedure (Id 0) or rewrites it; returns its Id.</summary>
