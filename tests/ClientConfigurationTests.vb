@@ -46,7 +46,7 @@ Public Class ClientConfigurationTests
         Using db As New TestDatabase
             Dim config As New CLS_ClientConfiguration
             Assert.Throws(Of Exception)(Function() config.InstallBackgroundImage(New Byte() {1}, "x.png"))
-            config.Save(New CLS_EstuderConfigurationInfo With {.ImageName = "Lorvavex.jpg", .LogoFileName = "LorvavexLogo.gif"})
+            config.Save(New CLS_EstuderConfigurationInfo With {.SendStatistics = True})
             Dim published = config.GetPublishedImageName(config.GetConfig())
             Assert.Equal(Path.Combine(Folder, "Lorvavex.jpg"), published)
             Assert.True(File.Exists(published))
@@ -74,7 +74,7 @@ Public Class ClientConfigurationTests
     Public Sub LogoIsInstalledPublishedAndCleared()
         Using db As New TestDatabase
             Dim config As New CLS_ClientConfiguration
-            config.Save(New CLS_EstuderConfigurationInfo With {.ImageName = "Lorvavex.jpg", .LogoFileName = "LorvavexLogo.gif"})
+            config.Save(New CLS_EstuderConfigurationInfo With {.SendStatistics = True})
             Dim logo = Path.Combine(Folder, "logo.gif")
             File.WriteAllBytes(logo, {1, 2})
             Assert.True(config.InstallLogoImage(logo))
@@ -110,6 +110,7 @@ Public Class ClientConfigurationTests
             types.Save(New CLS_OptionTypeInfo With {.OptionType = "OPL", .Description = "Libro"})
             Assert.Equal(id, types.GetId("TASK"))
             Assert.Equal(0, types.GetId("XX"))
+            Assert.Null(types.GetEntityObject(0))
             Dim info = types.GetEntityObject(id)
             info.Description = "Listas de tareas"
             Assert.Equal(id, types.Save(info))

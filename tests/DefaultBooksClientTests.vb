@@ -258,6 +258,18 @@ Public Class DefaultBooksClientTests
             Assert.Equal({"Generales", "Respaldos"}, Column(SqlHelper.ExecuteDatatable("SELECT Description FROM Permissions ORDER BY PermissionIndex", db.ConnectionString), "Description"))
             Dim held = permissions.GetUserPermissionsOverSinf()
             Assert.Equal({True, True, False}, {held.Permiso(0), held.Permiso(1), held.Permiso(2)})
+
+            ' The host's grants replace the defaults: the user's over the position's, that over the group's.
+            Dim system = SqlHelper.ExecuteScalar("SELECT Id FROM Systems WHERE Code = 'eBookSinf'", db.ConnectionString)
+            For Each grant As Object() In {New Object() {0, Nothing, Nothing, 3, False}, New Object() {1, Nothing, 2, Nothing, False}, New Object() {2, Nothing, 2, Nothing, True}, New Object() {1, 5, Nothing, Nothing, True}}
+                SqlHelper.ExecuteNonQuery("INSERT INTO PermissionGrants (SystemId, PermissionIndex, UserId, Puesto, GroupId, Value) VALUES (@s, @i, @u, @p, @g, @v)", db.ConnectionString, New SqlParameter("@s", system),
+                    New SqlParameter("@i", grant(0)), New SqlParameter("@u", If(grant(1), DBNull.Value)), New SqlParameter("@p", If(grant(2), DBNull.Value)), New SqlParameter("@g", If(grant(3), DBNull.Value)), New SqlParameter("@v", grant(4)))
+            Next
+            held = permissions.GetUserPermissionsOverSinf()
+            Assert.Equal({False, True, True}, {held.Permiso(0), held.Permiso(1), held.Permiso(2)})
+            [GLOBAL].gUsuario = New CLS_USUARIO With {.ID = 6, .Puesto = 2}
+            held = permissions.GetUserPermissionsOverSinf()
+            Assert.Equal({True, False, True}, {held.Permiso(0), held.Permiso(1), held.Permiso(2)})
         End Using
     End Sub
 

@@ -278,11 +278,12 @@ Public Class InternalBooksTests
             Dim info As New CLS_ScheduleUserConfigurationInfo With {.InitialHour = "9", .FinalHour = "18", .Interval = 20, .AnticipationDays = 2, .DurationColor = Color.Blue, .TextColor = Color.Black,
                 .BackgroundColor = Color.White, .DurationInProcessColor = Color.Yellow, .TextInProcessColor = Color.Gray, .BackgroundInProcessColor = Color.Gray, .DurationFinishedColor = Color.Green,
                 .TextFinishedColor = Color.Gray, .BackgroundFinishedColor = Color.Black, .DurationCancelledColor = Color.Red, .TextCancelledColor = Color.Red, .BackgroundCancelledColor = Color.Pink,
-                .DurationFinalizadoColor = Color.Navy}
+                .DurationFinalizadoColor = Color.Navy, .ViewExpiredActivities = True}
             Assert.True(settings.Save(info))
             Dim read = CLS_ScheduleUserConfiguration.GetEntityObject()
             Assert.Equal({"9", "18"}, {read.InitialHour, read.FinalHour})
             Assert.Equal({20, 2}, {read.Interval, read.AnticipationDays})
+            Assert.True(read.ViewExpiredActivities)
             Assert.Equal({Color.Blue.ToArgb, Color.Pink.ToArgb, 0}, {read.DurationColor.ToArgb, read.BackgroundCancelledColor.ToArgb, read.DurationFinalizadoColor.ToArgb})
         Finally
             Environment.CurrentDirectory = previous

@@ -69,6 +69,10 @@ Public Class RecordDataTests
             Assert.Equal("renombrado.pdf", attach.FindBy(New CLS_FileAttachInfo With {.ContentType = ".pdf"}, True).Single.FileName)
             Assert.Equal(2, attach.SimpleHelpFindBy(New CLS_FileAttachInfo With {.IdSec = 7}).Count)
             Assert.Equal(2, attach.GetSimpleHelpTable.Rows.Count)
+            Dim bare = attach.SimpleHelpFindBy(New CLS_FileAttachInfo With {.Id = last}).Single
+            bare.FileName = "dos bis.txt"
+            attach.Save(bare)
+            Assert.Equal({"segundo", "7"}, {Encoding.UTF8.GetString(attach.GetFileData(last)), CStr(attach.GetFileAttach(last, False).FileSize)})
             attach.Delete(last)
             Assert.Null(attach.GetFileAttach(last, False))
 

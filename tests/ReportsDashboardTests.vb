@@ -274,6 +274,11 @@ Public Class ReportsDashboardTests
             Assert.Null(dash.GetDrillDownTable("4000|01|9", String.Empty, Nothing, String.Empty))
             dash.DocumentIdColumnName = "NoExiste"
             Assert.Null(dash.GetDrillDownTable("4000|01", String.Empty, Nothing, String.Empty))
+
+            ' A published workbook without an attachment: the configured path, or nothing without one.
+            Assert.Equal("formato.xlsx", dash.DownloadFormattedExcelFile)
+            dash.FormattedXlsFullPath = String.Empty
+            Assert.Equal(String.Empty, dash.DownloadFormattedExcelFile)
         End Using
     End Sub
 

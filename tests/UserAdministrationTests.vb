@@ -15,6 +15,8 @@ Public Class UserAdministrationTests
             Assert.Equal("dos", stored.Password)
             Assert.Equal("Administrador", stored.Name)
             Assert.Equal("lunes,martes,miércoles,jueves,viernes", users.GetEntityObject(id).Days)
+            Assert.Null(users.GetEntityObject(0))
+            Assert.Null(users.GetEntityObject(CStr(Nothing)))
             Assert.Single(users.GetGroupsForUser(id))
             [GLOBAL].gUsuario = CLS_USUARIO.GetUsuaurioByLogin_("admin")
             Assert.Equal("ADM", [GLOBAL].gUsuario.Iniciales)

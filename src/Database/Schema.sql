@@ -621,6 +621,18 @@ CREATE TABLE Permissions (
     DefaultValue bit NOT NULL DEFAULT 0
 );
 
+-- Grants of the user administration, filled by the host: a permission's value for one user, position
+-- (Puesto) or group; the other two columns stay NULL.
+CREATE TABLE PermissionGrants (
+    Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    SystemId int NOT NULL,
+    PermissionIndex int NOT NULL,
+    UserId int NULL,
+    Puesto int NULL,
+    GroupId int NULL,
+    Value bit NOT NULL
+);
+
 -- Process buttons of the programs (the integrator configurations' among them).
 CREATE TABLE Buttons (
     Id int IDENTITY(1,1) NOT NULL PRIMARY KEY,

@@ -21,7 +21,7 @@ Namespace ABCP.BusinessLayer
 
         ''' <summary>Nothing when there is no system with that code.</summary>
         Public Function GetEntityObject(ByVal Code As String) As CLS_SystemInfo
-            Return SQLFunctions.FindBy(TableName, New CLS_SystemInfo With {.Code = Code}, ConnectionString).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_SystemInfo)(TableName, "Code", Code, ConnectionString)
         End Function
 
         ''' <summary>Adds the system (Id 0) or rewrites it; returns its Id.</summary>

@@ -30,11 +30,11 @@ Namespace ABCP.DataLayer
         End Sub
 
         Public Function GetEntityObject(UserName As String) As CLS_UserInfo
-            Return FindBy(New CLS_UserInfo With {.Login = UserName}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_UserInfo)(TableName, "Login", UserName, ConnectionString)
         End Function
 
         Public Function GetEntityObject(Id As Integer) As CLS_UserInfo
-            Return FindBy(New CLS_UserInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_UserInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         Public Function Insert(Info As CLS_UserInfo) As Integer

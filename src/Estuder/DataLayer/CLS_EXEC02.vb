@@ -31,11 +31,11 @@ Namespace Estuder.DataLayer
         End Sub
 
         Public Function GetEntityObject(Id As Integer) As CLS_OptionTypeInfo
-            Return FindBy(New CLS_OptionTypeInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_OptionTypeInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         Public Function GetEntityObject(OptionType As String) As CLS_OptionTypeInfo
-            Return FindBy(New CLS_OptionTypeInfo With {.OptionType = OptionType}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_OptionTypeInfo)(TableName, "OptionType", OptionType, ConnectionString)
         End Function
 
         ''' <summary>The id of the option type, 0 when it is not in the catalogue.</summary>

@@ -1,3 +1,4 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace eBook.BusinessLayer
@@ -36,7 +37,7 @@ Namespace eBook.BusinessLayer
         ''' <summary>Id of the first help with this description; 0 when there is none.</summary>
         Public Function GetHelpId(ByVal Description As String) As Integer
             If String.IsNullOrEmpty(Description) Then Return 0
-            Dim help As CLS_TabEstInfo = FindBy(New CLS_TabEstInfo With {.Description = Description}).FirstOrDefault
+            Dim help As CLS_TabEstInfo = SQLFunctions.FindFirst(Of CLS_TabEstInfo)("TAB_EST", "Description", Description, ConnectionString)
             Return If(help Is Nothing, 0, help.Id)
         End Function
 

@@ -21,7 +21,7 @@ Namespace eBook.BusinessLayer
 
         ''' <summary>Nothing when there is no such series.</summary>
         Public Function GetMatriculas(ByVal Serie As String) As CLS_MatriculaInfo
-            Return SQLFunctions.FindBy("Matriculas", New CLS_MatriculaInfo With {.Serie = Serie}, ConnectionString).FirstOrDefault
+            Return SQLFunctions.FindBy("Matriculas", New CLS_MatriculaInfo With {.Serie = Serie}, ConnectionString).FirstOrDefault(Function(m) String.Equals(m.Serie, Serie, StringComparison.OrdinalIgnoreCase))
         End Function
 
         Public Sub Insert(ByVal Matricula As CLS_MatriculaInfo)

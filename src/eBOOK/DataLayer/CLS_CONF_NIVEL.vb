@@ -26,7 +26,7 @@ Namespace eBook.DataLayer
 
         ''' <summary>Loads the column; when there is none every property keeps its default.</summary>
         Public Sub New(ByVal Id As Integer)
-            Dim found As CLS_CONF_NIVEL = FindBy(New CLS_CONF_NIVEL With {.IdTablero = Id}).FirstOrDefault
+            Dim found As CLS_CONF_NIVEL = FindBy(New CLS_CONF_NIVEL With {.IdTablero = Id}).FirstOrDefault(Function(c) c.IdTablero = Id)
             If found IsNot Nothing Then
                 IdTablero = found.IdTablero : Tablero = found.Tablero : Columna = found.Columna : Tipo = found.Tipo : Col_Descri = found.Col_Descri
                 Ocultar = found.Ocultar : Orden = found.Orden : ShowPercentage = found.ShowPercentage : Estatus = found.Estatus

@@ -49,7 +49,7 @@ Namespace eBook.DataLayer
 
         ''' <summary>Loads the dashboard; when there is none every property keeps its default.</summary>
         Public Sub New(ByVal Id As Integer)
-            Dim found As CLS_EFCONF20 = FindBy(New CLS_EFCONF20 With {.Id = Id}).FirstOrDefault
+            Dim found As CLS_EFCONF20 = SQLFunctions.FindFirst(Of CLS_EFCONF20)(TableName, "Id", Id, ConnectionString)
             If found IsNot Nothing Then
                 For Each p In GetType(CLS_EFCONF20).GetProperties.Where(Function(x) x.CanWrite AndAlso x.Name <> "ConnectionString")
                     p.SetValue(Me, p.GetValue(found))

@@ -6,8 +6,8 @@ Imports LORVAVEX.PROCNASA.DataAccess
 Namespace eBook.DataLayer
 
     ''' <summary>
-    ''' Files attached to records (table FileAttach). FileSize is kept from FileData on every write;
-    ''' the lists leave FileData out unless asked for it.
+    ''' Files attached to records (table FileAttach). FileSize is kept from FileData on every write
+    ''' (an update without FileData keeps the stored data); the lists leave FileData out unless asked for it.
     ''' </summary>
     Public Class CLS_FileAttach
 
@@ -33,11 +33,11 @@ Namespace eBook.DataLayer
             Return GetFileAttach(ProgramSec, SectionId, IncludeFileData, False)
         End Function
 
-        ''' <summary>The first attachment of the record, or its last one with LastRecord; Nothing when none.</summary>
+        ''' <summary>The first attachment of the record, or its last one with LastRecord; an empty one (Id 0) when none.</summary>
         Public Function GetFileAttach(ProgramSec As String, SectionId As Integer, IncludeFileData As Boolean, LastRecord As Boolean) As CLS_FileAttachInfo
             Dim table = SqlHelper.ExecuteDatatable("SELECT TOP 1 " & Columns(IncludeFileData) & " FROM FileAttach WHERE ProgramSec = @ProgramSec AND IdSec = @IdSec ORDER BY Id" & If(LastRecord, " DESC", ""),
                 ConnectionString, New SqlParameter("@ProgramSec", ProgramSec), New SqlParameter("@IdSec", SectionId))
-            Return SQLFunctions.ToEntities(Of CLS_FileAttachInfo)(table).FirstOrDefault
+            Return If(SQLFunctions.ToEntities(Of CLS_FileAttachInfo)(table).FirstOrDefault, New CLS_FileAttachInfo)
         End Function
 
         Public Function GetFileAttach(Id As Integer, IncludeFileData As Boolean) As CLS_FileAttachInfo
@@ -61,6 +61,7 @@ Namespace eBook.DataLayer
         End Function
 
         Public Function Update(FileAttach As CLS_FileAttachInfo) As Integer
+            If FileAttach.FileData Is Nothing Then FileAttach.FileData = GetFileData(FileAttach.Id)
             FileAttach.FileSize = If(FileAttach.FileData Is Nothing, 0, FileAttach.FileData.Length)
             Return SQLFunctions.Update(TableName, FileAttach, "Id", ConnectionString)
         End Function

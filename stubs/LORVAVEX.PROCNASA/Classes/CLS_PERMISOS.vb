@@ -1,7 +1,8 @@
 ' Stand-in for the vendor framework's permission set (LORVAVEX.PROCNASA.Classes.CLS_PERMISOS): the
 ' permissions a user holds over a system of the user administration (ABCP), by permission index, read
-' from the administration's permission table (Permissions, in the Estuder database). No grant to a
-' user, position or group is stored anywhere here, so each permission is held as its default value.
+' from the administration's permission table (Permissions, in the Estuder database): each permission is
+' held as its default value unless the host granted or denied it (table PermissionGrants) to the user,
+' their position or their group; the user's grant wins over the position's, and that over the group's.
 Imports System.Data.SqlClient
 Imports LORVAVEX.PROCNASA.DataAccess
 
@@ -26,6 +27,11 @@ Namespace Classes
             For Each row As DataRow In SqlHelper.ExecuteDatatable("SELECT PermissionIndex, DefaultValue FROM Permissions WHERE SystemId = @SystemId",
                                                                   [GLOBAL].CONFIG.EstuderConnectionString, New SqlParameter("@SystemId", SystemId)).Rows
                 perms.mGranted(CInt(row("PermissionIndex"))) = CBool(row("DefaultValue"))
+            Next
+            For Each row As DataRow In SqlHelper.ExecuteDatatable("SELECT PermissionIndex, Value FROM PermissionGrants WHERE SystemId = @SystemId AND (UserId = @UserId OR Puesto = @Puesto OR GroupId = @GroupId) " &
+                                                                  "ORDER BY CASE WHEN UserId IS NOT NULL THEN 2 WHEN Puesto IS NOT NULL THEN 1 ELSE 0 END", [GLOBAL].CONFIG.EstuderConnectionString,
+                                                                  New SqlParameter("@SystemId", SystemId), New SqlParameter("@UserId", UserId), New SqlParameter("@Puesto", Puesto), New SqlParameter("@GroupId", GroupId)).Rows
+                perms.mGranted(CInt(row("PermissionIndex"))) = CBool(row("Value"))
             Next
             Return perms
         End Function

@@ -1,3 +1,4 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 
@@ -23,13 +24,13 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' <summary>The screen with this key; Nothing when there is none.</summary>
         Public Function GetEntityObject(ByVal Clave As String) As CLS_IntegradorConfigInfo
             If String.IsNullOrEmpty(Clave) Then Return Nothing
-            Return mDal.FindBy(New CLS_IntegradorConfigInfo With {.Clave = Clave}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_IntegradorConfigInfo)("IntegradorConfig", "Clave", Clave, ConnectionString)
         End Function
 
         ''' <summary>Adds the screen (Id 0) or rewrites it; returns its Id.</summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_IntegradorConfigInfo
             If Id <= 0 Then Return Nothing
-            Return mDal.FindBy(New CLS_IntegradorConfigInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_IntegradorConfigInfo)("IntegradorConfig", "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>0 when there is no screen with that key.</summary>

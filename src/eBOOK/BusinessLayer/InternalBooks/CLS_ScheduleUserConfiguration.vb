@@ -65,8 +65,11 @@ Public Class CLS_ScheduleUserConfiguration
                         If IsDBNull(dr("m_TextFinishedColor")) Then Else .TextFinishedColor = Color.FromArgb(CInt(dr("m_TextFinishedColor").ToString.Trim))
                         If IsDBNull(dr("m_TextInProcessColor")) Then Else .TextInProcessColor = Color.FromArgb(CInt(dr("m_TextInProcessColor").ToString.Trim))
 
-                        ' These three columns are optional. Files without them still load, and the
+                        ' These columns are optional. Files without them still load, and the
                         ' properties keep their defaults.
+                        If ds.Tables(0).Columns.Contains("m_ViewExpiredActivities") Then
+                            If IsDBNull(dr("m_ViewExpiredActivities")) Then Else .ViewExpiredActivities = CBool(dr("m_ViewExpiredActivities"))
+                        End If
                         If ds.Tables(0).Columns.Contains("m_BackgroundFinalizadoColor") Then
                             If IsDBNull(dr("m_BackgroundFinalizadoColor")) Then Else .BackgroundFinalizadoColor = Color.FromArgb(CInt(dr("m_BackgroundFinalizadoColor").ToString.Trim))
                         End If

@@ -27,12 +27,12 @@ Namespace eBOOK.DataLayer.DefaultBooks
 
         ''' <summary>Nothing when there is no such client.</summary>
         Public Function GetClient(ByVal Id As Long) As CLS_ClientInfo
-            Return FindBy(New CLS_ClientInfo With {.Id = CInt(Id)}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_ClientInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>The first client with this RFC; Nothing when there is none.</summary>
         Public Function GetClient(ByVal RFC As String) As CLS_ClientInfo
-            Return FindBy(New CLS_ClientInfo With {.RFC = RFC}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_ClientInfo)(TableName, "RFC", RFC, ConnectionString)
         End Function
 
         ''' <summary>The client with this RFC and Id; Nothing when there is none.</summary>

@@ -33,12 +33,12 @@ Namespace eBOOK.DataLayer.DefaultBooks
 
         ''' <summary>Nothing when there is no such supplier.</summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_SupplierInfo
-            Return FindBy(New CLS_SupplierInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_SupplierInfo)(TableName(), "Id", Id, ConnectionString, Transaction:=Transaction)
         End Function
 
         ''' <summary>The first supplier with this RFC; Nothing when there is none.</summary>
         Public Function GetEntityObjectByRfc(ByVal Rfc As String) As CLS_SupplierInfo
-            Return FindBy(New CLS_SupplierInfo With {.RFC = Rfc}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_SupplierInfo)(TableName(), "RFC", Rfc, ConnectionString, Transaction:=Transaction)
         End Function
 
         Public Function GetEntityObjects() As List(Of CLS_SupplierInfo)

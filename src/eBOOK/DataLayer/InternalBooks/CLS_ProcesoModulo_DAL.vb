@@ -47,7 +47,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>0 when no process has that code.</summary>
         Public Function GetId(ByVal Code As String, ByVal ConnectionString As String) As Integer
-            Dim process As CLS_ProcesoModulo_Info = SQLFunctions.FindBy(TableName, New CLS_ProcesoModulo_Info With {.Codigo = Code}, ConnectionString).FirstOrDefault
+            Dim process As CLS_ProcesoModulo_Info = SQLFunctions.FindFirst(Of CLS_ProcesoModulo_Info)(TableName, "Codigo", Code, ConnectionString)
             Return If(process Is Nothing, 0, process.Id)
         End Function
 

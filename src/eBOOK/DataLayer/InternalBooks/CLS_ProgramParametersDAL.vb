@@ -27,7 +27,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such parameter.</summary>
         Public Function GetEntityObjects(ByVal Id As Integer) As CLS_ProgramParametersInfo
-            Return SQLFunctions.FindBy(TableName, New CLS_ProgramParametersInfo With {.Id = Id}, ConnectionString).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_ProgramParametersInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>The parameter of that name in the procedure; Nothing when there is none.</summary>

@@ -31,7 +31,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such type.</summary>
         Public Function GetActivityType(ByVal Id As Integer) As CLS_ScheduleActivityTypeInfo
-            Return FindBy(New CLS_ScheduleActivityTypeInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_ScheduleActivityTypeInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         Public Function FindBy(ByVal ActivityTypeInfo As CLS_ScheduleActivityTypeInfo) As List(Of CLS_ScheduleActivityTypeInfo)

@@ -31,12 +31,12 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such configuration.</summary>
         Public Function GetScheduleConfig(ByVal Id As Integer) As CLS_ScheduleConfigInfo
-            Return FindBy(New CLS_ScheduleConfigInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_ScheduleConfigInfo)(TableName, "ID", Id, ConnectionString, Columns)
         End Function
 
         ''' <summary>Nothing when there is no configuration with that code.</summary>
         Public Function GetScheduleConfig(ByVal Code As String) As CLS_ScheduleConfigInfo
-            Return FindBy(New CLS_ScheduleConfigInfo With {.Code = Code}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_ScheduleConfigInfo)(TableName, "Code", Code, ConnectionString, Columns)
         End Function
 
         ''' <summary>Configurations that match every value the filter sets (Id, BookId, Code, Name, Description).</summary>

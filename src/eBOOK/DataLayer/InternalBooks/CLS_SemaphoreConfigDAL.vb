@@ -39,12 +39,12 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such configuration.</summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_SemaphoreConfigInfo
-            Return FindBy(New CLS_SemaphoreConfigInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_SemaphoreConfigInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>Nothing when there is no configuration with that code.</summary>
         Public Function GetEntityObject(ByVal Code As String) As CLS_SemaphoreConfigInfo
-            Return FindBy(New CLS_SemaphoreConfigInfo With {.Code = Code}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_SemaphoreConfigInfo)(TableName, "Code", Code, ConnectionString)
         End Function
 
         ''' <summary>0 when there is no configuration with that code.</summary>

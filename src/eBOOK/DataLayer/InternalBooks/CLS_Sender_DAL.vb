@@ -39,7 +39,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such sender.</summary>
         Public Function GetEntityObject(ByVal Id As Integer, ByVal ConnectionString As String) As CLS_Sender_Info
-            Return SQLFunctions.FindBy(TableName(ConnectionString), New CLS_Sender_Info With {.Id = Id}, ConnectionString).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_Sender_Info)(TableName(ConnectionString), "Id", Id, ConnectionString)
         End Function
 
         Public Function GetSenders() As DataTable
@@ -56,7 +56,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>0 when there is no sender with that code.</summary>
         Public Function GetId(ByVal Code As String, ByVal ConnectionString As String) As Integer
-            Dim found As CLS_Sender_Info = SQLFunctions.FindBy(TableName(ConnectionString), New CLS_Sender_Info With {.Sender_Code = Code}, ConnectionString).FirstOrDefault
+            Dim found As CLS_Sender_Info = SQLFunctions.FindFirst(Of CLS_Sender_Info)(TableName(ConnectionString), "Sender_Code", Code, ConnectionString)
             Return If(found Is Nothing, 0, found.Id)
         End Function
 

@@ -25,7 +25,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such link.</summary>
         Public Shared Function GetEntityObject(ByVal Id As Integer) As CLS_SubConjuntosIntegradorInfo
-            Return FindBy(New CLS_SubConjuntosIntegradorInfo With {.Id = Id}).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_SubConjuntosIntegradorInfo)("iIntegradorSubConjuntos", "ID", Id, ConnectionString, Columns)
         End Function
 
         ''' <summary>The link's Id; 0 when the integrator and the sub-set are not linked.</summary>

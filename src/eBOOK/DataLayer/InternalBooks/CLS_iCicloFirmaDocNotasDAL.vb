@@ -30,7 +30,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such note.</summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_iCicloFirmaDocNotasInfo
-            Return SQLFunctions.FindBy(TableName, New CLS_iCicloFirmaDocNotasInfo With {.Id = Id}, ConnectionString).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_iCicloFirmaDocNotasInfo)(TableName, "Id", Id, ConnectionString)
         End Function
 
         ''' <summary>The notes of the document in the cycle that are not cancelled, oldest first.</summary>

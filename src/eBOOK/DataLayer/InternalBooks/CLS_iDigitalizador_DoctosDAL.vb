@@ -32,7 +32,7 @@ Namespace eBook.DataLayer.InternalBooks
 
         ''' <summary>Nothing when there is no such file.</summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_iDigitalizador_DoctosInfo
-            Return SQLFunctions.FindBy(TableName, New CLS_iDigitalizador_DoctosInfo With {.Id = Id}, ConnectionString, String.Format("{0}, {1} AS DOCUMENTO", ListColumns, DocumentColumn)).FirstOrDefault
+            Return SQLFunctions.FindFirst(Of CLS_iDigitalizador_DoctosInfo)(TableName, "Id", Id, ConnectionString, String.Format("{0}, {1} AS DOCUMENTO", ListColumns, DocumentColumn))
         End Function
 
         ''' <summary>The files (without their contents) of the document in the cycle for the signer group, not marked deleted.</summary>

@@ -72,10 +72,13 @@ Namespace Common.DataLayer.DataAccess.SQL
             Return ToEntities(Of T)(Run(sql, ConnectionString, Transaction, parameters))
         End Function
 
-        ''' <summary>The first row (by Id) whose column holds the value; Nothing when none does.</summary>
-        Friend Shared Function FindFirst(Of T As New)(TableName As String, Column As String, Value As Object, ConnectionString As String, Optional Columns As String = "*") As T
+        ''' <summary>
+        ''' The first row (by Id) whose column holds the value; Nothing when none does (a Nothing
+        ''' value finds none). Through the transaction when there is one.
+        ''' </summary>
+        Friend Shared Function FindFirst(Of T As New)(TableName As String, Column As String, Value As Object, ConnectionString As String, Optional Columns As String = "*", Optional Transaction As CLS_SqlCommandWithTransaction = Nothing) As T
             Dim sql As String = String.Format("SELECT {0} FROM {1} WHERE [{2}] = @Value ORDER BY Id", Columns, TableName, Column)
-            Return ToEntities(Of T)(SqlHelper.ExecuteDatatable(sql, ConnectionString, New SqlParameter("@Value", Value))).FirstOrDefault
+            Return ToEntities(Of T)(Run(sql, ConnectionString, Transaction, New List(Of SqlParameter) From {New SqlParameter("@Value", ToParameterValue(Value))})).FirstOrDefault
         End Function
 
         ''' <summary>Inserts the properties that are columns of the table, except the key; returns the new key.</summary>
