@@ -98,6 +98,8 @@ Public Class LibraryCopierTests
     <Fact>
     Public Sub CopyReportTakesItsHelpsAlongAndNamesItsBookTables()
         Using target As New Library, source As New Library
+            Book(target, "Compras")
+            Book(target, "Ventas")
             Book(source, "Ventas")
             Dim clientes = Help(source, "Clientes", "CLIENTES")
             Dim zonas = Help(source, "Zonas", "ZONAS")
@@ -107,8 +109,8 @@ Public Class LibraryCopierTests
             Dim chk As New CLS_ChkLibrary_BAL With {.ConnectionString = source.System}
 
             Dim copy = chk.CopyReport(id, "Ventas 2024", target.System, Nothing, False)
-            ' The listed book's name becomes its header table; the list stays in front.
-            Assert.Equal(books & vbCrLf & "SELECT * FROM HEADER1", Reports(target).GetReport(copy).SQLStatement)
+            ' The listed book's name becomes its header table in the target; the list stays in front.
+            Assert.Equal(books & vbCrLf & "SELECT * FROM HEADER2", Reports(target).GetReport(copy).SQLStatement)
             ' A help the target has (by description) is reused, a missing one is added.
             Dim helps As New CLS_HELP With {.ConnectionString = target.System}
             Assert.Equal({"2|Clientes", targetZonas & "|Zonas"}, Reports(target).GetReportVariables(copy).Select(Function(q) q.HelpId & "|" & helps.GetHelp(q.HelpId).Description))

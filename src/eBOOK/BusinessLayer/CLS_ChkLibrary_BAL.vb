@@ -195,7 +195,7 @@ Public Class CLS_ChkLibrary_BAL
             If overwrite = True Then
                 ReportInfo.SQLStatement = SQL
             Else 'Actualizo los libros 
-                ReportInfo.SQLStatement = Me.ReplaceSQLBooks(ReportInfo.SQLStatement)
+                ReportInfo.SQLStatement = New CLS_ChkLibrary_BAL With {.ConnectionString = NewConnectionString}.ReplaceSQLBooks(ReportInfo.SQLStatement)
             End If
             ' Id 0 makes CopyReport create a new report.
             ReportInfo.Id = 0
