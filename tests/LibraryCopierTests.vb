@@ -122,6 +122,19 @@ Public Class LibraryCopierTests
     End Sub
 
     <Fact>
+    Public Sub GetReportStringGivesACopiedBookItsOwnTablesWhenItsTableIsTaken()
+        Using target As New Library, source As New Library
+            Book(target, "Compras")
+            Book(target, "Ventas")
+            Book(source, "Ventas")
+            Book(source, "Inventario")
+
+            ' Inventario's HEADER2 and DETAIL2 are the target's Ventas tables: the copy gets its own.
+            Assert.Equal("SELECT * FROM HEADER3 H, DETAIL3 D", New CLS_ChkLibrary_BAL().GetReportString("select * from HEADER2 h, DETAIL2 d", source.System, target.System, True))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SaveMenuCopiesAnItemWithItsParentsWhenItsProgramIsInstalled()
         Using target As New Library, source As New Library
             Dim types As New CLS_OptionType

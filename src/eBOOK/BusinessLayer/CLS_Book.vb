@@ -98,6 +98,8 @@ Namespace eBook.BusinessLayer
                     If Template.Id <= 0 Then Template.Id = stored.TemplateId
                     If String.IsNullOrWhiteSpace(Book.HeaderTableName) Then Book.HeaderTableName = stored.HeaderTableName
                     If String.IsNullOrWhiteSpace(Book.DetailTableName) Then Book.DetailTableName = stored.DetailTableName
+                ElseIf Not String.IsNullOrWhiteSpace(Book.HeaderTableName) AndAlso GetBookId(Book.HeaderTableName) > 0 Then
+                    Book.HeaderTableName = Nothing : Book.DetailTableName = Nothing
                 End If
                 Template.ConnectionString = ConnectionString
                 Book.TemplateId = Template.Save()
