@@ -324,6 +324,22 @@ Public Class LibraryCopierTests
     End Sub
 
     <Fact>
+    Public Sub TaskListInsertedThenUpdatedKeepsItsStepsAndCopies()
+        Using target As New Library, source As New Library
+            Dim list As New Estuder.BusinessLayer.CLS_TaskList With {.Code = "CIERRE", .Name = "Cierre mensual", .ListDetail = New List(Of CLS_TaskItemInfo),
+                .MenuItems = {New CLS_MenuOptionInfo With {.Id = 8}}, .ItemDesc = {"uno"}, .ItemTypes = {1}, .ItemParams = {"p"}, .ItemPreProc = {Nothing}}
+            Dim id = list.InsertTaskList()
+            list.ItemDesc = {"uno bis"}
+            list.UpdateTaskList()
+
+            ' The steps stay under the list's new id, and are copied along with it.
+            Assert.Equal({id & "|uno bis"}, Rows("SELECT TaskListId, ItemDescription FROM TASKLIST_DET", source.Estuder))
+            Dim copied = CInt(New CLS_ChkLibrary_BAL().GetOrCreateTaskList(id, source.Estuder, target.Estuder, False))
+            Assert.Equal({copied & "|uno bis"}, Rows("SELECT TaskListId, ItemDescription FROM TASKLIST_DET", target.Estuder))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CleanUpsKeepOnlyTheListedOrCopiedElements()
         Using target As New Library
             Dim menus = Menu(target)

@@ -406,6 +406,7 @@ Namespace Estuder.BusinessLayer
 
                 _currentTaskList = New CLS_TaskListInfo With {.Code = Code, .Name = Name, .Description = Description, .IsSilenceMode = IsSilenceMode}
                 TaskListId = _TypeList.Insert(_currentTaskList)
+                Id = TaskListId
 
                 If TaskListId > 0 Then
                     ' The loop runs over _MenuItems, so ItemDesc, ItemTypes, ItemParams and
