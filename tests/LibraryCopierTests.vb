@@ -98,6 +98,8 @@ Public Class LibraryCopierTests
     <Fact>
     Public Sub CopyReportTakesItsHelpsAlongAndNamesItsBookTables()
         Using target As New Library, source As New Library
+            Book(target, "Compras")
+            Book(target, "Ventas")
             Book(source, "Ventas")
             Dim clientes = Help(source, "Clientes", "CLIENTES")
             Dim zonas = Help(source, "Zonas", "ZONAS")
@@ -107,8 +109,8 @@ Public Class LibraryCopierTests
             Dim chk As New CLS_ChkLibrary_BAL With {.ConnectionString = source.System}
 
             Dim copy = chk.CopyReport(id, "Ventas 2024", target.System, Nothing, False)
-            ' The listed book's name becomes its header table; the list stays in front.
-            Assert.Equal(books & vbCrLf & "SELECT * FROM HEADER1", Reports(target).GetReport(copy).SQLStatement)
+            ' The listed book's name becomes its header table in the target; the list stays in front.
+            Assert.Equal(books & vbCrLf & "SELECT * FROM HEADER2", Reports(target).GetReport(copy).SQLStatement)
             ' A help the target has (by description) is reused, a missing one is added.
             Dim helps As New CLS_HELP With {.ConnectionString = target.System}
             Assert.Equal({"2|Clientes", targetZonas & "|Zonas"}, Reports(target).GetReportVariables(copy).Select(Function(q) q.HelpId & "|" & helps.GetHelp(q.HelpId).Description))
@@ -116,6 +118,19 @@ Public Class LibraryCopierTests
             ' Overwriting takes the caller's statement.
             Assert.Equal("SELECT 1", Reports(target).GetReport(chk.CopyReport(id, "Ventas SQL", target.System, "SELECT 1", True)).SQLStatement)
             Assert.Equal("Error, el reporte que selecciono no existe en base de datos", Assert.Throws(Of Exception)(Function() chk.CopyReport(id + 1, "x", target.System, Nothing, False)).Message)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GetReportStringGivesACopiedBookItsOwnTablesWhenItsTableIsTaken()
+        Using target As New Library, source As New Library
+            Book(target, "Compras")
+            Book(target, "Ventas")
+            Book(source, "Ventas")
+            Book(source, "Inventario")
+
+            ' Inventario's HEADER2 and DETAIL2 are the target's Ventas tables: the copy gets its own.
+            Assert.Equal("SELECT * FROM HEADER3 H, DETAIL3 D", New CLS_ChkLibrary_BAL().GetReportString("select * from HEADER2 h, DETAIL2 d", source.System, target.System, True))
         End Using
     End Sub
 
@@ -305,6 +320,22 @@ Public Class LibraryCopierTests
             Assert.Equal(copied, CInt(chk.GetOrCreateTaskList(list, source.Estuder, target.Estuder, True)))
             Assert.Equal(2, Rows("SELECT Id FROM TASKLIST_HDR", target.Estuder).Length)
             Assert.Equal({other & "|Abrir", copied & "|Pólizas", copied & "|Balanza"}, Rows("SELECT TaskListId, ItemDescription FROM TASKLIST_DET ORDER BY Id", target.Estuder))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TaskListInsertedThenUpdatedKeepsItsStepsAndCopies()
+        Using target As New Library, source As New Library
+            Dim list As New Estuder.BusinessLayer.CLS_TaskList With {.Code = "CIERRE", .Name = "Cierre mensual", .ListDetail = New List(Of CLS_TaskItemInfo),
+                .MenuItems = {New CLS_MenuOptionInfo With {.Id = 8}}, .ItemDesc = {"uno"}, .ItemTypes = {1}, .ItemParams = {"p"}, .ItemPreProc = {Nothing}}
+            Dim id = list.InsertTaskList()
+            list.ItemDesc = {"uno bis"}
+            list.UpdateTaskList()
+
+            ' The steps stay under the list's new id, and are copied along with it.
+            Assert.Equal({id & "|uno bis"}, Rows("SELECT TaskListId, ItemDescription FROM TASKLIST_DET", source.Estuder))
+            Dim copied = CInt(New CLS_ChkLibrary_BAL().GetOrCreateTaskList(id, source.Estuder, target.Estuder, False))
+            Assert.Equal({copied & "|uno bis"}, Rows("SELECT TaskListId, ItemDescription FROM TASKLIST_DET", target.Estuder))
         End Using
     End Sub
 
