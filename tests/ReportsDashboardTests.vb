@@ -117,6 +117,8 @@ Public Class ReportsDashboardTests
             Dim report = New CLS_ReportBAL().Save(New CLS_ReportInfo With {.Name = "Suelto", .BookWorkSpaceId = book}, Nothing)
             Assert.Equal(String.Format("El Libro de WorkSpace '{0}' asociado con el Reporte '{1}', no existe.", book, report), Assert.Throws(Of Exception)(Function() ws.Delete(report)).Message)
             Assert.NotNull(New CLS_Book().GetBook(book))
+            Assert.Null(New CLS_ReportBAL().GetReport(0))
+            Assert.Equal(0, New CLS_ReportBAL().DeleteLogic(0))
             Assert.Equal("No se puede guardar un reporte nulo.", Assert.Throws(Of Exception)(Function() ws.Save(Nothing, Nothing, Sql)).Message)
             Assert.StartsWith("Error al Regenerar la Tabla del Reporte, ", Assert.Throws(Of Exception)(Sub() ws.ReBuildTable("SELECT Nada FROM Falta")).Message)
         End Using

@@ -21,7 +21,7 @@ Namespace eBook.BusinessLayer
         End Property
 
         Private Function Find(ByVal Filter As CLS_CONF_REPORTES) As CLS_ReportInfo
-            Dim row As CLS_CONF_REPORTES = CLS_CONF_REPORTES.FindBy(Filter, ConnectionString).FirstOrDefault(Function(r) r.Estatus <> CLS_CONF_REPORTES.Deleted)
+            Dim row As CLS_CONF_REPORTES = CLS_CONF_REPORTES.FindBy(Filter, ConnectionString).FirstOrDefault(Function(r) r.Estatus <> CLS_CONF_REPORTES.Deleted AndAlso (r.Id = Filter.Id OrElse String.Equals(r.Nombre, Filter.Nombre, StringComparison.OrdinalIgnoreCase)))
             If row Is Nothing Then Return Nothing
             Return New CLS_ReportInfo With {.Id = row.Id, .Name = row.Nombre, .Description = row.Descripcion, .SQLStatement = row.SentenciaSql,
                                             .ReportType = CType(row.Tipo, CLS_ReportInfo.eReportType), .BookWorkSpaceId = row.Tablero}
@@ -74,7 +74,7 @@ Namespace eBook.BusinessLayer
 
         ''' <summary>Marks the report deleted: no lookup finds it any more.</summary>
         Public Function DeleteLogic(ByVal ReportId As Integer) As Integer
-            Dim row As CLS_CONF_REPORTES = CLS_CONF_REPORTES.FindBy(New CLS_CONF_REPORTES With {.Id = ReportId}, ConnectionString).FirstOrDefault
+            Dim row As CLS_CONF_REPORTES = CLS_CONF_REPORTES.FindBy(New CLS_CONF_REPORTES With {.Id = ReportId}, ConnectionString).FirstOrDefault(Function(r) r.Id = ReportId)
             If row Is Nothing Then Return 0
             row.Estatus = CLS_CONF_REPORTES.Deleted
             Return row.Update(ConnectionString)
