@@ -1,4 +1,3 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace eBook.BusinessLayer
@@ -37,7 +36,7 @@ Namespace eBook.BusinessLayer
         ''' <summary>Id of the first help with this description; 0 when there is none.</summary>
         Public Function GetHelpId(ByVal Description As String) As Integer
             If String.IsNullOrEmpty(Description) Then Return 0
-            Dim help As CLS_TabEstInfo = SQLFunctions.FindFirst(Of CLS_TabEstInfo)("TAB_EST", "Description", Description, ConnectionString)
+            Dim help As CLS_TabEstInfo = FindBy(New CLS_TabEstInfo With {.Description = Description}).FirstOrDefault
             Return If(help Is Nothing, 0, help.Id)
         End Function
 

@@ -1,4 +1,3 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 
@@ -24,13 +23,13 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' <summary>The screen with this key; Nothing when there is none.</summary>
         Public Function GetEntityObject(ByVal Clave As String) As CLS_IntegradorConfigInfo
             If String.IsNullOrEmpty(Clave) Then Return Nothing
-            Return SQLFunctions.FindFirst(Of CLS_IntegradorConfigInfo)("IntegradorConfig", "Clave", Clave, ConnectionString)
+            Return mDal.FindBy(New CLS_IntegradorConfigInfo With {.Clave = Clave}).FirstOrDefault
         End Function
 
         ''' <summary>Adds the screen (Id 0) or rewrites it; returns its Id.</summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_IntegradorConfigInfo
             If Id <= 0 Then Return Nothing
-            Return SQLFunctions.FindFirst(Of CLS_IntegradorConfigInfo)("IntegradorConfig", "Id", Id, ConnectionString)
+            Return mDal.FindBy(New CLS_IntegradorConfigInfo With {.Id = Id}).FirstOrDefault
         End Function
 
         ''' <summary>0 when there is no screen with that key.</summary>

@@ -1,4 +1,3 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace eBook.BusinessLayer.InternalBooks
@@ -67,7 +66,7 @@ Namespace eBook.BusinessLayer.InternalBooks
             Dim book As CLS_BookInfo = New CLS_Book().GetBook(BookName)
             If book Is Nothing Then Return 0
             Dim helps As New CLS_HELP
-            Dim help As CLS_TabEstInfo = If(SQLFunctions.FindFirst(Of CLS_TabEstInfo)("TAB_EST", "Description", Description, helps.ConnectionString),
+            Dim help As CLS_TabEstInfo = If(helps.FindBy(New CLS_TabEstInfo With {.Description = Description}).FirstOrDefault,
                                             New CLS_TabEstInfo With {.Description = Description, .Code = String.Format("HELP_{0}_{1}", Description, book.Id)})
             help.TableName = book.HeaderTableName
             help.Field1 = Fields(0) : help.Header1 = Headers(0)
