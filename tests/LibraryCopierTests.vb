@@ -168,6 +168,30 @@ Public Class LibraryCopierTests
     End Sub
 
     <Fact>
+    Public Sub SaveMenuPointsABookOptionAtTheTargetsBookCopyingAMissingOne()
+        Using target As New Library, source As New Library
+            Dim types As New CLS_OptionType
+            types.ConnectionString = target.Estuder : types.Save(New CLS_OptionTypeInfo With {.OptionType = "OPL"})
+            types.ConnectionString = source.Estuder
+            Dim bookType = types.Save(New CLS_OptionTypeInfo With {.OptionType = "OPL"})
+            Book(target, "Compras")
+            Book(target, "Ventas")
+            Dim menus = Menu(source)
+            Dim root = menus.SaveItem(New CLS_MenuInfo With {.Code = "1", .ProgramCode = "VTA", .IsActive = True}, Nothing)
+            Dim items = {"Ventas", "Almacen"}.Select(Function(name, i) menus.SaveItem(New CLS_MenuInfo With {.ParentId = root, .Code = "1" & Chr(97 + i), .IsActive = True},
+                New CLS_MenuOptionInfo With {.ItemType = bookType, .ShortDescription = name, .LongDescription = CStr(Book(source, name)), .Parameters = String.Empty})).ToArray
+            InstallProgram(target, "VTA")
+            Dim chk = Copier(source)
+
+            Dim copied = items.Select(Function(item) CInt(chk.SaveMenu(item, source.Config, target.Config, False))).ToArray
+            ' Ventas opens the target's own book; Almacen, which only the source had, its new copy.
+            Dim targetBooks As New CLS_Book With {.ConnectionString = target.System}
+            Assert.Equal(3, targetBooks.GetId("Almacen"))
+            Assert.Equal({copied(0) & "|2", copied(1) & "|3"}, Rows("SELECT MenuId, LongDescription FROM MENU_FILE ORDER BY MenuId", target.Estuder))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SaveRibbonCopiesAnItemWithItsPageGroupAndMenuItem()
         Using target As New Library, source As New Library
             Dim menus = Menu(source)

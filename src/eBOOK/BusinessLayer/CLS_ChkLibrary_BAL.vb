@@ -1192,10 +1192,7 @@ Public Class CLS_ChkLibrary_BAL
                 End If
                 Dim report As Boolean
 
-                bk.VerifyBookStruct(info, tem, report)
-                ' Returns the id looked up before VerifyBookStruct. The Name overload returns
-                ' VerifyBookStruct's own result instead.
-                Return bokid
+                Return bk.VerifyBookStruct(info, tem, report)
             End If
 
         Catch ex As Exception
