@@ -91,6 +91,12 @@ Public Class LibraryCopierTests
         Return New CLS_ChkLibrary_BAL With {.Menus = SqlHelper.ExecuteDatatable("SELECT Id, ParentId, Code FROM MENU", Source.Estuder)}
     End Function
 
+    ''' <summary>Saves the option type in both libraries; answers the source's id.</summary>
+    Private Shared Function OptionType(Target As Library, Source As Library, Code As String) As Integer
+        Call New CLS_OptionType With {.ConnectionString = Target.Estuder}.Save(New CLS_OptionTypeInfo With {.OptionType = Code})
+        Return New CLS_OptionType With {.ConnectionString = Source.Estuder}.Save(New CLS_OptionTypeInfo With {.OptionType = Code})
+    End Function
+
     Private Shared Sub InstallProgram(Library As Library, ProgramCode As String)
         Call New CLS_SatelliteBAL With {.ConnectionString = Library.System}.RegisterSatellite(ProgramCode, "1.0")
     End Sub
@@ -137,10 +143,7 @@ Public Class LibraryCopierTests
     <Fact>
     Public Sub SaveMenuCopiesAnItemWithItsParentsWhenItsProgramIsInstalled()
         Using target As New Library, source As New Library
-            Dim types As New CLS_OptionType
-            types.ConnectionString = target.Estuder : types.Save(New CLS_OptionTypeInfo With {.OptionType = "AR"})
-            types.ConnectionString = source.Estuder
-            Dim reportType = types.Save(New CLS_OptionTypeInfo With {.OptionType = "AR"})
+            Dim reportType = OptionType(target, source, "AR")
             Report(target, "Otro", "select 1")
             Dim ventas = Report(source, "Ventas", "select * from ventas")
             Dim menus = Menu(source)
@@ -170,10 +173,7 @@ Public Class LibraryCopierTests
     <Fact>
     Public Sub SaveMenuPointsABookOptionAtTheTargetsBookCopyingAMissingOne()
         Using target As New Library, source As New Library
-            Dim types As New CLS_OptionType
-            types.ConnectionString = target.Estuder : types.Save(New CLS_OptionTypeInfo With {.OptionType = "OPL"})
-            types.ConnectionString = source.Estuder
-            Dim bookType = types.Save(New CLS_OptionTypeInfo With {.OptionType = "OPL"})
+            Dim bookType = OptionType(target, source, "OPL")
             Book(target, "Compras")
             Book(target, "Ventas")
             Dim menus = Menu(source)
