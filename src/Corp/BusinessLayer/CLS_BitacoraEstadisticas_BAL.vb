@@ -141,6 +141,8 @@ Public Class CLS_BitacoraEstadisticas_BAL
                 ' throws.
                 If service.State = ServiceModel.CommunicationState.Opened Then
                     service.Close()
+                Else
+                    service.Abort()
                 End If
             End Try
         Catch ex As Exception
