@@ -26,6 +26,7 @@ Public Class CLS_OptionType
     ''' <param name="ConnectionString">Cadena de conección</param>
     Public Sub New(ConnectionString As String)
         mdl = New LORVAVEX.MINETRA.CoreFoundation.Estuder.DataLayer.CLS_EXEC02(ConnectionString)
+        mstrConnectionString = ConnectionString
     End Sub
 
     Public Function GetEntityObject(Id As Integer) As EntityObjects.CLS_OptionTypeInfo
