@@ -112,7 +112,7 @@ Public Class TaskListRibbonTests
     <Fact>
     Public Sub RunningAListKeepsSessionVariablesStatusAndLogs()
         Using db As New TestDatabase
-            Dim id = NewList(Item("Abrir", 8, InputVariables:="empresa='ACME';copia=gUsuario;"), Item("Cerrar", 9, InputVariables:="nota='a=b';")).SaveTaskList()
+            Dim id = NewList(Item("Abrir", 8, InputVariables:="empresa='ACME';copia=gUsuario;"), Item("Cerrar", 9, InputVariables:="nota='a=b';vacio=;")).SaveTaskList()
             Dim list As New CLS_TaskList(id)
             Assert.Equal(0, list.SessionId)
 
@@ -129,6 +129,7 @@ Public Class TaskListRibbonTests
             ' An '=' inside a literal is kept as LiteralEndOfLine.
             list.Pre_ProcessTask_Item(1)
             Assert.Equal("a&&b", SessionVar(db, "nota"))
+            Assert.Equal("", SessionVar(db, "vacio"))
             Assert.Equal(-1, list.Pre_ProcessTask_Item(2))
 
             Dim status As String = Nothing, lastRun As Date

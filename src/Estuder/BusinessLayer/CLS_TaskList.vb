@@ -755,7 +755,7 @@ Namespace Estuder.BusinessLayer
                                     ' its first and last characters removed. Any other value names
                                     ' an existing session variable, whose content is copied into
                                     ' varstep.
-                                    If buffer2(1).Substring(0, 1) = LiteralInstruction Then
+                                    If buffer2(1).Length > 0 AndAlso buffer2(1).Substring(0, 1) = LiteralInstruction Then
                                         Try
                                             ' A one-character literal makes Substring fail, so the
                                             ' value becomes an empty string instead of aborting
