@@ -356,6 +356,9 @@ Namespace eBook.BusinessLayer
                                 Next
                             End If
                             uSaved = daDocumentDET.Update(False)
+                            If uSaved < 0 Then
+                                Return uSaved
+                            End If
                             'Estudios: Document Key-Fields Backup
                             Try
                                 CLS_IDRELACIONAL.Save(bsBookInfo.Id, max)
