@@ -170,6 +170,7 @@ Public Class CLS_CRM
 
         Catch ex As Exception
             Console.WriteLine("Error estableciendo numero de docto en maestro_crm" & ex.Message)
+            Throw
 
         End Try
     End Sub
