@@ -322,7 +322,7 @@ Public Class RecordDataTests
         Assert.Equal(2, CLS_DBF_INTERFACE.getDBFTable("clientes.dbf", Folder).Rows.Count)
         Assert.Null(CLS_DBF_INTERFACE.getDBFTable(" ", Folder))
         Assert.Null(CLS_DBF_INTERFACE.getDBFTable("clientes", ""))
-        Assert.Null(CLS_DBF_INTERFACE.getDBFTable("proveedores", Folder))
+        Assert.Throws(Of FileNotFoundException)(Function() CLS_DBF_INTERFACE.getDBFTable("proveedores", Folder))
     End Sub
 
     <Fact>

@@ -13,8 +13,8 @@ Public Class CLS_DBF_INTERFACE
 
         Catch ex As Exception
             Console.WriteLine(ea.aox(1960362432) & ex.TargetSite.Name & ea.aox(1960339782) & ex.Message)
-            ' Callers get Nothing for both failures and missing input, and cannot tell them apart.
-            Return Nothing
+            ' Failures are passed on to the caller; only missing input returns Nothing.
+            Throw
         End Try
     End Function
 End Class
