@@ -1,5 +1,6 @@
 Imports System.Windows.Forms
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+Imports LORVAVEX.PROCNASA
 Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.PROCNASA.DATAACCESS
 Namespace eBook.BusinessLayer
@@ -21,7 +22,7 @@ Namespace eBook.BusinessLayer
       _lastRow = 1
 
       Try
-        Dim sq As String = ea.aox(1960376320) & bookCode & ea.aox(1960376378) & templatecode & ea.aox(1960376407) & bookname & ea.aox(1960376417)
+        Dim sq As String = ea.aox(1960376320) & bookCode & ea.aox(1960376378) & templatecode & ea.aox(1960376407) & sqlEscape(bookname) & ea.aox(1960376417)
         p.SetDataAdapter_(sq)
         p.DataAdapter.Fill(Templateinfo, ea.aox(1960376443))
         n = Templateinfo.Tables(ea.aox(1960376443)).Rows.Count
@@ -51,6 +52,7 @@ Namespace eBook.BusinessLayer
         End If
       Catch ex As Exception
         MessageBox.Show(ea.aox(1960377329) & ex.Message)
+        resetConf()
       End Try
     End Sub
 
@@ -85,7 +87,7 @@ Namespace eBook.BusinessLayer
         If n > 0 Then
           _WorkSheetName = Templateinfo.Tables(ea.aox(1960376443)).Rows(0).Item(ea.aox(1960377216)).ToString.Trim
           _BookName = Templateinfo.Tables(ea.aox(1960376443)).Rows(0).Item(ea.aox(1960377245)).ToString.Trim
-          _bookCode = bookCode
+          _bookCode = aux
           _templateCode = templatecode
           _lastImportDate = CDate(Templateinfo.Tables(ea.aox(1960376443)).Rows(0).Item(ea.aox(1960377262)))
           _lastFileImported = CStr(Templateinfo.Tables(ea.aox(1960376443)).Rows(0).Item(ea.aox(1960377277)))
@@ -108,6 +110,7 @@ Namespace eBook.BusinessLayer
         End If
       Catch ex As Exception
         MessageBox.Show(ea.aox(1960377031) & ex.Message)
+        resetConf()
       End Try
     End Sub
     Private _lastImportDate As Date
@@ -203,16 +206,28 @@ Namespace eBook.BusinessLayer
     End Property
     Public Sub saveConf()
       Try
-        Dim sq As String = ea.aox(1960376832) & _bookCode & ea.aox(1960376892) & _templateCode & ea.aox(1960376905) & _BookName & ea.aox(1960376931)
+        Dim sq As String = ea.aox(1960376832) & _bookCode & ea.aox(1960376892) & _templateCode & ea.aox(1960376905) & sqlEscape(_BookName) & ea.aox(1960376931)
         Dim sqVal As String = ea.aox(1960376938)
         Dim i As Integer
         For i = 1 To _IncludeColumn.Length
-          sq = sq & sqVal & _bookCode & ea.aox(1960377500) & _templateCode & ea.aox(1960375798) & _WorkSheetName & ea.aox(1960375805) & _BookName & ea.aox(1960375555) & _lastFileImported & ea.aox(1960375805) & _IncludeColumn(i - 1) & ea.aox(1960375805) & _ColumnName(i - 1) & ea.aox(1960375805) & _ColumnType(i - 1) & ea.aox(1960375583)
+          sq = sq & sqVal & _bookCode & ea.aox(1960377500) & _templateCode & ea.aox(1960375798) & sqlEscape(_WorkSheetName) & ea.aox(1960375805) & sqlEscape(_BookName) & ea.aox(1960375555) & sqlEscape(_lastFileImported) & ea.aox(1960375805) & sqlEscape(_IncludeColumn(i - 1)) & ea.aox(1960375805) & sqlEscape(_ColumnName(i - 1)) & ea.aox(1960375805) & sqlEscape(_ColumnType(i - 1)) & ea.aox(1960375583)
         Next
         SqlHelper.ExecuteNonQuery(sq, CONFIG.SystemConnectionString)
       Catch ex As Exception
         MessageBox.Show(ea.aox(1960375589) & ex.Message)
       End Try
+    End Sub
+    Private Sub resetConf()
+      _WorkSheetName = String.Empty
+      _BookName = String.Empty
+      ReDim _IncludeColumn(0)
+      ReDim _ColumnName(0)
+      ReDim _ColumnType(0)
+      _ColumnCode = Nothing
+      _bookCode = -1
+      _templateCode = -1
+      _lastImportDate = Nothing
+      _lastFileImported = Nothing
     End Sub
     Public Shared Function getConfigInfo(templateId As Integer) As DataTable
       Dim dt As DataTable
@@ -234,7 +249,7 @@ Namespace eBook.BusinessLayer
           Dim sq As String = ea.aox(1960375551) & templateId & ea.aox(1960326841)
           Dim sg As String = ea.aox(1960376938)
           For i = 1 To dt.Rows.Count
-            sq = sq & sg & ea.aox(1960375358) & templateId & ea.aox(1960375798) & dt.Rows(i - 1).Item(ea.aox(1960377216)).ToString.Trim & ea.aox(1960375365) & dt.Rows(i - 1).Item(ea.aox(1960377277)).ToString.Trim & ea.aox(1960375805) & dt.Rows(i - 1).Item(ea.aox(1960377291)).ToString.Trim & ea.aox(1960375805) & dt.Rows(i - 1).Item(ea.aox(1960377309)).ToString.Trim & ea.aox(1960375805) & dt.Rows(i - 1).Item(ea.aox(1960377327)).ToString.Trim & ea.aox(1960375583)
+            sq = sq & sg & ea.aox(1960375358) & templateId & ea.aox(1960375798) & sqlEscape(dt.Rows(i - 1).Item(ea.aox(1960377216)).ToString.Trim) & ea.aox(1960375365) & sqlEscape(dt.Rows(i - 1).Item(ea.aox(1960377277)).ToString.Trim) & ea.aox(1960375805) & sqlEscape(dt.Rows(i - 1).Item(ea.aox(1960377291)).ToString.Trim) & ea.aox(1960375805) & sqlEscape(dt.Rows(i - 1).Item(ea.aox(1960377309)).ToString.Trim) & ea.aox(1960375805) & sqlEscape(dt.Rows(i - 1).Item(ea.aox(1960377327)).ToString.Trim) & ea.aox(1960375583)
           Next
           SqlHelper.ExecuteNonQuery(sq, CONFIG.SystemConnectionString)
           ir = 0
