@@ -188,7 +188,7 @@ Namespace eBook.BusinessLayer
 
                 If fi.Exists Then
 
-                    Dim TargetStream As New System.IO.FileStream(fi.FullName, System.IO.FileMode.Open,
+                    Using TargetStream As New System.IO.FileStream(fi.FullName, System.IO.FileMode.Open,
                                                         System.IO.FileAccess.Read)
 
                     ' The buffer is sized from the stream length. CInt throws an overflow for
@@ -212,6 +212,7 @@ Namespace eBook.BusinessLayer
                     FileAttachInfo.ContentType = fi.Extension
                     'Guarda el archivo y la información en la base de datos
                     TargetStream.Close()
+                    End Using
 
                     Return Save(FileAttachInfo)
 
