@@ -83,11 +83,14 @@ Public Class InternalBooksTests
             Assert.Equal(2, CLS_InternalBook_StructVerification.VerifyBookStruct(answers.BookName, answers.BookDescription, answers.GetTemplateFieldStruct, answers.Version, True, created))
             Assert.True(created)
             Dim book = New CLS_Book().GetBook(answers.BookName)
-            Assert.Equal({"AgendaResptasReporte", "AgendaResptasReporte_HIS", "Config. Respuestas Reportes Agenda"}, {book.HeaderTableName, book.DetailTableName, book.Description})
+            Assert.Equal({"AgendaResptasReporte", "AgendaResptasReporte_HIS", "Config. Respuestas Reportes Agenda", "eBook"}, {book.HeaderTableName, book.DetailTableName, book.Description, book.ModuleName})
             Assert.True({"Code_Resp", "Code_Report", "Code_Sch", "IdInstancia", "IdDetInstancia"}.All(Function(c) DAL.Functions.getTableSchema(book.HeaderTableName).Columns.Contains(c)))
             Assert.Equal(0, CLS_InternalBook_StructVerification.VerifyBookStruct(answers.BookName, answers.BookDescription, answers.GetTemplateFieldStruct, answers.Version, True, created))
             Assert.False(created)
             Assert.Equal(1L, Scalar(db, "SELECT COUNT(*) FROM CONF_BLOQ"))
+            SqlHelper.ExecuteNonQuery("UPDATE TEMPLATES SET Version = '1.0.9' WHERE Id = @Id", db.ConnectionString, New SqlParameter("@Id", book.TemplateId))
+            CLS_InternalBook_StructVerification.VerifyBookStruct(answers.BookName, answers.BookDescription, answers.GetTemplateFieldStruct, "1.0.10", True, created)
+            Assert.Equal("1.0.10", New CLS_Template(book.TemplateId).Version)
 
             Dim loose As New CLS_TiposDeCuentaBAL
             CLS_InternalBook_StructVerification.VerifyBookStruct("Suelto", "Sin tablas fijas", loose.GetTemplateFieldStruct, "", False, created)

@@ -198,7 +198,7 @@ Namespace eBOOK.BusinessLayer
                             .Fields = Fields
                             ' Si la version del libro interno en el template en blanco o es menor a la estructura del libro interno
                             ' actualizar la version
-                            If String.IsNullOrEmpty(BookVersion) OrElse String.Compare(BookVersion, template.Version, True) > 0 Then
+                            If String.IsNullOrEmpty(BookVersion) OrElse CompareVersion(BookVersion, template.Version) > 0 Then
                                 template.Version = BookVersion
                                 ' Actualizar el template
                                 template.Save()
@@ -246,8 +246,8 @@ Namespace eBOOK.BusinessLayer
                             .HeaderTableName = BookName
                             .DetailTableName = BookName & "_HIS"
                         End If
-                        _book.Save(ebookinfo)
                         .ModuleName = "eBook"
+                        _book.Save(ebookinfo)
                     End With
 
                     ' Tercero crear las tablas
@@ -256,6 +256,12 @@ Namespace eBOOK.BusinessLayer
 
                 End If
             End If
+        End Function
+
+        Private Shared Function CompareVersion(ByVal a As String, ByVal b As String) As Integer
+            Dim versionA As System.Version = Nothing, versionB As System.Version = Nothing
+            If System.Version.TryParse(a, versionA) AndAlso System.Version.TryParse(b, versionB) Then Return versionA.CompareTo(versionB)
+            Return String.Compare(a, b, True)
         End Function
 
 
