@@ -125,7 +125,7 @@ Public Class CLS_RH_APOYO_CAMPUS
             With oField
                 .Coord_X = 5
                 .Coord_Y = 105
-                .Description = "Cargo jerarquico"
+                .Description = "Oculto"
                 ' OCULTO is the only radio button here. It takes the sixth grid slot (Y 105,
                 ' TabIndex 20) and has Letter N.
                 .FieldName = "OCULTO"
