@@ -118,7 +118,7 @@ Namespace eBook.BusinessLayer
                 ' Status is optional. Its tab stop of 16 puts it last in tab order.
                 _Template_Fields = New CLS_Template_Fields
                 _Template_Fields.Coord_X = 5
-                _Template_Fields.Coord_Y = 5
+                _Template_Fields.Coord_Y = 85
                 _Template_Fields.Description = "Estado del registro"
                 _Template_Fields.FieldName = "Status"
                 _Template_Fields.FieldType = "Integer"
