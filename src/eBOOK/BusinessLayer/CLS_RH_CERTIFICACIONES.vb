@@ -70,7 +70,7 @@ Namespace eBook.BusinessLayer
                 _Template_Fields = New CLS_Template_Fields
                 _Template_Fields.Coord_X = 5
                 _Template_Fields.Coord_Y = 25
-                _Template_Fields.Description = "Clave Area"
+                _Template_Fields.Description = "Clave Certificacion"
                 _Template_Fields.FieldName = "CveCertificacion"
                 _Template_Fields.FieldType = "Integer"
                 _Template_Fields.isMandatory = True
@@ -88,7 +88,7 @@ Namespace eBook.BusinessLayer
                 _Template_Fields.Coord_Y = 45
                 _Template_Fields.Description = "Fecha Inicio"
                 _Template_Fields.FieldName = "FechaInicio"
-                _Template_Fields.FieldType = "Integer"
+                _Template_Fields.FieldType = "Date"
                 _Template_Fields.isMandatory = True
                 _Template_Fields.Length = 250
                 _Template_Fields.Letter = String.Empty
