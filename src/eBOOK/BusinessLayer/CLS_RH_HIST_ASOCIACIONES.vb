@@ -55,7 +55,7 @@ Namespace eBook.BusinessLayer
                 I.Coord_Y = 25
                 I.Description = ICONZ._ASOCIACIONES
                 I.FieldName = "Nombre_Asociacion"
-                I.FieldType = Constantes.TipoCampo.Numero
+                I.FieldType = Constantes.TipoCampo.Caracter
                 I.isMandatory = True
                 I.Length = 250
                 I.Letter = String.Empty
