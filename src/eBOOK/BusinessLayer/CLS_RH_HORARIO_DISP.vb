@@ -84,7 +84,7 @@ Namespace eBook.BusinessLayer
                 I.Coord_Y = 65
                 I.Description = ICONZ._TIPO_PROGRAMA
                 I.FieldName = "Tipo_Programa"
-                I.FieldType = Constantes.TipoCampo.FechaHora
+                I.FieldType = Constantes.TipoCampo.Caracter
                 I.isMandatory = False
                 I.Length = 50
                 I.Letter = String.Empty
