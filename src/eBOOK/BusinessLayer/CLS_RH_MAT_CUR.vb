@@ -75,7 +75,7 @@ Namespace eBook.BusinessLayer
                 I.Letter = "I"
                 I.Read_Only = False
                 I.SectionType = "E"c
-                I.TabIndex = 4
+                I.TabIndex = 8
                 Struct.Add(I)
 
 
