@@ -84,7 +84,7 @@ Namespace eBook.BusinessLayer
                 field.FieldName = "ENTIDNOMBRE"
                 field.FieldType = Constantes.clAlfa250
                 field.isMandatory = True
-                field.Length = 50
+                field.Length = 250
                 field.Letter = String.Empty
                 field.Read_Only = False
                 field.SectionType = "E"
