@@ -57,7 +57,7 @@ Public Class CLS_SESS_VARS
         Try
             Dim aries As New eBOOK.DataLayer.CLS_SESSVARS_DET(mSessionId, varName)
             ' A Session_Id above 0 is the sign that a row was loaded for this name. When an
-            ' exception is thrown, found keeps the caller's value.
+            ' exception is thrown, found is set to False.
             If aries.Session_Id > 0 Then
                 found = True
                 Return aries.Var_Value
@@ -67,6 +67,7 @@ Public Class CLS_SESS_VARS
             End If
         Catch ex As Exception
             Console.WriteLine(ea.aox(1960379078) + ex.TargetSite.Name + ea.aox(1960339782) + ex.Message)
+            found = False
             Return String.Empty
         End Try
     End Function
@@ -85,8 +86,10 @@ Public Class CLS_SESS_VARS
                 aries.Insert()
             End If
             aries = Nothing
+            Return True
         Catch ex As Exception
             Console.WriteLine(ea.aox(1960379126) + ex.TargetSite.Name + ea.aox(1960339782) + ex.Message)
+            Return False
         End Try
     End Function
 
