@@ -56,6 +56,8 @@ Public Class TemplateFieldCollectionTests
         Assert.Null(CLS_Template_Field_Collection.getBaseFields(c))
         Assert.Null(CLS_Template_Field_Collection.getMadatoryFields(c))
         Assert.Null(CLS_Template_Field_Collection.SortFieldsByTabIndex(New CLS_Template_Field_Collection))
+        Dim twins As New CLS_Template_Field_Collection From {Field("A", tab:=1), Field("A", tab:=1)}
+        Assert.Equal(2, CLS_Template_Field_Collection.SortFieldsByTabIndex(twins).Cast(Of CLS_Template_Fields).Distinct.Count)
         c(0).BaseField = 2
         c(2).BaseField = 1
         c(1).isMandatory = True

@@ -635,14 +635,14 @@ Namespace eBOOK.BusinessLayer
                     Next
 
                     ' The DataTable carries only the name and tab index. Each sorted row is
-                    ' matched back to its field by trimmed, case-insensitive name plus equal
-                    ' TabIndex.
+                    ' matched back to the first field not yet taken with the same trimmed,
+                    ' case-insensitive name and equal TabIndex.
                     rows = table.Select(String.Empty, "TabIndex", DataViewRowState.CurrentRows)
 
                     If rows.Length > 0 Then
                         For Each r As DataRow In rows
                             For Each fld As CLS_Template_Fields In Fields
-                                If r("FieldName").ToString.Trim.ToUpper = fld.FieldName.Trim.ToUpper AndAlso r("TabIndex") = fld.TabIndex Then
+                                If r("FieldName").ToString.Trim.ToUpper = fld.FieldName.Trim.ToUpper AndAlso r("TabIndex") = fld.TabIndex AndAlso net.IndexOf(fld) < 0 Then
                                     net.Add(fld)
                                     Exit For
                                 End If
