@@ -290,7 +290,7 @@ Namespace eBook.BusinessLayer
                 field.Coord_X = 5
                 field.Coord_Y = 105
                 field.Description = "Descripción del servicio/Producto"
-                field.FieldName = "caracteristicas_servicio"
+                field.FieldName = "Descripcion_servicio"
                 field.FieldType = CLS_Template_Fields.TipoMemo
                 field.isMandatory = True
                 field.Length = 250
