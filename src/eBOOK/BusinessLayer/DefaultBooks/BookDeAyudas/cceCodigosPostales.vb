@@ -146,6 +146,7 @@ Namespace eBook.BusinessLayer.DefaultBooks.BookDeAyudas
                 Next
                 ' All new rows are written in one Update after the loop.
                 _Dataset.Update()
+                FillHelpBook = True
             End If
         End Function
 
