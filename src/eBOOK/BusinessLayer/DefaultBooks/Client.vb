@@ -1121,6 +1121,7 @@ Public Class Client
             field.Read_Only = False
             field.SectionType = "E"
             field.TabIndex = 165
+            FieldCollection.Add(field)
 
             field = New eBook.BusinessLayer.CLS_Template_Fields()
             field.Description = "Comentarios"
