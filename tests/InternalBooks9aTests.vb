@@ -53,6 +53,7 @@ Public Class InternalBooks9aTests
                 .SourceRelationships = New List(Of CLS_FIELDRELATION) From {Relation("Cliente", "Cliente")}}
             Dim id = import.Save()
             Assert.True(id > 0)
+            import.Save()
 
             Dim loaded As New CLS_HEADERDETAILBOOKIMPORT(id)
             Assert.Equal({header, detail, source}, {loaded.HeaderBook, loaded.DetailBook, loaded.ImportBook})

@@ -294,7 +294,9 @@ Namespace eBook.BusinessLayer.InternalBooks
                         ' Id 0 means the configuration has not been stored yet, so it is inserted.
                         ' Any other Id updates the existing record.
                         If Id = 0 Then
-                            Return .Insert
+                            Dim InsertResult As Integer = .Insert
+                            Id = .Id
+                            Return InsertResult
                         Else
                             Return .Update
                         End If
