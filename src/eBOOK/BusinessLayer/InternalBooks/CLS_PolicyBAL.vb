@@ -344,7 +344,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 m_Field.Coord_Y = 25
                 m_Field.Description = "Descripcion"
                 m_Field.FieldName = "Descripcion"
-                m_Field.FieldType = enumCoreSQLDataTypes.dtSQLFecha
+                m_Field.FieldType = enumCoreSQLDataTypes.dtString
                 m_Field.isMandatory = True                                          'Obligatoria
                 m_Field.Length = 50                                                 'Longitud
                 m_Field.Letter = String.Empty                                                'Letra asignada
@@ -372,7 +372,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 m_Field.Coord_Y = 65
                 m_Field.Description = "Fecha"
                 m_Field.FieldName = "Fecha"
-                m_Field.FieldType = enumCoreSQLDataTypes.dtSQLNumeric_int
+                m_Field.FieldType = enumCoreSQLDataTypes.dtSQLFecha
                 m_Field.isMandatory = True                                          'Obligatoria
                 m_Field.Length = 50                                                 'Longitud
                 m_Field.Letter = "F"                                                'Letra asignada
@@ -386,7 +386,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 m_Field.Coord_Y = 85
                 m_Field.Description = "FolioPoliza"
                 m_Field.FieldName = "FolioPoliza"
-                m_Field.FieldType = enumCoreSQLDataTypes.dtSQLFecha
+                m_Field.FieldType = enumCoreSQLDataTypes.dtSQLNumeric_int
                 m_Field.isMandatory = True                                          'Obligatoria
                 m_Field.Length = 50                                                 'Longitud
                 m_Field.Letter = "G"                                                'Letra asignada
