@@ -98,7 +98,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 m_Field.Coord_Y = 65
                 m_Field.Description = "Fecha"
                 m_Field.FieldName = "Fecha"
-                m_Field.FieldType = enumCoreSQLDataTypes.dtSQLNumeric_int
+                m_Field.FieldType = enumCoreSQLDataTypes.dtSQLFecha
                 m_Field.isMandatory = True                                          'Obligatoria
                 m_Field.Length = 50                                                 'Longitud
                 m_Field.Letter = "G"                                                'Letra asignada
