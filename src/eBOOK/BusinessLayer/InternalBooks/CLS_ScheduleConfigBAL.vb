@@ -400,7 +400,7 @@ Namespace eBook.BusinessLayer.InternalBooks
                 .Length = 50
                 .Read_Only = False
                 .SectionType = "E"
-                .TabIndex = 45
+                .TabIndex = 47
                 Template.Add(field)
             End With
 
