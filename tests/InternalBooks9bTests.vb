@@ -187,8 +187,9 @@ Public Class InternalBooks9bTests
     Public Sub FilterStringQuotesTextAndDropsDatesThatAreNotDates()
         Dim conditions = {Condition("Nombre", "CARACTER", "Like", "Ana"), Condition("Alta", "FECHA", ">", "2024-01-31"), Condition("Baja", "FECHA", "<", "ayer", "OR"),
             Condition("Nota", "MEMO", "=", "l'x", "OR"), Condition("Vacio", "CARACTER", "=", String.Empty)}
-        Assert.Equal("([Nombre] Like '%Ana%' AND [Alta] > '%2024-01-31%' OR [Nota] = 'l''x')", CLS_TemplateFilters.GenerateFilterString(conditions))
+        Assert.Equal("([Nombre] Like '%Ana%' AND [Alta] > '2024-01-31' OR [Nota] = 'l''x')", CLS_TemplateFilters.GenerateFilterString(conditions))
         Assert.Equal("(Nombre Like '%Ana%')", CLS_TemplateFilters.GenerateFilterString({conditions(0)}, False))
+        Assert.Throws(Of Exception)(Function() CLS_TemplateFilters.GenerateFilterString({Condition("Importe", "NUMERICO", ">", "cien")}))
         Assert.Equal(String.Empty, CLS_TemplateFilters.GenerateFilterString(New List(Of CLS_TemplateFilters_Detail)))
     End Sub
 

@@ -333,9 +333,12 @@ Public Class CLS_TemplateFilters : Inherits CLS_InternalBook
                                 If Express.FieldBookType = "FECHA" Then
                                     If IsDate(Express.DefValue) Then
                                         'La fecha se uso para Tablas y Plantillas por eso este string
-                                        parteString = IIf(UseBrackets, "[", String.Empty) & Express.FieldName & IIf(UseBrackets, "] ", " ") & Express.Operator & " '%" & IIf(Express.Ask = False, EscapeLiteral(Express.DefValue), Express.VariableName.Trim()) & "%'"
+                                        parteString = IIf(UseBrackets, "[", String.Empty) & Express.FieldName & IIf(UseBrackets, "] ", " ") & Express.Operator & " '" & IIf(Express.Ask = False, EscapeLiteral(Express.DefValue), Express.VariableName.Trim()) & "'"
                                     End If
                                 Else
+                                    If Express.Ask = False AndAlso Express.FieldBookType.Trim().ToUpper() = "NUMERICO" AndAlso Not IsNumeric(Express.DefValue) Then
+                                        Throw New Exception(String.Format("Valor no numérico para el campo {0}", Express.FieldName))
+                                    End If
                                     parteString = IIf(UseBrackets, "[", String.Empty) & Express.FieldName & IIf(UseBrackets, "] ", " ") & Express.Operator & " " & IIf(Express.Ask = False, Express.DefValue, Express.VariableName.Trim())
                                 End If
                             End If
