@@ -407,6 +407,11 @@ Public Class InternalBooksTests
             Assert.Equal("Error trying to get Save=Saving null instance", Assert.Throws(Of Exception)(Sub() scans.Save(Nothing)).Message)
             ' The columns are added once, when the book is created; adding them again fails as on SQL Server.
             Assert.Contains("duplicate column", Assert.ThrowsAny(Of Exception)(Sub() scans.AlterTable_iDigitalizador()).Message)
+            Dim kept = scans.Save(New CLS_iDigitalizador_DoctosInfo With {.Folio = "9", .IdCiclo = 4, .DocumentosId = 12, .idDocOriginal = 11, .idGpoFirmante = 2, .Nombre_del_documento = "recibo.pdf"})
+            Using elsewhere As New TestDatabase
+                scans.ConnectionString = db.ConnectionString
+                Assert.Equal("recibo.pdf", scans.GetEntityObject(kept).Nombre_del_documento)
+            End Using
         End Using
     End Sub
 

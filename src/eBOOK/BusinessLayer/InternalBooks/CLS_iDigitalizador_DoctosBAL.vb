@@ -42,12 +42,12 @@ Namespace eBook.BusinessLayer.InternalBooks
         Public Const m_FixedTableName As Boolean = True
 
         ''' <summary>
-        ''' Builds its own data-layer instance instead of using cmj, so a ConnectionString set on
-        ''' this object does not reach this call.
+        ''' Goes through cmj, so a ConnectionString set on
+        ''' this object reaches this call.
         ''' </summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_iDigitalizador_DoctosInfo
             Try
-                Return New CLS_iDigitalizador_DoctosDAL().GetEntityObject(Id)
+                Return cmj.GetEntityObject(Id)
             Catch ex As Exception
                 Dim msg As String = String.Format("Error trying to get PkiDDigitalizador_Doctos={0}", ex.Message)
                 Console.WriteLine(msg)
