@@ -16,6 +16,10 @@ Public Class SubSetTests
             Assert.Equal({7, 8}, subsets.GetSubsetProcessList(id).Select(Function(p) p.ProcessId))
             info = subsets.GetSubSetConfiguration("ventas")
             Assert.Equal(id, info.Id)
+            info.Title = String.Empty
+            info.Processes = New List(Of CLS_SubsetProcessInfo)
+            Assert.Throws(Of Exception)(Function() subsets.Save(info))
+            Assert.Equal(2, subsets.GetSubsetProcessList(id).Count)
             info.Title = "Ventas del mes"
             info.Processes = New List(Of CLS_SubsetProcessInfo)
             Assert.Equal(id, subsets.Save(info))

@@ -49,9 +49,9 @@ Namespace eBook.BusinessLayer.InternalBooks
         End Function
         Public Function Save(ByVal SubSetInfo As CLS_SubsetInfo) As Integer
             ' Only an empty, non-null Processes list triggers the process delete; a list left as
-            ' Nothing leaves stored processes untouched. The delete is issued before validation,
-            ' so it has already run when ConfigurationIsValid throws below.
-            If Not SubSetInfo.Processes Is Nothing AndAlso SubSetInfo.Processes.Count < 1 Then
+            ' Nothing leaves stored processes untouched. The delete is issued only after
+            ' ConfigurationIsValid has passed, so an invalid set leaves stored processes in place.
+            If Not SubSetInfo.Processes Is Nothing AndAlso SubSetInfo.Processes.Count < 1 AndAlso ConfigurationIsValid(SubSetInfo) Then
                 Me.cln.DeleteProcess(SubSetInfo.Id)
             End If
 
