@@ -237,7 +237,7 @@ Namespace eBook.BusinessLayer
                 [of] = New CLS_Template_Fields
                 With [of]
                     .Coord_X = 5
-                    .Coord_Y = 45
+                    .Coord_Y = 65
                     .Description = "NivelEstudios"
                     .FieldName = "NivelEstudios"
                     ' This field is typed Texto but keeps the 50-character length used by the
@@ -642,7 +642,7 @@ Namespace eBook.BusinessLayer
                 [of] = New CLS_Template_Fields
                 With [of]
                     .Coord_X = 5
-                    .Coord_Y = 25
+                    .Coord_Y = 45
                     .Description = "Observaciones"
                     .FieldName = "Observaciones"
                     .FieldType = "Texto"
