@@ -38,6 +38,7 @@ Namespace eBook.BusinessLayer.Sinf
                         per.CreateSystemPermission(bookId, 1, "Respaldos", True)
                     End If
                 End If
+                Return bookId > 0
 
             Catch ex As Exception
                 Dim msg As String = String.Format("Error trying to VerifySinfPermissions. {0}", ex.Message)
