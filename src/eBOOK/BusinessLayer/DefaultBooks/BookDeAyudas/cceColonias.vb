@@ -133,6 +133,7 @@ Namespace eBook.BusinessLayer.DefaultBooks.BookDeAyudas
                 ' All statements share one transaction, and the commit is reached only after every
                 ' statement has run without throwing.
                 _SqlCmd.CommitTransaction()
+                Return True
             End If
 
         End Function

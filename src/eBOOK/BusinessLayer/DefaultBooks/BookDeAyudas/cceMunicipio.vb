@@ -134,6 +134,7 @@ Namespace eBook.BusinessLayer.DefaultBooks.BookDeAyudas
                     m_BookDataset.HeaderTable.Rows.Add(r_)
                 Next
                 m_BookDataset.Update()
+                Return True
             End If
         End Function
 
