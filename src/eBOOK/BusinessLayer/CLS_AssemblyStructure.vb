@@ -93,7 +93,7 @@ Namespace eBook.BusinessLayer
                 Dim lProgressTableRow = CType(ProgressTable.Rows(0), ProgressTableRow)
                 ' CInt rounds, so the final value need not be exactly 100. For example, 3 books
                 ' give 33 per step and the bar ends at 99.
-                Dim steep As Integer = CInt(100 / lBookStruct.Count)
+                Dim progressStep As Integer = CInt(100 / lBookStruct.Count)
                 lProgressTableRow.Value = 0
                 lProgressTableRow.Maximum = 100
                 ' Lets the Windows Forms message loop repaint the progress while this loop runs on
@@ -128,7 +128,7 @@ Namespace eBook.BusinessLayer
                     ' verification.
                     CLS_AppExtAssemblyBookConfig.RegisterBookStruct(GetAssemblyName, lBookId, book)
                     cont += 1
-                    lProgressTableRow.Value += steep
+                    lProgressTableRow.Value += progressStep
                     Application.DoEvents()
                     ' The event carries the cumulative value, not the per-book step.
                     RaiseEvent ProgressPercent(lProgressTableRow.Value)
