@@ -201,8 +201,7 @@ Namespace eBook.BusinessLayer
         ''' <param name="FieldName">Nombre de la columna </param>
         ''' <param name="FieldDescription">Descripción de la columna</param>
         Public Function GetBindingTableId(ByVal BookName As String, ByVal FieldName As String, ByVal FieldDescription As String) As Integer
-            Dim BindingId As Integer = mTablaEst.GetBindingId(BookName, FieldName, FieldDescription)
-            Return BindingId
+            Return mTablaEst.GetBindingId(BookName, FieldName, FieldDescription)
         End Function
 
         ''' <summary>
