@@ -160,24 +160,24 @@ Namespace eBook.BusinessLayer
 
 
         Public Function Update() As Integer
-            Dim dr As Integer = 0
+            Dim result As Integer = 0
             Try
                 ' Updating Header
                 If Not (daDocument Is Nothing) Then
-                    dr = daDocument.Update(True)
+                    result = daDocument.Update(True)
                     ' A negative header result returns at once, so the details are not written.
-                    If dr < 0 Then : Return dr : End If
+                    If result < 0 Then : Return result : End If
                 End If
 
                 'Updating Details
                 If Not (daDocumentDET Is Nothing) Then
-                    dr = daDocumentDET.Update(False)
+                    result = daDocumentDET.Update(False)
                     ' With a detail table, the detail result is returned and the header count is
                     ' dropped. With neither table it returns 0.
-                    Return dr
+                    Return result
                 End If
 
-                Return dr
+                Return result
             Catch ex As Exception
                 Dim userMessage As String = String.Format("Ha ocurrido un error al actualizar el documento. {0}", ex.Message)
                 Console.WriteLine(userMessage)
@@ -264,7 +264,7 @@ Namespace eBook.BusinessLayer
 
         Public Function Save() As Integer
             Dim uSaved As String = ""
-            Dim max As Integer
+            Dim docNumber As Integer
             Dim enc_dt As DataTable
 
             Try
@@ -317,15 +317,15 @@ Namespace eBook.BusinessLayer
                     If Not daDocumentDET Is Nothing AndAlso Not daDocumentDET.dtDocument Is Nothing AndAlso Not IsDBNull(daDocument.dtDocument.Rows(0)(eBOOKFields.nu_doc_enc)) Then
                         ' The number is read back after the header update, so that update is
                         ' expected to fill nu_doc_enc for new documents.
-                        max = daDocument.dtDocument.Rows(0)(eBOOKFields.nu_doc_enc)
+                        docNumber = daDocument.dtDocument.Rows(0)(eBOOKFields.nu_doc_enc)
                         ' Both the number and the header key must be positive, otherwise the save
                         ' is rejected as not allowed by the book configuration.
-                        If max > 0 AndAlso pHDRId > 0 Then
-                            Dim enc_Rows As DataRow()
-                            enc_Rows = daDocumentDET.dtDocument.Select(String.Empty, String.Empty, DataViewRowState.CurrentRows)
-                            If enc_Rows.Length > 0 Then
+                        If docNumber > 0 AndAlso pHDRId > 0 Then
+                            Dim det_Rows As DataRow()
+                            det_Rows = daDocumentDET.dtDocument.Select(String.Empty, String.Empty, DataViewRowState.CurrentRows)
+                            If det_Rows.Length > 0 Then
                                 Dim det_dr As DataRow
-                                For Each det_dr In enc_Rows
+                                For Each det_dr In det_Rows
                                     ' Each field is filled only where it is DBNull. Values already
                                     ' present, for example in rows from CopyDocumentTo, are kept.
                                     If IsDBNull(det_dr(eBOOKFields.cve_libro)) Then
@@ -335,7 +335,7 @@ Namespace eBook.BusinessLayer
                                         det_dr(eBOOKFields.cve_doc) = pHDRId
                                     End If
                                     If IsDBNull(det_dr(eBOOKFields.nu_doc_enc)) Then
-                                        det_dr(eBOOKFields.nu_doc_enc) = max
+                                        det_dr(eBOOKFields.nu_doc_enc) = docNumber
                                     End If
                                     If IsDBNull(det_dr(eBOOKFields.FE_REGISTER)) Then
                                         det_dr(eBOOKFields.FE_REGISTER) = Date.Now
@@ -361,14 +361,14 @@ Namespace eBook.BusinessLayer
                             End If
                             'Estudios: Document Key-Fields Backup
                             Try
-                                CLS_IDRELACIONAL.Save(bsBookInfo.Id, max)
-                                CLS_IDRELACIONAL.Update(bsBookInfo.Id, max, pHDRId)
+                                CLS_IDRELACIONAL.Save(bsBookInfo.Id, docNumber)
+                                CLS_IDRELACIONAL.Update(bsBookInfo.Id, docNumber, pHDRId)
                             Catch ex As Exception
                             End Try
                             Dim bit As New Estuder.BusinessLayer.CLS_Bitacora
-                            bit.PushBitacora(PROCNASA.GLOBAL.gUsuario, Estuder.EntityObjects.CLS_BitacoraInfo.eType.Agregar, String.Format("Guardar Documento eBook [{0}] No. [{1}]", bsBookInfo.Name, max), Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.eBook_Document)
+                            bit.PushBitacora(PROCNASA.GLOBAL.gUsuario, Estuder.EntityObjects.CLS_BitacoraInfo.eType.Agregar, String.Format("Guardar Documento eBook [{0}] No. [{1}]", bsBookInfo.Name, docNumber), Estuder.EntityObjects.CLS_OptionTypeInfo.eMinetraElement.eBook_Document)
                             ' Returns the document number, not a count of updated rows.
-                            Return max
+                            Return docNumber
                         Else
                             Throw New Exception("La configuración del  eBook, NO permite realizar registros.")
                         End If
