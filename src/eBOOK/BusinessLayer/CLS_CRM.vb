@@ -131,14 +131,14 @@ Public Class CLS_CRM
     ''' Errors are logged and reported as False.
     ''' </summary>
     Private Function isCRMList(ByVal ListId As Integer) As Boolean
-        Dim isInstalled As Boolean
+        Dim isList As Boolean
         Try
-            isInstalled = CLS_CRM_LISTCATALOG.isCRMList(ListId)
+            isList = CLS_CRM_LISTCATALOG.isCRMList(ListId)
 
         Catch ex As Exception
             Console.WriteLine("Error determinando la instalacion del maestro_CRM" & ex.Message)
         End Try
-        Return isInstalled
+        Return isList
     End Function
     ''' <summary>
     ''' Returns Nothing when the catalog gives no positive master Id.
@@ -207,14 +207,14 @@ Public Class CLS_CRM
     ''' The comparison ignores case but does not trim, so " DESTINO" is not excluded.
     ''' </summary>
     Private Function isExcludedField(ByVal FieldName As String) As Boolean
-        Dim res As String()
-        res = New String() {"DESTINO", "REMITE", "TEXTO_REMITE", "TEXTO_DESTINO", "TEXTO_PROCEDENCIA", "ANEXO_NOMBRE"}
+        Dim excludedFields As String()
+        excludedFields = New String() {"DESTINO", "REMITE", "TEXTO_REMITE", "TEXTO_DESTINO", "TEXTO_PROCEDENCIA", "ANEXO_NOMBRE"}
 
         Dim i As Integer
-        With res
+        With excludedFields
             For i = 1 To .Length
 
-                If UCase(FieldName) = UCase(res(i - 1)) Then
+                If UCase(FieldName) = UCase(excludedFields(i - 1)) Then
                     Return True
 
                 End If
