@@ -162,26 +162,26 @@ Public Class CLS_ChkLibrary_BAL
         ''Definicion  de cada variable sacada
         Dim VarQuestions As List(Of CLS_ReportQuestionInfo) = rp.GetReportVariables(ReportId)
 
-        Dim helpsql As CLS_HELP
+        Dim targetHelps As CLS_HELP
         '' si tine variables
         If VarQuestions IsNot Nothing AndAlso VarQuestions.Count > 0 Then
             ''Busco los helps que tenga
-            Dim garbage As New CLS_HELP
-            garbage.ConnectionString = Me.ConnectionString
+            Dim sourceHelps As New CLS_HELP
+            sourceHelps.ConnectionString = Me.ConnectionString
 
-            helpsql = New CLS_HELP
-            helpsql.ConnectionString = NewConnectionString
+            targetHelps = New CLS_HELP
+            targetHelps.ConnectionString = NewConnectionString
             Dim oldHelp As CLS_TabEstInfo
             For Each variable As CLS_ReportQuestionInfo In VarQuestions
                 ' Help windows are matched in the target by Description and inserted with Id 0
                 ' when missing. The variable's HelpId is changed in place. This runs before the
                 ' report is checked, so helps are copied even if the report then proves missing.
                 If variable.HelpId > 0 Then
-                    oldHelp = garbage.GetHelp(variable.HelpId)
-                    variable.HelpId = helpsql.GetHelpId(oldHelp.Description)
+                    oldHelp = sourceHelps.GetHelp(variable.HelpId)
+                    variable.HelpId = targetHelps.GetHelpId(oldHelp.Description)
                     If variable.HelpId <= 0 Then
                         oldHelp.Id = 0
-                        variable.HelpId = helpsql.Save(oldHelp)
+                        variable.HelpId = targetHelps.Save(oldHelp)
                     End If
                 End If
             Next
@@ -227,18 +227,18 @@ Public Class CLS_ChkLibrary_BAL
             If VarQuestions IsNot Nothing AndAlso VarQuestions.Count > 0 Then
                 ''Busco los helps que tenga
 
-                Dim garbage As New CLS_HELP
-                garbage.ConnectionString = Me.ConnectionString
-                Dim helpsql As New CLS_HELP
-                helpsql.ConnectionString = NewConnectionString
+                Dim sourceHelps As New CLS_HELP
+                sourceHelps.ConnectionString = Me.ConnectionString
+                Dim targetHelps As New CLS_HELP
+                targetHelps.ConnectionString = NewConnectionString
                 Dim helpold As CLS_TabEstInfo
                 For Each variable As CLS_ReportQuestionInfo In VarQuestions
                     If variable.HelpId > 0 Then
-                        helpold = garbage.GetHelp(variable.HelpId)
-                        variable.HelpId = helpsql.GetHelpId(helpold.Description)
+                        helpold = sourceHelps.GetHelp(variable.HelpId)
+                        variable.HelpId = targetHelps.GetHelpId(helpold.Description)
                         If variable.HelpId <= 0 Then
                             helpold.Id = 0
-                            variable.HelpId = helpsql.Save(helpold)
+                            variable.HelpId = targetHelps.Save(helpold)
                         End If
                     End If
                 Next
