@@ -1190,9 +1190,9 @@ Public Class CLS_ChkLibrary_BAL
                 If ctem IsNot Nothing AndAlso ctem.Id > 0 Then
                     info.TemplateId = ctem.Id
                 End If
-                Dim report As Boolean
+                Dim structChanged As Boolean
 
-                Return bk.VerifyBookStruct(info, tem, report)
+                Return bk.VerifyBookStruct(info, tem, structChanged)
             End If
 
         Catch ex As Exception
@@ -1232,8 +1232,8 @@ Public Class CLS_ChkLibrary_BAL
                 If ctem IsNot Nothing AndAlso ctem.Id > 0 Then
                     info.TemplateId = ctem.Id
                 End If
-                Dim report As Boolean
-                Return bk1.VerifyBookStruct(info, tem, report)
+                Dim structChanged As Boolean
+                Return bk1.VerifyBookStruct(info, tem, structChanged)
             End If
 
 
@@ -1271,18 +1271,18 @@ Public Class CLS_ChkLibrary_BAL
             ' The global System connection is now the target and stays so after this method
             ' returns.
             Dim viewbal As New CLS_View With {.ConnectionString = NewConnectionString}
-            Dim bokidParent = viewbal.GetId(viejoParent.Description)
-            Dim bokid = viewbal.GetId(header.Description)
+            Dim parentViewId = viewbal.GetId(viejoParent.Description)
+            Dim viewId = viewbal.GetId(header.Description)
             ' Without OverWrite an existing view is returned before its parent link is touched.
-            If OverWrite = False AndAlso bokid > 0 Then
-                Return bokid
+            If OverWrite = False AndAlso viewId > 0 Then
+                Return viewId
             End If
-            header.Id = bokid
+            header.Id = viewId
             ' The parent link is remapped by the parent's Description. If the target lacks that
             ' parent, ParentTemplate becomes whatever GetId returns for it.
             If header.ParentTemplate > 0 Then
-                If bokidParent > 0 Then
-                    header.ParentTemplate = bokidParent
+                If parentViewId > 0 Then
+                    header.ParentTemplate = parentViewId
                 Else
                     viejoParent.Id = 0
                     viejoParent.ConnectionString = NewConnectionString
@@ -1323,8 +1323,8 @@ Public Class CLS_ChkLibrary_BAL
             ' Reports are matched by Name. The variables' help windows are copied with the same
             ' OverWrite, and the SQL gets its book tables renamed before Save.
             Dim rp As New CLS_ReportBAL With {.ConnectionString = OldConnectionString}
-            Dim repsolorce As CLS_ReportInfo = rp.GetReport(Id)
-            If repsolorce Is Nothing OrElse repsolorce.Id <= 0 Then
+            Dim sourceReport As CLS_ReportInfo = rp.GetReport(Id)
+            If sourceReport Is Nothing OrElse sourceReport.Id <= 0 Then
                 Throw New Exception(String.Format(" Problemas en Copiador al buscar el Reporte con el Id {0}", Id))
             End If
 
@@ -1333,13 +1333,13 @@ Public Class CLS_ChkLibrary_BAL
             Dim report As Object = New CLS_ReportBAL With {.ConnectionString = NewConnectionString}
             ' report is declared Object, so GetId, ConnectionString and Save are bound at run
             ' time.
-            Dim NewId As Integer = report.GetId(repsolorce.Name)
+            Dim NewId As Integer = report.GetId(sourceReport.Name)
             If OverWrite = False AndAlso NewId > 0 Then
                 Return NewId
             Else
 
                 ''actualizamos las variables 
-                Dim VarQuestions As List(Of CLS_ReportQuestionInfo) = rp.GetReportVariables(repsolorce.Id)
+                Dim VarQuestions As List(Of CLS_ReportQuestionInfo) = rp.GetReportVariables(sourceReport.Id)
                 If VarQuestions IsNot Nothing AndAlso VarQuestions.Count > 0 Then
                     For Each variable As CLS_ReportQuestionInfo In VarQuestions
                         If variable.HelpId > 0 Then
@@ -1348,11 +1348,11 @@ Public Class CLS_ChkLibrary_BAL
                     Next
                 End If
 
-                repsolorce.Id = NewId
+                sourceReport.Id = NewId
                 ' GetReportString returns the SQL upper-cased.
-                repsolorce.SQLStatement = GetReportString(repsolorce.SQLStatement, OldConnectionString, NewConnectionString, True)
+                sourceReport.SQLStatement = GetReportString(sourceReport.SQLStatement, OldConnectionString, NewConnectionString, True)
                 report.ConnectionString = NewConnectionString
-                Return report.Save(repsolorce, VarQuestions)
+                Return report.Save(sourceReport, VarQuestions)
 
             End If
         Catch ex As Exception
@@ -1386,12 +1386,12 @@ Public Class CLS_ChkLibrary_BAL
 
             ''buscar la libreria de system el evento
             bal = New CLS_CicloDeFirmasBAL With {.ConnectionString = NewConnectionString}
-            Dim ConfiguInfoId As CLS_CicloDeFirmasInfo = bal.GetEntityObject(ConfiguInfo.Clave)
+            Dim existingInfo As CLS_CicloDeFirmasInfo = bal.GetEntityObject(ConfiguInfo.Clave)
 
 
             '' insertamos el libro
-            If ConfiguInfoId IsNot Nothing AndAlso ConfiguInfoId.Id > 0 Then
-                Return ConfiguInfoId.Id
+            If existingInfo IsNot Nothing AndAlso existingInfo.Id > 0 Then
+                Return existingInfo.Id
             Else
                 ConfiguInfo.Id = 0
                 ' Both reports are copied with OverWrite False, so existing target reports are
@@ -1486,17 +1486,17 @@ Public Class CLS_ChkLibrary_BAL
 
             ''buscar la libreria de system el evento
             bal = New CLS_ProceduresDbBAL With {.ConnectionString = NewConnectionString}
-            Dim ConfiguInfoId As CLS_ProceduresDbInfo = bal.GetEntityObjects(ConfiguInfo.Code)
+            Dim existingInfo As CLS_ProceduresDbInfo = bal.GetEntityObjects(ConfiguInfo.Code)
 
             Dim ProgramId As Integer = 0
 
-            If ConfiguInfoId IsNot Nothing AndAlso ConfiguInfo.Id > 0 Then
-                ProgramId = ConfiguInfoId.Id
+            If existingInfo IsNot Nothing AndAlso ConfiguInfo.Id > 0 Then
+                ProgramId = existingInfo.Id
             End If
 
             '' insertamos el libro
-            If OverWrite = False AndAlso ConfiguInfoId IsNot Nothing AndAlso ConfiguInfoId.Id > 0 Then
-                Return ConfiguInfoId.Id
+            If OverWrite = False AndAlso existingInfo IsNot Nothing AndAlso existingInfo.Id > 0 Then
+                Return existingInfo.Id
             Else
                 ConfiguInfo.Id = ProgramId
                 ''actualizar el Id de la libreria nueva 
@@ -1537,17 +1537,17 @@ Public Class CLS_ChkLibrary_BAL
 
             ''buscar la libreria de system el evento
             bal = New CLS_ProceduresDbBAL With {.ConnectionString = NewConnectionString}
-            Dim ConfiguInfoId As CLS_ProceduresDbInfo = bal.GetEntityObjects(ConfiguInfo.Code)
+            Dim existingInfo As CLS_ProceduresDbInfo = bal.GetEntityObjects(ConfiguInfo.Code)
 
             Dim ProgramId As Integer = 0
 
-            If ConfiguInfoId IsNot Nothing AndAlso ConfiguInfo.Id > 0 Then
-                ProgramId = ConfiguInfoId.Id
+            If existingInfo IsNot Nothing AndAlso ConfiguInfo.Id > 0 Then
+                ProgramId = existingInfo.Id
             End If
 
             ''insertamos el libro
-            If OverWrite = False AndAlso ConfiguInfoId IsNot Nothing AndAlso ConfiguInfoId.Id > 0 Then
-                Return ConfiguInfoId.Id
+            If OverWrite = False AndAlso existingInfo IsNot Nothing AndAlso existingInfo.Id > 0 Then
+                Return existingInfo.Id
             Else
                 ConfiguInfo.Id = ProgramId
                 '' actualizar el Id de la libreria nueva 
@@ -1582,15 +1582,15 @@ Public Class CLS_ChkLibrary_BAL
 
             ' Parameters are matched by Name within ProcedureId, which must already be a target
             ' id. Id is reset to 0 so a miss inserts.
-            Dim ConfiguInfoId As CLS_ProgramParametersInfo = bal.GetEntityObjects(ProgramParametersInfo.Name, ProgramParametersInfo.ProcedureId)
+            Dim existingInfo As CLS_ProgramParametersInfo = bal.GetEntityObjects(ProgramParametersInfo.Name, ProgramParametersInfo.ProcedureId)
             ProgramParametersInfo.Id = 0
-            If ConfiguInfoId IsNot Nothing AndAlso ConfiguInfoId.Id > 0 Then
-                ProgramParametersInfo.Id = ConfiguInfoId.Id
+            If existingInfo IsNot Nothing AndAlso existingInfo.Id > 0 Then
+                ProgramParametersInfo.Id = existingInfo.Id
             End If
 
             ''insertamos el libro
-            If OverWrite = False AndAlso ConfiguInfoId IsNot Nothing AndAlso ConfiguInfoId.Id > 0 Then
-                Return ConfiguInfoId.Id
+            If OverWrite = False AndAlso existingInfo IsNot Nothing AndAlso existingInfo.Id > 0 Then
+                Return existingInfo.Id
             Else
 
 
