@@ -1803,11 +1803,11 @@ Public Class CLS_ChkLibrary_BAL
                 index = SQL.ToUpper.IndexOf("HEADER", startIndex)
                 If index > 0 Then
                     ' With no separator after it, the token runs to the end of the SQL.
-                    Dim namebooklength As Integer = SQL.ToUpper.IndexOfAny(separators, index)
-                    If namebooklength < 0 Then
-                        namebooklength = SQL.Length
+                    Dim tokenEnd As Integer = SQL.ToUpper.IndexOfAny(separators, index)
+                    If tokenEnd < 0 Then
+                        tokenEnd = SQL.Length
                     End If
-                    sFindBook = SQL.ToUpper.Substring(index, namebooklength - index)
+                    sFindBook = SQL.ToUpper.Substring(index, tokenEnd - index)
                     Dim idbook As Integer = 0
                     ' Tokens whose remainder is not a positive integer are skipped, as "HEADERX"
                     ' is. Example: "FROM HEADER12 H" yields token HEADER12 and source book 12.
@@ -1818,7 +1818,7 @@ Public Class CLS_ChkLibrary_BAL
                     End If
                     ' The search resumes after the token, so the loop always moves forward and
                     ' ends when IndexOf finds nothing more.
-                    startIndex = namebooklength
+                    startIndex = tokenEnd
                 End If
             End While
 
@@ -1828,11 +1828,11 @@ Public Class CLS_ChkLibrary_BAL
             While index > 0
                 index = SQL.ToUpper.IndexOf("DETAIL", startIndex)
                 If index > 0 Then
-                    Dim namebooklength As Integer = SQL.ToUpper.IndexOfAny(separators, index)
-                    If namebooklength < 0 Then
-                        namebooklength = SQL.Length
+                    Dim tokenEnd As Integer = SQL.ToUpper.IndexOfAny(separators, index)
+                    If tokenEnd < 0 Then
+                        tokenEnd = SQL.Length
                     End If
-                    sFindBook = SQL.ToUpper.Substring(index, namebooklength - index)
+                    sFindBook = SQL.ToUpper.Substring(index, tokenEnd - index)
 
                     Dim idbook As Integer = 0
                     Integer.TryParse(sFindBook.Replace("DETAIL", String.Empty), idbook)
@@ -1840,7 +1840,7 @@ Public Class CLS_ChkLibrary_BAL
                         Dim name As String = book.GetBookName(Convert.ToInt32(sFindBook.Replace("DETAIL", String.Empty)))
                         dic.Add(sFindBook, name)
                     End If
-                    startIndex = namebooklength
+                    startIndex = tokenEnd
                 End If
             End While
             book = New CLS_Book With {.ConnectionString = NewConnectionString}
@@ -1959,8 +1959,8 @@ Public Class CLS_ChkLibrary_BAL
             Dim MenuBal As New CLS_MENU With {.ConnectionString = NewConfig99Info.EstuderConnectionString}
             '' si no tiene items no hay que quitar nada
             If Not MenuParentId Is Nothing AndAlso MenuParentId.Count <> 0 Then
-                For Each keyFuentype As String In MenuParentId.Keys
-                    MenuBal.RemoveMissingItem(keyFuentype, MenuParentId(keyFuentype))
+                For Each programCode As String In MenuParentId.Keys
+                    MenuBal.RemoveMissingItem(programCode, MenuParentId(programCode))
                 Next
             End If
         Catch ex As Exception
@@ -1975,8 +1975,8 @@ Public Class CLS_ChkLibrary_BAL
             PROCNASA.GLOBAL.CONFIG.EstuderConnectionString = NewConfig99Info.EstuderConnectionString
             Dim RibTab As New CLS_RibbonConfiguration
             If Not RibbonParentId Is Nothing AndAlso RibbonParentId.Count <> 0 Then
-                For Each keyFuentype As String In RibbonParentId.Keys
-                    RibTab.RibbonRemoveItems(keyFuentype, RibbonParentId(keyFuentype))
+                For Each programCode As String In RibbonParentId.Keys
+                    RibTab.RibbonRemoveItems(programCode, RibbonParentId(programCode))
                 Next
 
                 ' Empty pages and groups are cleaned up only when some ids were recorded.
