@@ -674,8 +674,8 @@ Namespace eBook.BusinessLayer
             ds.Tables.Add(_tmp_)
           Else
             ds.Tables(str).Rows.Clear()
-            For Each _dr_totenTotalizador_ As DataRow In dt.Rows
-              ds.Tables(str).ImportRow(_dr_totenTotalizador_)
+            For Each _accumulatorRow_ As DataRow In dt.Rows
+              ds.Tables(str).ImportRow(_accumulatorRow_)
             Next
           End If
         End If
@@ -896,11 +896,11 @@ Namespace eBook.BusinessLayer
     Private Sub LoadAcumulatorTotalized(ByVal nivel As String, ByVal Encabezado As String, ByVal Depto As String, ByVal SaldoTotal As DataTable, ByVal SaldoByLevelAcumulado As DataSet, ByVal SaldoTotalDepartamento As DataSet)
       Dim _buscar_ As String = String.Empty
       Dim i As Integer
-      Dim _totenTotalizador_ As DataRow
+      Dim _totalizerRow_ As DataRow
       Dim strNivel_ As String = String.Empty
       Dim _dtSaldoByLevelAcumulado_ As DataTable
       Dim _levels_ As String()
-      Dim _columnName_ As DataColumn
+      Dim _column_ As DataColumn
       Dim strColumnDataType_ As String = String.Empty
       Dim _StrEncabezado_ As String
       Dim j As Integer
@@ -918,20 +918,20 @@ Namespace eBook.BusinessLayer
             If LevelColumns.Count = _levels_.Length Then 'y son iguales
               If SaldoByLevelAcumulado.Tables(nivel) IsNot Nothing AndAlso SaldoByLevelAcumulado.Tables(nivel).Rows.Count > 0 Then 'y existen saldos
                 _dtSaldoByLevelAcumulado_.ImportRow(SaldoByLevelAcumulado.Tables(nivel).Rows(0))
-                _totenTotalizador_ = _DataTablePresentation_.NewRow
-                _totenTotalizador_("Encabezado") = Encabezado
-                _totenTotalizador_("Nivel") = nivel
-                _totenTotalizador_("Depto") = Depto
-                AddDataRow2DashBoard(_totenTotalizador_, _dtSaldoByLevelAcumulado_, SaldoTotal)
-                _DataTablePresentation_.Rows.Add(_totenTotalizador_)
+                _totalizerRow_ = _DataTablePresentation_.NewRow
+                _totalizerRow_("Encabezado") = Encabezado
+                _totalizerRow_("Nivel") = nivel
+                _totalizerRow_("Depto") = Depto
+                AddDataRow2DashBoard(_totalizerRow_, _dtSaldoByLevelAcumulado_, SaldoTotal)
+                _DataTablePresentation_.Rows.Add(_totalizerRow_)
                 Exit Sub
               End If
             End If
 
             '' Obtiene los niveles de la instruccion CommandSQL
             For i = 0 To _levels_.Length - 1
-              _columnName_ = _StructureTable_.Columns(LevelColumns(i).ColumnName.Trim)
-              strColumnDataType_ = _columnName_.DataType.ToString.Trim
+              _column_ = _StructureTable_.Columns(LevelColumns(i).ColumnName.Trim)
+              strColumnDataType_ = _column_.DataType.ToString.Trim
               Select Case strColumnDataType_
                 Case "System.String", "System.Char"
                   _buscar_ &= IIf(_buscar_.Trim <> String.Empty, " And " & LevelColumns(i).ColumnName.Trim & " = '" & _levels_(i).Trim.Replace("'", "''") & "'", LevelColumns(i).ColumnName.Trim & " = '" & _levels_(i).Trim.Replace("'", "''") & "'")
@@ -942,8 +942,8 @@ Namespace eBook.BusinessLayer
 
             '' Agrega la condicion de busqueda del departamento
             If Depto.Trim <> String.Empty AndAlso DepartmentColumns IsNot Nothing AndAlso DepartmentColumns.Count > 0 Then
-              _columnName_ = _StructureTable_.Columns(DepartmentColumns(0).ColumnName.Trim)
-              strColumnDataType_ = _columnName_.DataType.ToString.Trim
+              _column_ = _StructureTable_.Columns(DepartmentColumns(0).ColumnName.Trim)
+              strColumnDataType_ = _column_.DataType.ToString.Trim
               Select Case strColumnDataType_
                 Case "System.String", "System.Char"
                   _buscar_ &= IIf(_buscar_.Trim <> String.Empty, " And " & DepartmentColumns(0).ColumnName.Trim & " = '" & Depto.Trim.Replace("'", "''") & "'", DepartmentColumns(0).ColumnName.Trim & " = '" & Depto.Trim.Replace("'", "''") & "'")
@@ -969,8 +969,8 @@ Namespace eBook.BusinessLayer
             End If
 
             '' Concatena las columnas que son sumables 
-            For Each _columnName_ In _dtSaldoByLevelAcumulado_.Columns
-              strNivel_ &= IIf(strNivel_.Trim <> String.Empty, ", " & _columnName_.ColumnName, _columnName_.ColumnName)
+            For Each _column_ In _dtSaldoByLevelAcumulado_.Columns
+              strNivel_ &= IIf(strNivel_.Trim <> String.Empty, ", " & _column_.ColumnName, _column_.ColumnName)
             Next
             '' Obtiene los datos
             _dtSaldoByLevelAcumulado_ = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT DISTINCT " & strNivel_ & " FROM " & WorkSpace.TableName & " WHERE " & _buscar_, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
@@ -980,12 +980,12 @@ Namespace eBook.BusinessLayer
                 Dim _NewTable_ As DataTable = Acumulator.Clone
                 _NewTable_.ImportRow(_Row_)
                 '' Crea el renglon de totalizadores
-                _totenTotalizador_ = _DataTablePresentation_.NewRow
-                _totenTotalizador_("Encabezado") = _Row_("Encabezado").ToString.Trim
-                _totenTotalizador_("Nivel") = _Row_("Nivel").ToString.Trim
-                _totenTotalizador_("Depto") = Depto
-                AddDataRow2DashBoard(_totenTotalizador_, _NewTable_, SaldoTotal)
-                _DataTablePresentation_.Rows.Add(_totenTotalizador_)
+                _totalizerRow_ = _DataTablePresentation_.NewRow
+                _totalizerRow_("Encabezado") = _Row_("Encabezado").ToString.Trim
+                _totalizerRow_("Nivel") = _Row_("Nivel").ToString.Trim
+                _totalizerRow_("Depto") = Depto
+                AddDataRow2DashBoard(_totalizerRow_, _NewTable_, SaldoTotal)
+                _DataTablePresentation_.Rows.Add(_totalizerRow_)
                 ''Agrega los totales al datatable acumulador
                 SumDtAcum2ValAcum(_NewTable_)
               Next
@@ -1091,7 +1091,7 @@ Namespace eBook.BusinessLayer
       Dim _GroupBy_ As String = String.Empty
       Dim _Datatype_ As String
       Dim dr As DataRow
-      Dim _SOALAC_ As String = String.Empty
+      Dim _LevelPathSql_ As String = String.Empty
       Dim _ResultInstr_() As DataRow
       Dim NivelDescripcionCol As String = String.Empty 'campo asociado al nivel, sirve para obeter los detalles del presupuesto
       Dim id_document_dt As DataTable
@@ -1102,7 +1102,7 @@ Namespace eBook.BusinessLayer
       Dim _ResultTable_ As DataTable
       Dim _SaldoItem_ As DataTable
       Dim _SUM_ As String = String.Empty
-      Dim d100 As DataColumn
+      Dim acumColumn As DataColumn
       Dim flgDocumentIdColumnName As Boolean
 
       Try
@@ -1116,7 +1116,7 @@ Namespace eBook.BusinessLayer
             '' Si el array tiene mas de una dimension armar la condicion
             For IX = 0 To _levels_.Length - 1
               _GroupBy_ &= LevelColumns(IX).ColumnName.Trim & ", "
-              _SOALAC_ &= IIf(IX = 0, String.Empty, " + '|' + ") & LevelColumns(IX).ColumnName.Trim
+              _LevelPathSql_ &= IIf(IX = 0, String.Empty, " + '|' + ") & LevelColumns(IX).ColumnName.Trim
 
               ' Obtiene los datos del Schema para establecer el tipo de dato
               _Datatype_ = tmpDT.Columns(LevelColumns(IX).ColumnName.Trim).DataType.ToString.Trim
@@ -1150,7 +1150,7 @@ Namespace eBook.BusinessLayer
 
             For IX = 0 To _levels_.Length - 1
               _GroupBy_ &= LevelColumns(IX).ColumnName.Trim & ", "
-              _SOALAC_ &= " + '|" & LevelColumns(IX).ColumnName.Trim & "' "
+              _LevelPathSql_ &= " + '|" & LevelColumns(IX).ColumnName.Trim & "' "
               ' Obtiene los datos del Schema para establecer el tipo de dato
               _Datatype_ = tmpDT.Columns(LevelColumns(IX).ColumnName.Trim).DataType.ToString.Trim
               Select Case _Datatype_
@@ -1180,7 +1180,7 @@ Namespace eBook.BusinessLayer
 
           ''agrega columna para conocer el nivel
           If IX <= LevelColumns.Count - 1 Then
-            _SOALAC_ &= " + '|' + " & LevelColumns(IX).ColumnName.Trim
+            _LevelPathSql_ &= " + '|' + " & LevelColumns(IX).ColumnName.Trim
             _GroupBy_ &= LevelColumns(IX).ColumnName.Trim
 
             _CCodi_ = LevelColumns(IX).ColumnName.Trim
@@ -1218,7 +1218,7 @@ Namespace eBook.BusinessLayer
             Next
           End If
 
-          _ResultTable_ = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT " & NivelDescripcionCol & _SOALAC_ & " AS Nivel, " & _SOALAC_ & " AS C100" & _SUM_ & " FROM " & WorkSpace.TableName & " WHERE " & _FilterString_ & " GROUP BY " & _GroupBy_, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+          _ResultTable_ = LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.DataAccess.SQL.SQLDisconectedSchema.ExecuteDatatable("SELECT " & NivelDescripcionCol & _LevelPathSql_ & " AS Nivel, " & _LevelPathSql_ & " AS C100" & _SUM_ & " FROM " & WorkSpace.TableName & " WHERE " & _FilterString_ & " GROUP BY " & _GroupBy_, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
           If _ResultTable_.Rows.Count > 0 Then
             '' verifica si es un total por departamento
             If _ResultTable_.Rows.Count = 1 Then
@@ -1226,10 +1226,10 @@ Namespace eBook.BusinessLayer
               dr = _ResultTable_.Rows(0)
 
               If dr("Encabezado").ToString.Trim = String.Empty Then
-                For Each d100 In Acumulator.Columns
-                  If Not IsDBNull(dr(d100.ColumnName.Trim)) AndAlso
-                     IsNumeric(dr(d100.ColumnName.Trim)) AndAlso
-                     CInt(dr(d100.ColumnName.Trim)) <> 0 Then
+                For Each acumColumn In Acumulator.Columns
+                  If Not IsDBNull(dr(acumColumn.ColumnName.Trim)) AndAlso
+                     IsNumeric(dr(acumColumn.ColumnName.Trim)) AndAlso
+                     CInt(dr(acumColumn.ColumnName.Trim)) <> 0 Then
                     _SaldoItem_ = Acumulator.Clone
                     Dim rwTotal As DataRow = _SaldoItem_.NewRow
                     For Each _SaldoColumn_ As DataColumn In _SaldoItem_.Columns
@@ -1426,50 +1426,50 @@ Namespace eBook.BusinessLayer
       Try
         If DashBoard IsNot Nothing Then
           Dim _NDash As CLS_DashBoard '' auxiliar
-          Dim _WDash As New CLS_DashBoard
+          Dim _DefaultDash As New CLS_DashBoard
           Dim _FilterDash_ As New CLS_EFCONF20
           Dim _ResultsWhere As List(Of CLS_EFCONF20)
           _NDash = DashBoard '' Convierte al tipo nuevo requerido (Datos de Busqueda)
           With _NDash
-            If .ConfigurationTable.Trim.ToUpper <> _WDash.ConfigurationTable.Trim.ToUpper Then
+            If .ConfigurationTable.Trim.ToUpper <> _DefaultDash.ConfigurationTable.Trim.ToUpper Then
               _FilterDash_.NomRep20 = .ConfigurationTable
             End If
-            If .DetailsBookId <> _WDash.DetailsBookId Then
+            If .DetailsBookId <> _DefaultDash.DetailsBookId Then
               _FilterDash_.BloqDet20 = .DetailsBookId
             End If
-            If .DetailViewId <> _WDash.DetailViewId Then
+            If .DetailViewId <> _DefaultDash.DetailViewId Then
               _FilterDash_.VistaDet20 = .DetailViewId
             End If
-            If .DocumentIdColumnName.Trim.ToUpper <> _WDash.DocumentIdColumnName.Trim.ToUpper Then
+            If .DocumentIdColumnName.Trim.ToUpper <> _DefaultDash.DocumentIdColumnName.Trim.ToUpper Then
               _FilterDash_.ColNumDoc20 = .DocumentIdColumnName
             End If
-            If .ExcelPath.Trim.ToUpper <> _WDash.ExcelPath.Trim.ToUpper Then
+            If .ExcelPath.Trim.ToUpper <> _DefaultDash.ExcelPath.Trim.ToUpper Then
               _FilterDash_.RutaXls20 = .ExcelPath
             End If
-            If .FormattedXlsFullPath.Trim.ToUpper <> _WDash.FormattedXlsFullPath.Trim.ToUpper Then
+            If .FormattedXlsFullPath.Trim.ToUpper <> _DefaultDash.FormattedXlsFullPath.Trim.ToUpper Then
               _FilterDash_.XlsFormateado20 = .FormattedXlsFullPath
             End If
-            If .Id <> _WDash.Id Then
+            If .Id <> _DefaultDash.Id Then
               _FilterDash_.Id = .Id
             End If
-            If .Name.Trim.ToUpper <> _WDash.Name.Trim.ToUpper Then
+            If .Name.Trim.ToUpper <> _DefaultDash.Name.Trim.ToUpper Then
               _FilterDash_.Nombre20 = .Name
             End If
-            If .ParentId <> _WDash.ParentId Then
+            If .ParentId <> _DefaultDash.ParentId Then
               _FilterDash_.Menu20 = .ParentId
             End If
-            If .StoredProcedureName.Trim.ToUpper <> _WDash.StoredProcedureName.Trim.ToUpper Then
+            If .StoredProcedureName.Trim.ToUpper <> _DefaultDash.StoredProcedureName.Trim.ToUpper Then
               _FilterDash_.Procedure20 = .StoredProcedureName
             End If
-            If .WorkSpaceId <> _WDash.WorkSpaceId Then
+            If .WorkSpaceId <> _DefaultDash.WorkSpaceId Then
               _FilterDash_.Cvebloq20 = .WorkSpaceId
             End If
-            If .MenuType <> _WDash.MenuType Then
+            If .MenuType <> _DefaultDash.MenuType Then
               ' There are only two values, so any MenuType that differs from the default maps to
               ' "P".
               _FilterDash_.ForRep20 = IIf(.MenuType = eMenuType.Menu, "M", "P")
             End If
-            If .Status <> _WDash.Status Then
+            If .Status <> _DefaultDash.Status Then
               _FilterDash_.Estatus = IIf(.Status = eStatus.Active, "A", "E")
             End If
           End With
