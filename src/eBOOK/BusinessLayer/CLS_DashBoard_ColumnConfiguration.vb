@@ -111,10 +111,10 @@ Namespace eBook.BusinessLayer
       End Set
     End Property
 
-    Private Sub convert2BusinessObject(ByVal e As CLS_CONF_NIVEL)
+    Private Sub convert2BusinessObject(ByVal ColumnConfig As CLS_CONF_NIVEL)
       Try
-        If Not e Is Nothing Then
-          With e
+        If Not ColumnConfig Is Nothing Then
+          With ColumnConfig
             Me.ColumnName = .Columna.Trim
             Select Case .Tipo.Trim.ToUpper
               Case ea.aox(1960376623)
