@@ -8,7 +8,7 @@ Namespace eBook.BusinessLayer
     Public Sub New()
     End Sub
     Public Sub New(bookCode As Integer, templatecode As Integer, bookname As String)
-      Dim p As New CLS_DATA(CONFIG.SystemConnectionString)
+      Dim db As New CLS_DATA(CONFIG.SystemConnectionString)
       Dim Templateinfo As New DataSet(ea.aox(1960376571))
       Dim n, i, g As Integer
       g = 0
@@ -23,8 +23,8 @@ Namespace eBook.BusinessLayer
 
       Try
         Dim sq As String = ea.aox(1960376320) & bookCode & ea.aox(1960376378) & templatecode & ea.aox(1960376407) & sqlEscape(bookname) & ea.aox(1960376417)
-        p.SetDataAdapter_(sq)
-        p.DataAdapter.Fill(Templateinfo, ea.aox(1960376443))
+        db.SetDataAdapter_(sq)
+        db.DataAdapter.Fill(Templateinfo, ea.aox(1960376443))
         n = Templateinfo.Tables(ea.aox(1960376443)).Rows.Count
         If n > 0 Then
           _WorkSheetName = Templateinfo.Tables(ea.aox(1960376443)).Rows(0).Item(ea.aox(1960377216)).ToString.Trim
@@ -57,7 +57,7 @@ Namespace eBook.BusinessLayer
     End Sub
 
     Public Sub New(templatecode As Integer)
-      Dim p As New CLS_DATA(CONFIG.SystemConnectionString)
+      Dim db As New CLS_DATA(CONFIG.SystemConnectionString)
       Dim Templateinfo As New DataSet(ea.aox(1960376571))
       Dim n, i, g As Integer
       g = 0
@@ -72,8 +72,8 @@ Namespace eBook.BusinessLayer
       Try
         Dim aux As Integer
         Dim sq As String = ea.aox(1960377150) & templatecode & ea.aox(1960377193)
-        p.SetDataAdapter_(sq)
-        p.DataAdapter.Fill(Templateinfo, ea.aox(1960376972))
+        db.SetDataAdapter_(sq)
+        db.DataAdapter.Fill(Templateinfo, ea.aox(1960376972))
         If Templateinfo.Tables(ea.aox(1960376972)).Rows.Count > 0 Then
           aux = CInt(Templateinfo.Tables(ea.aox(1960376972)).Rows(0).Item(ea.aox(1960349427)).ToString.Trim)
         Else
@@ -81,8 +81,8 @@ Namespace eBook.BusinessLayer
           Return
         End If
         sq = ea.aox(1960377150) & templatecode & ea.aox(1960376976) & aux & ea.aox(1960377003)
-        p.SetDataAdapter_(sq)
-        p.DataAdapter.Fill(Templateinfo, ea.aox(1960376443))
+        db.SetDataAdapter_(sq)
+        db.DataAdapter.Fill(Templateinfo, ea.aox(1960376443))
         n = Templateinfo.Tables(ea.aox(1960376443)).Rows.Count
         If n > 0 Then
           _WorkSheetName = Templateinfo.Tables(ea.aox(1960376443)).Rows(0).Item(ea.aox(1960377216)).ToString.Trim
