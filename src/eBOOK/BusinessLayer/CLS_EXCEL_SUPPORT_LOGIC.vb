@@ -5,18 +5,18 @@ Namespace eBook.BusinessLayer
       Return CLS_EXCEL_SUPPORT_DATA.ValidaArchivoExista(fileName, length)
     End Function
     Public Shared Function getExcelColumnName(index As Integer) As String
-      Dim p As String
-      Dim a As String = ea.aox(1960376214)
+      Dim columnName As String
+      Dim letters As String = ea.aox(1960376214)
       If index = 0 Then
-        p = String.Empty
-      ElseIf index <= a.Length Then
-        p = a.Substring(index - 1, 1)
+        columnName = String.Empty
+      ElseIf index <= letters.Length Then
+        columnName = letters.Substring(index - 1, 1)
       Else
-        Dim i As Integer = CInt(Int(CDbl(index - 1) / CDbl(a.Length)))
-        Dim j As Integer = ((index - 1) Mod a.Length)
-        p = a.Substring(i - 1, 1) & a.Substring(j, 1)
+        Dim i As Integer = CInt(Int(CDbl(index - 1) / CDbl(letters.Length)))
+        Dim j As Integer = ((index - 1) Mod letters.Length)
+        columnName = letters.Substring(i - 1, 1) & letters.Substring(j, 1)
       End If
-      Return p
+      Return columnName
     End Function
 
   End Class
