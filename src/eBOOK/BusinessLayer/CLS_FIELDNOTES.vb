@@ -51,10 +51,10 @@ Namespace eBook.BusinessLayer
 
 #Region "Private Methods"
 
-        Private Sub loadNote(ByVal e As Integer)
+        Private Sub loadNote(ByVal noteId As Integer)
 
             Try
-                dato = New CLS_NOTAS_CAMPO(e)
+                dato = New CLS_NOTAS_CAMPO(noteId)
 
                 If (dato.Id > 0) Then
 
@@ -136,7 +136,7 @@ Namespace eBook.BusinessLayer
 
             Dim aNotas() As CLS_NOTAS_CAMPO
             Dim aNotasLogic() As CLS_FIELDNOTES = Nothing
-            Dim s As CLS_NOTAS_CAMPO
+            Dim dataFilter As CLS_NOTAS_CAMPO
             Dim Default_Note As CLS_FIELDNOTES
 
             Try
@@ -144,18 +144,18 @@ Namespace eBook.BusinessLayer
                 If (Note IsNot Nothing) Then
                     Dim i As Integer
                     Default_Note = New CLS_FIELDNOTES
-                    s = New CLS_NOTAS_CAMPO
+                    dataFilter = New CLS_NOTAS_CAMPO
 
-                    If (Note.BookId <> Default_Note.BookId) Then s.Cve_Bloq = Note.BookId
-                    If (Note.DetailRow <> Default_Note.DetailRow) Then s.Renglon = Note.DetailRow
-                    If (Note.FieldName <> Default_Note.FieldName) Then s.Campo = Note.FieldName
-                    If (Note.Id <> Default_Note.Id) Then s.Id = Note.Id
-                    If (Note.Note <> Default_Note.Note) Then s.Nota = Note.Note
-                    If (Note.NumDoc <> Default_Note.NumDoc) Then s.Num_Doc = Note.NumDoc
-                    If (Note.SectionType <> Default_Note.SectionType) Then s.Tipo_Sec = CChar(Note.SectionType)
+                    If (Note.BookId <> Default_Note.BookId) Then dataFilter.Cve_Bloq = Note.BookId
+                    If (Note.DetailRow <> Default_Note.DetailRow) Then dataFilter.Renglon = Note.DetailRow
+                    If (Note.FieldName <> Default_Note.FieldName) Then dataFilter.Campo = Note.FieldName
+                    If (Note.Id <> Default_Note.Id) Then dataFilter.Id = Note.Id
+                    If (Note.Note <> Default_Note.Note) Then dataFilter.Nota = Note.Note
+                    If (Note.NumDoc <> Default_Note.NumDoc) Then dataFilter.Num_Doc = Note.NumDoc
+                    If (Note.SectionType <> Default_Note.SectionType) Then dataFilter.Tipo_Sec = CChar(Note.SectionType)
 
 
-                    aNotas = CLS_NOTAS_CAMPO.findBy(s)
+                    aNotas = CLS_NOTAS_CAMPO.findBy(dataFilter)
 
                     If (aNotas IsNot Nothing) Then
                         ' A zero-length array, so the result is empty rather than Nothing when
