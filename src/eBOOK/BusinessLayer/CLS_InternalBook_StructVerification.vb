@@ -138,11 +138,11 @@ Namespace eBOOK.BusinessLayer
                                 Dim AyudaCrystal As New eBOOK.BusinessLayer.InternalBooks.CLS_AyudaTablerosCrystalBAL()
                                 AyudaCrystal.InsertaRegistrosDefault()
                             Case New eBOOK.BusinessLayer.InternalBooks.CLS_iDigitalizador_DoctosBAL().BookName.ToString.Trim.ToUpper
-                                Dim AyudaCrystal As New eBOOK.BusinessLayer.InternalBooks.CLS_iDigitalizador_DoctosBAL()
-                                If BookCreated Then AyudaCrystal.AlterTable_iDigitalizador()
+                                Dim DigitalizadorBal As New eBOOK.BusinessLayer.InternalBooks.CLS_iDigitalizador_DoctosBAL()
+                                If BookCreated Then DigitalizadorBal.AlterTable_iDigitalizador()
                             Case New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks.CLS_Sender_BAL().BookName.ToString.Trim.ToUpper
-                                Dim AyudaCrystal As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks.CLS_Sender_BAL()
-                                AyudaCrystal.InsertaRegistrosDefault()
+                                Dim SenderBal As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks.CLS_Sender_BAL()
+                                SenderBal.InsertaRegistrosDefault()
                         End Select
                         CurrentRow.Value += percent
                         Application.DoEvents()
