@@ -15,16 +15,16 @@ Public Sub New()
     ''' property keeps its default: empty strings and a zero-length byte array, never Nothing.
     ''' </summary>
     Public Sub New(ByVal bookCode As Integer)
-        Dim oFileAttachDate As CLS_FileAttachInfo
+        Dim oFileAttachInfo As CLS_FileAttachInfo
         Dim oFileAttachDataDao = New CLS_FileAttach
-        oFileAttachDate = oFileAttachDataDao.GetFileAttach("cod_libro", bookCode, True)
-        If oFileAttachDate IsNot Nothing AndAlso oFileAttachDate.Id > 0 Then
-            _fullPath = oFileAttachDate.FileName
+        oFileAttachInfo = oFileAttachDataDao.GetFileAttach("cod_libro", bookCode, True)
+        If oFileAttachInfo IsNot Nothing AndAlso oFileAttachInfo.Id > 0 Then
+            _fullPath = oFileAttachInfo.FileName
             ' Keeps only the last path segment. For example, C:\docs\a.pdf becomes a.pdf.
             _fileName = IO.Path.GetFileName(_fullPath)
             ' extension receives the stored ContentType, not the file name's extension.
-            _extension = oFileAttachDate.ContentType
-            _fileData = oFileAttachDate.FileData
+            _extension = oFileAttachInfo.ContentType
+            _fileData = oFileAttachInfo.FileData
         End If
 
     End Sub
