@@ -25,14 +25,14 @@ Public Class CLS_SESS_VARS
     ''' </summary>
     Private Sub CreateSession()
         Try
-            Dim arax As Integer
-            arax = New eBOOK.DataLayer.CLS_SESSVARS_HDR() With {
+            Dim newSessionId As Integer
+            newSessionId = New eBOOK.DataLayer.CLS_SESSVARS_HDR() With {
                     .Create_Date = DateAndTime.Today,
                     .Create_User = [GLOBAL].gUsuario.Iniciales,
                     .Session_Status = 1
                     }.Insert()
-            If arax > 0 Then
-                mSessionId = arax
+            If newSessionId > 0 Then
+                mSessionId = newSessionId
             End If
         Catch ex As Exception
             Console.WriteLine(ea.aox(1960379247) + ex.Message)
@@ -45,8 +45,8 @@ Public Class CLS_SESS_VARS
                 ' Variable rows are cleared before the header row is deleted, so no variables
                 ' remain for a removed header.
                 eBOOK.DataLayer.CLS_SESSVARS_DET.ClearVariables(CInt(mSessionId))
-                Dim aries As New eBOOK.DataLayer.CLS_SESSVARS_HDR(CInt(mSessionId))
-                aries.Delete()
+                Dim header As New eBOOK.DataLayer.CLS_SESSVARS_HDR(CInt(mSessionId))
+                header.Delete()
             End If
         Catch ex As Exception
             Console.WriteLine(ea.aox(1960379020) + ex.TargetSite.Name + ea.aox(1960339782) + ex.Message)
@@ -55,12 +55,12 @@ Public Class CLS_SESS_VARS
 
     Public Function getVar(varName As String, ByRef found As Boolean) As String
         Try
-            Dim aries As New eBOOK.DataLayer.CLS_SESSVARS_DET(mSessionId, varName)
+            Dim varRow As New eBOOK.DataLayer.CLS_SESSVARS_DET(mSessionId, varName)
             ' A Session_Id above 0 is the sign that a row was loaded for this name. When an
             ' exception is thrown, found is set to False.
-            If aries.Session_Id > 0 Then
+            If varRow.Session_Id > 0 Then
                 found = True
-                Return aries.Var_Value
+                Return varRow.Var_Value
             Else
                 found = False
                 Return String.Empty
@@ -74,18 +74,18 @@ Public Class CLS_SESS_VARS
 
     Public Function putVar(varName As String, varValue As String) As Boolean
         Try
-            Dim aries As New eBOOK.DataLayer.CLS_SESSVARS_DET(mSessionId, varName)
-            aries.Var_Name = varName
-            aries.Var_Value = varValue
+            Dim varRow As New eBOOK.DataLayer.CLS_SESSVARS_DET(mSessionId, varName)
+            varRow.Var_Name = varName
+            varRow.Var_Value = varValue
             ' This is an upsert: an existing row is updated, and otherwise the row is tied to this
             ' session and inserted.
-            If aries.Session_Id > 0 Then
-                aries.Update()
+            If varRow.Session_Id > 0 Then
+                varRow.Update()
             Else
-                aries.Session_Id = mSessionId
-                aries.Insert()
+                varRow.Session_Id = mSessionId
+                varRow.Insert()
             End If
-            aries = Nothing
+            varRow = Nothing
             Return True
         Catch ex As Exception
             Console.WriteLine(ea.aox(1960379126) + ex.TargetSite.Name + ea.aox(1960339782) + ex.Message)
