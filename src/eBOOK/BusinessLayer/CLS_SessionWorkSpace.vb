@@ -97,29 +97,29 @@ Public Class CLS_SessionWorkSpace
         Try
             If Not Session Is Nothing Then
                 Dim Comparer As New CLS_SessionWorkSpace
-                Dim laSesssion As New eBOOK.DataLayer.CLS_SessWorkSpace
+                Dim sessionRow As New eBOOK.DataLayer.CLS_SessWorkSpace
                 With Session
-                    If .ActualPrompts.Trim.ToUpper <> Comparer.ActualPrompts.Trim.ToUpper Then laSesssion.Actual_Prompts = .ActualPrompts.Trim
-                    If .AditionalInfo1.Trim.ToUpper <> Comparer.AditionalInfo1.Trim.ToUpper Then laSesssion.Aditional_Info1 = .AditionalInfo1.Trim
-                    If .AditionalInfo2.Trim.ToUpper <> Comparer.AditionalInfo2.Trim.ToUpper Then laSesssion.Aditional_Info2 = .AditionalInfo2.Trim
-                    If .AditionalInfo3.Trim.ToUpper <> Comparer.AditionalInfo3.Trim.ToUpper Then laSesssion.Aditional_Info3 = .AditionalInfo3.Trim
-                    If .Chain.Trim.ToUpper <> Comparer.Chain.Trim.ToUpper Then laSesssion.Chain = .Chain.Trim
-                    If .FilterSelection.Trim.ToUpper <> Comparer.FilterSelection.Trim.ToUpper Then laSesssion.Filter_Selection = .FilterSelection.Trim
-                    If .Id <> Comparer.Id Then laSesssion.Id = .Id
-                    If .ReportId <> Comparer.ReportId Then laSesssion.WsReport_Id = .ReportId
-                    If .SqlStatement.Trim.ToUpper <> Comparer.SqlStatement.Trim.ToUpper Then laSesssion.SqlStatement = .SqlStatement.Trim
-                    If .UserInitials.Trim.ToUpper <> Comparer.UserInitials.Trim.ToUpper Then laSesssion.User_Ini = .UserInitials.Trim
+                    If .ActualPrompts.Trim.ToUpper <> Comparer.ActualPrompts.Trim.ToUpper Then sessionRow.Actual_Prompts = .ActualPrompts.Trim
+                    If .AditionalInfo1.Trim.ToUpper <> Comparer.AditionalInfo1.Trim.ToUpper Then sessionRow.Aditional_Info1 = .AditionalInfo1.Trim
+                    If .AditionalInfo2.Trim.ToUpper <> Comparer.AditionalInfo2.Trim.ToUpper Then sessionRow.Aditional_Info2 = .AditionalInfo2.Trim
+                    If .AditionalInfo3.Trim.ToUpper <> Comparer.AditionalInfo3.Trim.ToUpper Then sessionRow.Aditional_Info3 = .AditionalInfo3.Trim
+                    If .Chain.Trim.ToUpper <> Comparer.Chain.Trim.ToUpper Then sessionRow.Chain = .Chain.Trim
+                    If .FilterSelection.Trim.ToUpper <> Comparer.FilterSelection.Trim.ToUpper Then sessionRow.Filter_Selection = .FilterSelection.Trim
+                    If .Id <> Comparer.Id Then sessionRow.Id = .Id
+                    If .ReportId <> Comparer.ReportId Then sessionRow.WsReport_Id = .ReportId
+                    If .SqlStatement.Trim.ToUpper <> Comparer.SqlStatement.Trim.ToUpper Then sessionRow.SqlStatement = .SqlStatement.Trim
+                    If .UserInitials.Trim.ToUpper <> Comparer.UserInitials.Trim.ToUpper Then sessionRow.User_Ini = .UserInitials.Trim
                 End With
-                Dim sessions = eBOOK.DataLayer.CLS_SessWorkSpace.FindBy(laSesssion)
+                Dim sessions = eBOOK.DataLayer.CLS_SessWorkSpace.FindBy(sessionRow)
                 ' When no rows match, nothing is returned, so the caller receives Nothing rather
                 ' than an empty list.
                 If (sessions IsNot Nothing AndAlso sessions.Count > 0) Then
-                    Dim lawss As New List(Of CLS_SessionWorkSpace)
-                    ' The loop reuses laSesssion, and Nothing entries are skipped.
-                    For Each laSesssion In sessions
-                        If Not laSesssion Is Nothing Then lawss.Add(New CLS_SessionWorkSpace(laSesssion))
+                    Dim workSpaces As New List(Of CLS_SessionWorkSpace)
+                    ' The loop reuses sessionRow, and Nothing entries are skipped.
+                    For Each sessionRow In sessions
+                        If Not sessionRow Is Nothing Then workSpaces.Add(New CLS_SessionWorkSpace(sessionRow))
                     Next
-                    Return lawss
+                    Return workSpaces
                 End If
             Else
                 Throw New Exception(ea.aox(1960394159))
