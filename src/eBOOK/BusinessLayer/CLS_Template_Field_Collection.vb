@@ -179,9 +179,9 @@ Namespace eBOOK.BusinessLayer
                     Next
                 End If
             Catch ex As Exception
-                Dim nn As String = String.Format("GetField:{0}", ex.Message)
-                Console.WriteLine(nn)
-                Throw New Exception(nn)
+                Dim msg As String = String.Format("GetField:{0}", ex.Message)
+                Console.WriteLine(msg)
+                Throw New Exception(msg)
             End Try
             Return retFld
         End Function
