@@ -104,8 +104,8 @@ Namespace eBook.BusinessLayer
         ''' </summary>
         Public Sub ReBuildTable(ByVal SqlStatement As String)
             Try
-                Dim _OriginalTableName As String = Me.OriginalWSTableName & "_" & gUsuario.Iniciales
-                DataLayer.CLS_WorkSpace.ReBuildTable(SqlStatement, _OriginalTableName)
+                Dim _UserTableName As String = Me.OriginalWSTableName & "_" & gUsuario.Iniciales
+                DataLayer.CLS_WorkSpace.ReBuildTable(SqlStatement, _UserTableName)
                 DataLayer.CLS_WorkSpace.ReBuildTable(SqlStatement, Me.OriginalWSTableName)
             Catch ex As Exception
                 Dim _ErrorMessage As String = "Error al Regenerar la Tabla del Reporte, " + ex.Message
