@@ -121,19 +121,19 @@ Namespace eBook.BusinessLayer.DefaultBooks.BookDeAyudas
             Dim m_BookDataset As New CLS_BookDataset(m_BookName)
             If m_BookDataset IsNot Nothing AndAlso _
                 m_BookDataset.HeaderTable IsNot Nothing AndAlso m_BookDataset.HeaderTable.Rows.Count = 0 Then
-                Dim sw_ As String = cce.getListaEstado
+                Dim seedList As String = cce.getListaEstado
                 ' Entries are separated by "|" and their parts by ";". Each entry needs at least
                 ' three parts, in the order code, name, description. With fewer parts an
                 ' IndexOutOfRangeException is raised before Update, so no row is stored. An empty
                 ' list, or a trailing "|", produces one empty entry and fails the same way.
-                Dim sp_1() As String = sw_.Split("|"c)
-                For Each m_register As String In sp_1
-                    Dim r_ As DataRow = m_BookDataset.HeaderTable.NewRow
-                    Dim sp_2 As String() = m_register.Split(";"c)
-                    r_.Item(cce.getCodigo) = sp_2(0)
-                    r_.Item(cce.getNombre) = sp_2(1)
-                    r_.Item(cce.getDescripcionCampo) = sp_2(2)
-                    m_BookDataset.HeaderTable.Rows.Add(r_)
+                Dim entries() As String = seedList.Split("|"c)
+                For Each m_register As String In entries
+                    Dim row As DataRow = m_BookDataset.HeaderTable.NewRow
+                    Dim parts As String() = m_register.Split(";"c)
+                    row.Item(cce.getCodigo) = parts(0)
+                    row.Item(cce.getNombre) = parts(1)
+                    row.Item(cce.getDescripcionCampo) = parts(2)
+                    m_BookDataset.HeaderTable.Rows.Add(row)
                 Next
                 m_BookDataset.Update()
                 Return True

@@ -101,17 +101,17 @@ Namespace eBook.BusinessLayer.DefaultBooks.BookDeAyudas
             Dim m_BookDataset As New CLS_BookDataset(m_BookName)
             If m_BookDataset IsNot Nothing AndAlso _
                 m_BookDataset.HeaderTable IsNot Nothing AndAlso m_BookDataset.HeaderTable.Rows.Count = 0 Then
-                Dim sw_ As String = cce.getListaPais
+                Dim seedList As String = cce.getListaPais
                 ' Entries are split on "|" and their parts on ";". Each entry needs at least two
                 ' parts, name then description. A shorter entry, an empty list or a trailing "|"
                 ' raises IndexOutOfRangeException before Update, so no row is stored.
-                Dim sp_1() As String = sw_.Split("|"c)
-                For Each m_register As String In sp_1
-                    Dim r_ As DataRow = m_BookDataset.HeaderTable.NewRow
-                    Dim sp_2 As String() = m_register.Split(";"c)
-                    r_.Item(cce.getNombre) = sp_2(0)
-                    r_.Item(cce.getDescripcion) = sp_2(1)
-                    m_BookDataset.HeaderTable.Rows.Add(r_)
+                Dim entries() As String = seedList.Split("|"c)
+                For Each m_register As String In entries
+                    Dim row As DataRow = m_BookDataset.HeaderTable.NewRow
+                    Dim parts As String() = m_register.Split(";"c)
+                    row.Item(cce.getNombre) = parts(0)
+                    row.Item(cce.getDescripcion) = parts(1)
+                    m_BookDataset.HeaderTable.Rows.Add(row)
                 Next
                 m_BookDataset.Update()
                 Return True
