@@ -30,7 +30,7 @@ Public Class Client
     ''' </summary>
     Public Const TemplateVersion As String = "4.7.0.8"
     'CLS_ClientDAL
-    Private btq As New eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL
+    Private m_ClientDAL As New eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL
 
 
     Public Overrides ReadOnly Property Book_Name As String
@@ -49,10 +49,10 @@ Public Class Client
     ''' </summary>
     Property ConnectionString As String
         Get
-            Return btq.ConnectionString
+            Return m_ClientDAL.ConnectionString
         End Get
         Set(ByVal value As String)
-            btq.ConnectionString = value
+            m_ClientDAL.ConnectionString = value
         End Set
     End Property
 #End Region
@@ -204,7 +204,7 @@ Public Class Client
     ''' Lookup by Id. The overloads below look up by RFC, or by RFC and ID together.
     ''' </summary>
     Public Function GetClient(ByVal Id As Long) As CLS_ClientInfo
-        Return btq.GetClient(Id)
+        Return m_ClientDAL.GetClient(Id)
     End Function
 
 
@@ -214,20 +214,20 @@ Public Class Client
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function GetClients() As List(Of CLS_ClientInfo)
-        Return btq.GetClients()
+        Return m_ClientDAL.GetClients()
     End Function
 
     Public Function UpdateObservacion(ByVal id As Integer, ByVal observ As String) As Integer
-        Return btq.UpdateObservacion(id, observ)
+        Return m_ClientDAL.UpdateObservacion(id, observ)
     End Function
 
 
     Public Function GetClient(ByVal RFC As String) As CLS_ClientInfo
-        Return btq.GetClient(RFC)
+        Return m_ClientDAL.GetClient(RFC)
     End Function
 
     Public Function ClientExists(ByVal RFC As String) As Boolean
-        Return btq.ClientExists(RFC)
+        Return m_ClientDAL.ClientExists(RFC)
     End Function
 #End Region
 
@@ -241,9 +241,9 @@ Public Class Client
         Try
             If Client IsNot Nothing Then
                 If Client.Id = 0 Then
-                    Return btq.Insert(Client)
+                    Return m_ClientDAL.Insert(Client)
                 Else
-                    Return btq.Update(Client)
+                    Return m_ClientDAL.Update(Client)
                 End If
             Else
                 Throw New Exception("No se ha definido el objeto a guardar")
@@ -1336,11 +1336,11 @@ Public Class Client
 
 
     Public Function GetSimpleHelpTable() As DataTable
-        Return btq.GetSimpleHelpTable()
+        Return m_ClientDAL.GetSimpleHelpTable()
     End Function
 
     Public Function GetClientsByClave(ByVal Clave As String) As DataTable
-        Return btq.GetClientsByClave(Clave)
+        Return m_ClientDAL.GetClientsByClave(Clave)
     End Function
 
     ''' <summary>
@@ -1350,7 +1350,7 @@ Public Class Client
         Try
             Dim Lista As List(Of CLS_ClientInfo)
 
-            Lista = btq.FindBy(Client)
+            Lista = m_ClientDAL.FindBy(Client)
 
             Return Lista
         Catch ex As Exception
@@ -1369,7 +1369,7 @@ Public Class Client
         Try
             Dim Lista As List(Of CLS_ClientInfo)
 
-            Lista = btq.FindBy(Client, Transaction)
+            Lista = m_ClientDAL.FindBy(Client, Transaction)
 
             Return Lista
         Catch ex As Exception
@@ -1382,7 +1382,7 @@ Public Class Client
 
 
     Public Function UpdateClientTree(ByVal Rows() As DataRow) As Boolean
-        Return btq.UpdateClientTree(Rows)
+        Return m_ClientDAL.UpdateClientTree(Rows)
     End Function
 
     ''' <summary>
@@ -1426,19 +1426,19 @@ Public Class Client
     End Function
 
     Public Function GetSimpleSearchTable(ByVal ComercialName As String, ByVal RFC As String, ByVal Code As String, ByVal CoreBusinessId As Integer, ByVal ExecutiveId As Integer, ByVal MarketSegmentId As Integer, ByVal StatusId As Integer, ByVal ContactName As String, ByVal CountryId As Integer, ByVal StateId As Integer, ByVal Phone As String, ByVal CampainId As Integer) As DataTable
-        Return btq.GetSimpleSearchTable(ComercialName, RFC, Code, CoreBusinessId, ExecutiveId, MarketSegmentId, StatusId, ContactName, CountryId, StateId, Phone, CampainId)
+        Return m_ClientDAL.GetSimpleSearchTable(ComercialName, RFC, Code, CoreBusinessId, ExecutiveId, MarketSegmentId, StatusId, ContactName, CountryId, StateId, Phone, CampainId)
     End Function
 
     Public Function GetClientTreeProduction(ByVal HotelId As Integer, ByVal InitialDate As Date, ByVal FinalDate As Date) As DataTable
-        Return btq.GetClientTreeProduction(HotelId, InitialDate, FinalDate)
+        Return m_ClientDAL.GetClientTreeProduction(HotelId, InitialDate, FinalDate)
     End Function
 
     Public Function GetSimpleTreeReport() As DataTable
-        Return btq.GetSimpleTreeReport()
+        Return m_ClientDAL.GetSimpleTreeReport()
     End Function
 
     Public Function GetStatisticReport(ByVal CloseDate As Date, ByVal HotelId As Integer, ByVal StatCode1 As String, ByVal StatCode2 As String) As DataTable
-        Return btq.GetStatisticReport(CloseDate, HotelId, StatCode1, StatCode2)
+        Return m_ClientDAL.GetStatisticReport(CloseDate, HotelId, StatCode1, StatCode2)
     End Function
 
     ''' <summary>
@@ -1598,7 +1598,7 @@ Public Class Client
     End Function
 
     Public Function GetClient(ByVal RFC As String, ByVal ID As Integer) As CLS_ClientInfo
-        Return btq.GetClient(RFC, ID)
+        Return m_ClientDAL.GetClient(RFC, ID)
     End Function
 
     ''' <summary>
