@@ -24,7 +24,7 @@ Public Class CLS_ProgramParametersBAL
     ''' The connection string is stored on this data-layer object, so it must be set through
     ''' ConnectionString before any read or save.
     ''' </summary>
-    Private clf As New CLS_ProgramParametersDAL
+    Private m_ProgramParametersDAL As New CLS_ProgramParametersDAL
     Private m_ConnectionString As String
     Public Const m_FixedTableName As Boolean = True
 
@@ -34,29 +34,29 @@ Public Class CLS_ProgramParametersBAL
     ''' </summary>
     Public Property ConnectionString() As String
         Get
-            Return clf.ConnectionString
+            Return m_ProgramParametersDAL.ConnectionString
         End Get
         Set(ByVal AValue As String)
-            clf.ConnectionString = AValue
+            m_ProgramParametersDAL.ConnectionString = AValue
         End Set
     End Property
     Public Function GetEntityObjects(ByVal Row As System.Data.DataRow) As CLS_ProgramParametersInfo
-        Return clf.GetEntityObjects(Row)
+        Return m_ProgramParametersDAL.GetEntityObjects(Row)
     End Function
     Public Function GetEntityObjects(ByVal Id As Integer) As CLS_ProgramParametersInfo
-        Return clf.GetEntityObjects(Id)
+        Return m_ProgramParametersDAL.GetEntityObjects(Id)
     End Function
     ''' <summary>
     ''' The lookup is by name together with procedure id, so both values are sent to the data layer.
     ''' </summary>
     Public Function GetEntityObjects(ByVal Name As String, ByVal ProcedureId As Integer) As CLS_ProgramParametersInfo
-        Return clf.GetEntityObjects(Name, ProcedureId)
+        Return m_ProgramParametersDAL.GetEntityObjects(Name, ProcedureId)
     End Function
     Public Function GetEntityObjects() As System.Collections.Generic.List(Of CLS_ProgramParametersInfo)
-        Return clf.GetEntityObjects()
+        Return m_ProgramParametersDAL.GetEntityObjects()
     End Function
     Public Function GetEntityObjectsList(ByVal Id As Integer) As System.Collections.Generic.List(Of CLS_ProgramParametersInfo)
-        Return clf.GetEntityObjectsList(Id)
+        Return m_ProgramParametersDAL.GetEntityObjectsList(Id)
     End Function
     ''' <summary>
     ''' An Id of 0 marks a new record, and the Id returned by Insert is passed back. Any other Id is
@@ -65,9 +65,9 @@ Public Class CLS_ProgramParametersBAL
     Public Function Save(ByVal ProgramParameterInfo As CLS_ProgramParametersInfo) As Integer
         Dim retval As Integer
         If ProgramParameterInfo.Id = 0 Then
-            retval = clf.Insert(ProgramParameterInfo)
+            retval = m_ProgramParametersDAL.Insert(ProgramParameterInfo)
         Else
-            clf.Update(ProgramParameterInfo)
+            m_ProgramParametersDAL.Update(ProgramParameterInfo)
             retval = ProgramParameterInfo.Id
         End If
         Return retval
@@ -76,10 +76,10 @@ Public Class CLS_ProgramParametersBAL
     ''' The data layer's result is passed back unchanged.
     ''' </summary>
     Public Function Delete(ByVal Id As Integer) As Integer
-        Return clf.Delete(Id)
+        Return m_ProgramParametersDAL.Delete(Id)
     End Function
     Public Function GetSimpleTableHelp() As System.Data.DataTable
-        Return clf.GetSimpleTableHelp()
+        Return m_ProgramParametersDAL.GetSimpleTableHelp()
     End Function
     ReadOnly Property BookName() As String Implements IInternalBook.BookName
         Get
