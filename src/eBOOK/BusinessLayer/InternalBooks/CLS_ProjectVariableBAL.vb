@@ -14,16 +14,16 @@ Public Class CLS_ProjectVariableBAL
     ''' <summary>
     ''' All data access and the connection string go through this object.
     ''' </summary>
-    Private clh As New CLS_ProjectVariableDAL
+    Private m_ProjectVariableDAL As New CLS_ProjectVariableDAL
 
     Public Const m_FixedTableName As Boolean = True
 
     Public Property ConnectionString() As String
         Get
-            Return clh.ConnectionString
+            Return m_ProjectVariableDAL.ConnectionString
         End Get
         Set(ByVal AValue As String)
-            clh.ConnectionString = AValue
+            m_ProjectVariableDAL.ConnectionString = AValue
         End Set
     End Property
     ''' <summary>
@@ -31,10 +31,10 @@ Public Class CLS_ProjectVariableBAL
     ''' OverflowException.
     ''' </summary>
     Public Function GetProjectVariable(ByVal Id As Integer) As CLS_ProjectVariableInfo
-        Return clh.GetProjectVariable(CShort(Id))
+        Return m_ProjectVariableDAL.GetProjectVariable(CShort(Id))
     End Function
     Public Function GetAllProjectVariables() As System.Collections.Generic.List(Of CLS_ProjectVariableInfo)
-        Return clh.GetAllProjectVariables()
+        Return m_ProjectVariableDAL.GetAllProjectVariables()
     End Function
     ''' <summary>
     ''' Only checks that the four identifying strings are not Nothing, so empty strings pass. A
@@ -67,9 +67,9 @@ Public Class CLS_ProjectVariableBAL
         Try
             If ConfigurationIsValid(ProjectVariableInfo) Then
                 If ProjectVariableInfo.Id = 0 Then
-                    Return clh.Insert(ProjectVariableInfo)
+                    Return m_ProjectVariableDAL.Insert(ProjectVariableInfo)
                 Else
-                    Dim rowsAff As Int16 = CShort(clh.Update(ProjectVariableInfo))
+                    Dim rowsAff As Int16 = CShort(m_ProjectVariableDAL.Update(ProjectVariableInfo))
                     If rowsAff > 0 Then
                         ' CShort throws for an Id above 32767. That exception happens inside the
                         ' Try, so it comes out wrapped like any other failure.
@@ -90,10 +90,10 @@ Public Class CLS_ProjectVariableBAL
     ''' The Id is widened to Integer for the data layer and the result is narrowed back with CShort.
     ''' </summary>
     Public Function Delete(ByVal Id As Int16) As Int16
-        Return CShort(clh.DeleteProjectVariable(CInt(Id)))
+        Return CShort(m_ProjectVariableDAL.DeleteProjectVariable(CInt(Id)))
     End Function
     Public Function GetProjectVariable(ByVal ProgramName As String, ByVal SectionName As String, ByVal VariableName As String) As CLS_ProjectVariableInfo
-        Return clh.GetProjectVariable(ProgramName, SectionName, VariableName)
+        Return m_ProjectVariableDAL.GetProjectVariable(ProgramName, SectionName, VariableName)
     End Function
     ''' <summary>
     ''' Seeds MesProceso (month 1-12) and AñoProceso (four-digit year) under program "Contabilidad"
