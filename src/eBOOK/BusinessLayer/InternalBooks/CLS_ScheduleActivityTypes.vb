@@ -17,7 +17,7 @@ Public Class CLS_ScheduleActivityTypes
 #End Region
 
 
-    Private cli As New CLS_ScheduleActivityTypeDAL
+    Private m_ScheduleActivityTypeDAL As New CLS_ScheduleActivityTypeDAL
     Public Const m_FixedTableName As Boolean = True
     ReadOnly Property BookName() As String Implements IInternalBook.BookName
         Get
@@ -31,10 +31,10 @@ Public Class CLS_ScheduleActivityTypes
     End Property
     Public Property ConnectionString() As String
         Get
-            Return cli.ConnectionString
+            Return m_ScheduleActivityTypeDAL.ConnectionString
         End Get
         Set(ByVal AValue As String)
-            cli.ConnectionString = AValue
+            m_ScheduleActivityTypeDAL.ConnectionString = AValue
         End Set
     End Property
     ''' <summary>
@@ -49,40 +49,40 @@ Public Class CLS_ScheduleActivityTypes
         ' Catch ex below reuses this local variable rather than declaring a new one.
         Dim ex As Exception
         Try
-            mytable = cli.GetSimpleHelpTable
+            mytable = m_ScheduleActivityTypeDAL.GetSimpleHelpTable
             ' Seeding runs only when the help table is Nothing or has no rows. A single existing
             ' row skips all five defaults, even if some of them are missing.
             If mytable Is Nothing OrElse mytable.Rows.Count <= 0 Then
                 regType = New CLS_ScheduleActivityTypeInfo
                 regType.Name = "Visita"
-                regsType = cli.FindBy(regType)
+                regsType = m_ScheduleActivityTypeDAL.FindBy(regType)
                 If regsType Is Nothing OrElse regsType.Count = 0 Then
-                    cli.Insert(regType)
+                    m_ScheduleActivityTypeDAL.Insert(regType)
                 End If
 
                 regType = New CLS_ScheduleActivityTypeInfo
                 regType.Name = "Reunion"
-                regsType = cli.FindBy(regType)
+                regsType = m_ScheduleActivityTypeDAL.FindBy(regType)
                 If regsType Is Nothing OrElse regsType.Count = 0 Then
-                    cli.Insert(regType)
+                    m_ScheduleActivityTypeDAL.Insert(regType)
                 End If
                 regType = New CLS_ScheduleActivityTypeInfo
                 regType.Name = "Seguimiento"
-                regsType = cli.FindBy(regType)
+                regsType = m_ScheduleActivityTypeDAL.FindBy(regType)
                 If regsType Is Nothing OrElse regsType.Count = 0 Then
-                    cli.Insert(regType)
+                    m_ScheduleActivityTypeDAL.Insert(regType)
                 End If
                 regType = New CLS_ScheduleActivityTypeInfo
                 regType.Name = "Pendiente"
-                regsType = cli.FindBy(regType)
+                regsType = m_ScheduleActivityTypeDAL.FindBy(regType)
                 If regsType Is Nothing OrElse regsType.Count = 0 Then
-                    cli.Insert(regType)
+                    m_ScheduleActivityTypeDAL.Insert(regType)
                 End If
                 regType = New CLS_ScheduleActivityTypeInfo
                 regType.Name = "Otro"
-                regsType = cli.FindBy(regType)
+                regsType = m_ScheduleActivityTypeDAL.FindBy(regType)
                 If regsType Is Nothing OrElse regsType.Count = 0 Then
-                    cli.Insert(regType)
+                    m_ScheduleActivityTypeDAL.Insert(regType)
                 End If
             End If
         Catch ex
@@ -97,13 +97,13 @@ Public Class CLS_ScheduleActivityTypes
         Return CreateInitialCatalog()
     End Function
     Public Function GetSimpleHelpTable() As System.Data.DataTable
-        Return cli.GetSimpleHelpTable
+        Return m_ScheduleActivityTypeDAL.GetSimpleHelpTable
     End Function
     Public Function GetActivityType(ByVal Id As Integer) As CLS_ScheduleActivityTypeInfo
-        Return cli.GetActivityType(Id)
+        Return m_ScheduleActivityTypeDAL.GetActivityType(Id)
     End Function
     Public Function FindBy(ByVal ActivityTypeInfo As CLS_ScheduleActivityTypeInfo) As System.Collections.Generic.List(Of CLS_ScheduleActivityTypeInfo)
-        Return cli.FindBy(ActivityTypeInfo)
+        Return m_ScheduleActivityTypeDAL.FindBy(ActivityTypeInfo)
     End Function
     ''' <summary>
     ''' With Id 0 this inserts and returns the new Id; otherwise it updates and returns the same Id.
@@ -113,9 +113,9 @@ Public Class CLS_ScheduleActivityTypes
     Public Function Save(ByVal ActivityTypeInfo As CLS_ScheduleActivityTypeInfo) As Integer
         If ConfigurationIsValid(ActivityTypeInfo) Then
             If ActivityTypeInfo.Id = 0 Then
-                Save = cli.Insert(ActivityTypeInfo)
+                Save = m_ScheduleActivityTypeDAL.Insert(ActivityTypeInfo)
             Else
-                cli.Update(ActivityTypeInfo)
+                m_ScheduleActivityTypeDAL.Update(ActivityTypeInfo)
                 Save = ActivityTypeInfo.Id
             End If
         End If
