@@ -7,7 +7,7 @@ Imports System.Windows.Forms
 Namespace eBook.BusinessLayer.InternalBooks
     ''' <summary>
     ''' Business layer for the internal book "iScheduleConfig". All data access goes through the
-    ''' CLS_ScheduleConfigDAL held in clk. ConnectionString only passes through to that object, and
+    ''' CLS_ScheduleConfigDAL held in ScheduleConfigDAL. ConnectionString only passes through to that object, and
     ''' GetOrInstallDefaultSchedule also copies it into a second data object.
     ''' </summary>
     Public Class CLS_ScheduleConfigBAL
@@ -28,33 +28,33 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' </summary>
         Public Const m_DefaultAgendaCode As String = "iAgendaSistema"
 
-        Private Property clk As CLS_ScheduleConfigDAL
+        Private Property ScheduleConfigDAL As CLS_ScheduleConfigDAL
 
         Public Const m_FixedTableName As Boolean = True
 
         Public Sub New()
             ' One data object per instance. The ConnectionString property stores nothing here; it
             ' reads and writes this object's value.
-            clk = New CLS_ScheduleConfigDAL
+            ScheduleConfigDAL = New CLS_ScheduleConfigDAL
         End Sub
 
         Public Property ConnectionString() As String
             Get
-                Return clk.ConnectionString
+                Return ScheduleConfigDAL.ConnectionString
             End Get
             Set(ByVal value As String)
-                clk.ConnectionString = value
+                ScheduleConfigDAL.ConnectionString = value
             End Set
         End Property
 
 #Region "CRUD"
 
         Public Function GetScheduleConfig(Id As Integer) As CLS_ScheduleConfigInfo
-            Return clk.GetScheduleConfig(Id)
+            Return ScheduleConfigDAL.GetScheduleConfig(Id)
         End Function
 
         Public Function GetScheduleConfig(Code As String) As CLS_ScheduleConfigInfo
-            Return clk.GetScheduleConfig(Code)
+            Return ScheduleConfigDAL.GetScheduleConfig(Code)
         End Function
 
         ''' <summary>
@@ -109,15 +109,15 @@ Namespace eBook.BusinessLayer.InternalBooks
                 If ConfigurationIsValid(ScheduleConfigInfo) Then
                     ' Runs after validation and before the row is written. If it throws, neither
                     ' Insert nor Update runs and the catch below handles it.
-                    clk.CreateView(ScheduleConfigInfo)
+                    ScheduleConfigDAL.CreateView(ScheduleConfigInfo)
 
                     ' Id 0 marks a record not yet stored.
                     If ScheduleConfigInfo.Id = 0 Then
-                        Return clk.Insert(ScheduleConfigInfo)
+                        Return ScheduleConfigDAL.Insert(ScheduleConfigInfo)
                     Else
                         ' A positive update count is turned into the record's own Id, so both
                         ' branches return an id.
-                        Return If(clk.Update(ScheduleConfigInfo) > 0, ScheduleConfigInfo.Id, -1)
+                        Return If(ScheduleConfigDAL.Update(ScheduleConfigInfo) > 0, ScheduleConfigInfo.Id, -1)
                     End If
                 Else
                     Return -1
@@ -129,7 +129,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         End Function
 
         Public Function Delete(ConfigurationID As Integer) As Integer
-            Return clk.Delete(ConfigurationID)
+            Return ScheduleConfigDAL.Delete(ConfigurationID)
         End Function
 #End Region
 
@@ -140,7 +140,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' </summary>
         Public Function GetOrInstallDefaultSchedule() As Integer
             Dim scheduleInfo As CLS_ScheduleConfigInfo
-            scheduleInfo = clk.GetScheduleConfig(m_DefaultAgendaCode)
+            scheduleInfo = ScheduleConfigDAL.GetScheduleConfig(m_DefaultAgendaCode)
 
             ' A record found with Id 0 or less counts as missing, and a new one is inserted.
             If Not scheduleInfo Is Nothing AndAlso scheduleInfo.Id > 0 Then Return scheduleInfo.Id
@@ -163,18 +163,18 @@ Namespace eBook.BusinessLayer.InternalBooks
                 ' EsAvanzada is a one-character field (Length 1 in the template), and the default
                 ' schedule stores "N".
                 scheduleInfo.EsAvanzada = "N"
-                Return clk.Insert(scheduleInfo)
+                Return ScheduleConfigDAL.Insert(scheduleInfo)
             Else
                 Throw New Exception("No se Pudo Instalar Libro : " & m_DefaultAgendaCode)
             End If
         End Function
 
         Public Function FindBy(ScheduleConfigInfo As CLS_ScheduleConfigInfo) As List(Of CLS_ScheduleConfigInfo)
-            Return clk.FindBy(ScheduleConfigInfo)
+            Return ScheduleConfigDAL.FindBy(ScheduleConfigInfo)
         End Function
 
         Public Function GetSimpleHelpTable() As DataTable
-            Return clk.GetSimpleHelpTable()
+            Return ScheduleConfigDAL.GetSimpleHelpTable()
         End Function
 
 #Region "IInternalBook Members"
@@ -594,7 +594,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' </summary>
         Public Function GetSchedulesConfig() As DataTable
             Try
-                Return clk.GetSchedulesConfig()
+                Return ScheduleConfigDAL.GetSchedulesConfig()
             Catch ex As Exception
                 Throw New Exception(String.Format("No se pudo obtener Configuraciones de Agendas : {0} ", ex.Message))
             End Try
