@@ -10,21 +10,21 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
 Namespace eBook.BusinessLayer.Sinf
 
     ''' <summary>
-    ''' Reads general configuration through the cmk data-layer instance.
+    ''' Reads general configuration through the m_GeneralConfigDAL data-layer instance.
     ''' </summary>
     Public Class CLS_GeneralConfigBAL
 
-        Private cmk As New CLS_GeneralConfigDAL
+        Private m_GeneralConfigDAL As New CLS_GeneralConfigDAL
         Public Const BookName As String = "eConfigGral"
 
 #Region "Properties"
 
         Public Property ConnectionString() As String
             Get
-                Return cmk.ConnectionString
+                Return m_GeneralConfigDAL.ConnectionString
             End Get
             Set(ByVal Value As String)
-                cmk.ConnectionString = Value
+                m_GeneralConfigDAL.ConnectionString = Value
             End Set
         End Property
 #End Region
@@ -39,7 +39,7 @@ Namespace eBook.BusinessLayer.Sinf
         ''' Exceptions from the data layer reach the caller unchanged.
         ''' </summary>
         Public Function GetEntityObject() As CLS_GeneralConfigInfo
-            Return cmk.GetEntityObject
+            Return m_GeneralConfigDAL.GetEntityObject
         End Function
 
         ''' <summary>
@@ -48,7 +48,7 @@ Namespace eBook.BusinessLayer.Sinf
         ''' </summary>
         Public Function GetCtaBajaAldevia() As String
             Try
-                GetCtaBajaAldevia = cmk.GetCtaBajaAldevia
+                GetCtaBajaAldevia = m_GeneralConfigDAL.GetCtaBajaAldevia
             Catch ex As Exception
                 GetCtaBajaAldevia = String.Empty
             End Try
