@@ -8,7 +8,7 @@ Imports System.Data.SqlClient
 Namespace eBook.BusinessLayer.InternalBooks
 
     ''' <summary>
-    ''' Business wrapper for the notes book. Every data call goes through the single cmi instance,
+    ''' Business wrapper for the notes book. Every data call goes through the single m_iCicloFirmaDocNotasDAL instance,
     ''' so the connection string set here applies to all of them.
     ''' </summary>
     Public Class CLS_iCicloFirmaDocNotasBAL
@@ -19,14 +19,14 @@ Namespace eBook.BusinessLayer.InternalBooks
         Public Const m_BookName As String = "iCicloFirmaDocNotas"
         Public Property ConnectionString() As String
             Get
-                Return cmi.ConnectionString
+                Return m_iCicloFirmaDocNotasDAL.ConnectionString
             End Get
             Set(ByVal Value As String)
-                cmi.ConnectionString = Value
+                m_iCicloFirmaDocNotasDAL.ConnectionString = Value
             End Set
         End Property
 
-        Private cmi As New CLS_iCicloFirmaDocNotasDAL
+        Private m_iCicloFirmaDocNotasDAL As New CLS_iCicloFirmaDocNotasDAL
 
         Public Const m_BookDescription As String = "Book para almacenar las Notas/Observaciones de cada Documento en el ciclo de firmas."
         Public Const m_Version As String = "4.4.7.2"
@@ -38,7 +38,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' </summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_iCicloFirmaDocNotasInfo
             Try
-                Return cmi.GetEntityObject(Id)
+                Return m_iCicloFirmaDocNotasDAL.GetEntityObject(Id)
             Catch ex As Exception
                 Dim msg As String = String.Format("Error trying to get PkidDocCicloFirma={0}", ex.Message)
                 Console.WriteLine(msg)
@@ -48,7 +48,7 @@ Namespace eBook.BusinessLayer.InternalBooks
 
         Public Function getNotasByIdDoc(ByVal IdCiclo As Integer, ByVal IdDocumento As Integer) As DataTable
             Try
-                Return cmi.GetNotasByIdDoc(IdCiclo, IdDocumento)
+                Return m_iCicloFirmaDocNotasDAL.GetNotasByIdDoc(IdCiclo, IdDocumento)
             Catch ex As Exception
                 Dim msg As String = String.Format("Error trying getNotasByIdDoc={0}", ex.Message)
                 Console.WriteLine(msg)
@@ -67,9 +67,9 @@ Namespace eBook.BusinessLayer.InternalBooks
                 If Not iCicloFirmaDocNotasInfo Is Nothing Then
                     Dim info As CLS_iCicloFirmaDocNotasInfo = iCicloFirmaDocNotasInfo
                     If (iCicloFirmaDocNotasInfo.Id = 0) Then
-                        newId = cmi.Insert(iCicloFirmaDocNotasInfo)
+                        newId = m_iCicloFirmaDocNotasDAL.Insert(iCicloFirmaDocNotasInfo)
                     Else
-                        cmi.Update(iCicloFirmaDocNotasInfo)
+                        m_iCicloFirmaDocNotasDAL.Update(iCicloFirmaDocNotasInfo)
                         newId = info.Id
                     End If
                     Return newId
@@ -88,11 +88,11 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' and in CancelarNota.
         ''' </summary>
         Public Function Delete(ByVal Id As Integer) As Integer
-            Return cmi.Delete(Id)
+            Return m_iCicloFirmaDocNotasDAL.Delete(Id)
         End Function
 
         Public Function CancelarNota(ByVal Id As Integer) As Integer
-            Return cmi.CancelarNota(Id)
+            Return m_iCicloFirmaDocNotasDAL.CancelarNota(Id)
         End Function
 
 #Region "Implements"
