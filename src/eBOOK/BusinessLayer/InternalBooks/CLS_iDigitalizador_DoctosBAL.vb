@@ -17,7 +17,7 @@ Namespace eBook.BusinessLayer.InternalBooks
 
     ''' <summary>
     ''' Business wrapper for the book of scanned attachments in the signature workflow. Data calls
-    ''' go through the cmj instance.
+    ''' go through the m_iDigitalizador_DoctosDAL instance.
     ''' </summary>
     Public Class CLS_iDigitalizador_DoctosBAL
 
@@ -30,24 +30,24 @@ Namespace eBook.BusinessLayer.InternalBooks
         Public Const SubSetName As String = "SubSet-iPasosFlujoDeTrabajo"
         Public Property ConnectionString() As String
             Get
-                Return cmj.ConnectionString
+                Return m_iDigitalizador_DoctosDAL.ConnectionString
             End Get
             Set(ByVal Value As String)
-                cmj.ConnectionString = Value
+                m_iDigitalizador_DoctosDAL.ConnectionString = Value
             End Set
         End Property 'ConnectionString
 
-        Private cmj As New CLS_iDigitalizador_DoctosDAL
+        Private m_iDigitalizador_DoctosDAL As New CLS_iDigitalizador_DoctosDAL
 
         Public Const m_FixedTableName As Boolean = True
 
         ''' <summary>
-        ''' Goes through cmj, so a ConnectionString set on
+        ''' Goes through m_iDigitalizador_DoctosDAL, so a ConnectionString set on
         ''' this object reaches this call.
         ''' </summary>
         Public Function GetEntityObject(ByVal Id As Integer) As CLS_iDigitalizador_DoctosInfo
             Try
-                Return cmj.GetEntityObject(Id)
+                Return m_iDigitalizador_DoctosDAL.GetEntityObject(Id)
             Catch ex As Exception
                 Dim msg As String = String.Format("Error trying to get PkiDDigitalizador_Doctos={0}", ex.Message)
                 Console.WriteLine(msg)
@@ -60,11 +60,11 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' the data layer threw them.
         ''' </summary>
         Public Function GetDigitalDocumentsByDocId(ByVal CicloId As Integer, ByVal DocId As Integer, ByVal GrupoFirmanteId As Integer) As DataTable
-            Return cmj.GetDigitalDocumentsByDocId(CicloId, DocId, GrupoFirmanteId)
+            Return m_iDigitalizador_DoctosDAL.GetDigitalDocumentsByDocId(CicloId, DocId, GrupoFirmanteId)
         End Function
 
         Public Function GetDigitalDocuments69ByDocId(ByVal BookId As Integer, ByVal DocId As Integer, ByVal GrupoFirmanteId As Integer) As DataTable
-            Return cmj.GetDigitalDocuments69ByDocId(BookId, DocId, GrupoFirmanteId)
+            Return m_iDigitalizador_DoctosDAL.GetDigitalDocuments69ByDocId(BookId, DocId, GrupoFirmanteId)
         End Function
 
 
@@ -78,10 +78,10 @@ Namespace eBook.BusinessLayer.InternalBooks
                 If Not EntityObject Is Nothing Then
                     Dim info As CLS_iDigitalizador_DoctosInfo = EntityObject
                     If (EntityObject.Id = 0) Then
-                        newId = cmj.Insert(EntityObject)
+                        newId = m_iDigitalizador_DoctosDAL.Insert(EntityObject)
                         EntityObject.Id = newId
                     Else
-                        cmj.Update(EntityObject)
+                        m_iDigitalizador_DoctosDAL.Update(EntityObject)
                         newId = info.Id
                     End If
                     Return newId
@@ -99,23 +99,23 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' Deletion is scoped by cycle and signer group as well as by Id.
         ''' </summary>
         Public Function Delete(ByVal Id As Integer, ByVal CicloId As Integer, ByVal GrupoFirmanteId As Integer) As Integer
-            Return cmj.Delete(Id, CicloId, GrupoFirmanteId)
+            Return m_iDigitalizador_DoctosDAL.Delete(Id, CicloId, GrupoFirmanteId)
         End Function
 
         Public Function DeleteByNumDoc(ByVal Id As Integer) As Integer
-            Return cmj.DeleteByNumDoc(Id)
+            Return m_iDigitalizador_DoctosDAL.DeleteByNumDoc(Id)
         End Function
 
         Public Function GetDocumentFileFromDb(ByVal Folio As Integer) As Byte()
-            Return cmj.GetDocumentFileFromDb(Folio)
+            Return m_iDigitalizador_DoctosDAL.GetDocumentFileFromDb(Folio)
         End Function
 
         Public Function GetDeleteRule(ByVal CicloId As Integer, ByVal GrupoFirmanteId As Integer) As Boolean
-            Return cmj.GetDeleteRule(CicloId, GrupoFirmanteId)
+            Return m_iDigitalizador_DoctosDAL.GetDeleteRule(CicloId, GrupoFirmanteId)
         End Function
 
         Public Function DeletedIndicatorByNumDoc(ByVal Id As Integer) As Integer
-            Return cmj.DeletedIndicatorByNumDoc(Id)
+            Return m_iDigitalizador_DoctosDAL.DeletedIndicatorByNumDoc(Id)
         End Function
 
 #Region " Implements IInternalBook "
