@@ -24,10 +24,10 @@ Namespace eBook.BusinessLayer.InternalBooks
             Get
                 ' Reads and writes pass straight through to the data-layer object. This class
                 ' keeps no copy of its own.
-                Return Me.cln.ConnectionString
+                Return Me.m_SubsetDAL.ConnectionString
             End Get
             Set(value As String)
-                Me.cln.ConnectionString = value
+                Me.m_SubsetDAL.ConnectionString = value
             End Set
         End Property
         ''' <summary>
@@ -35,24 +35,24 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' same lookup by Code.
         ''' </summary>
         Public Function GetSubSetConfiguration(ByVal Id As Integer) As CLS_SubsetInfo
-            Return Me.cln.GetSubSetConfiguration(Id)
+            Return Me.m_SubsetDAL.GetSubSetConfiguration(Id)
         End Function
         Public Function GetSubsetProcessList(ByVal SubsetId As Integer) As List(Of CLS_SubsetProcessInfo)
-            Return cln.GetSubsetProcessList(SubsetId)
+            Return m_SubsetDAL.GetSubsetProcessList(SubsetId)
         End Function
         ''' <summary>
         ''' This lookup by Code is not part of IInternalBook, so callers that hold only the
         ''' interface cannot reach it.
         ''' </summary>
         Public Function GetSubSetConfiguration(ByVal Code As String) As CLS_SubsetInfo
-            Return Me.cln.GetSubSetConfiguration(Code)
+            Return Me.m_SubsetDAL.GetSubSetConfiguration(Code)
         End Function
         Public Function Save(ByVal SubSetInfo As CLS_SubsetInfo) As Integer
             ' Only an empty, non-null Processes list triggers the process delete; a list left as
             ' Nothing leaves stored processes untouched. The delete is issued only after
             ' ConfigurationIsValid has passed, so an invalid set leaves stored processes in place.
             If Not SubSetInfo.Processes Is Nothing AndAlso SubSetInfo.Processes.Count < 1 AndAlso ConfigurationIsValid(SubSetInfo) Then
-                Me.cln.DeleteProcess(SubSetInfo.Id)
+                Me.m_SubsetDAL.DeleteProcess(SubSetInfo.Id)
             End If
 
 
@@ -62,16 +62,16 @@ Namespace eBook.BusinessLayer.InternalBooks
                 ' An Id of 0 marks a new set and the data layer's Insert result is returned. Any
                 ' other Id is updated in place and echoed back unchanged.
                 If SubSetInfo.Id = 0 Then
-                    Return Me.cln.Insert(SubSetInfo)
+                    Return Me.m_SubsetDAL.Insert(SubSetInfo)
                 Else
-                    Me.cln.Update(SubSetInfo)
+                    Me.m_SubsetDAL.Update(SubSetInfo)
                     Return SubSetInfo.Id
                 End If
             End If
             Return 0
         End Function
         Public Function Delete(ByVal ConfigurationID As Integer) As Integer
-            Return Me.cln.Delete(ConfigurationID)
+            Return Me.m_SubsetDAL.Delete(ConfigurationID)
         End Function
 
         ''' <summary>
@@ -101,11 +101,11 @@ Namespace eBook.BusinessLayer.InternalBooks
         End Function
 
         Public Function FindBy(ByVal SubSet As CLS_SubsetInfo) As List(Of CLS_SubsetInfo)
-            Return Me.cln.FindBy(SubSet)
+            Return Me.m_SubsetDAL.FindBy(SubSet)
         End Function
 
         Public Function GetSimpleHelpTable() As DataTable
-            Return Me.cln.GetSimpleHelpTable
+            Return Me.m_SubsetDAL.GetSimpleHelpTable
         End Function
 
         Public Function GetParameterOptions() As System.Collections.Hashtable
@@ -135,7 +135,7 @@ Namespace eBook.BusinessLayer.InternalBooks
 #Region "PROCESOS"
 
         Private Function DeleteProcess(ByVal ProcessId As Integer) As Integer
-            Return cln.DeleteProcess(ProcessId)
+            Return m_SubsetDAL.DeleteProcess(ProcessId)
         End Function
 
 #End Region
@@ -146,7 +146,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' ConnectionString set through the property therefore applies to all later calls on this
         ''' object.
         ''' </summary>
-        Private cln As DataLayer.CLS_Subset = New DataLayer.CLS_Subset
+        Private m_SubsetDAL As DataLayer.CLS_Subset = New DataLayer.CLS_Subset
 
         ''' <summary>
         ''' Retorna el Id de la fuente de informacion de un configuracion
@@ -175,7 +175,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         End Function
 
         Public Function GetSimpleHelpTableActualizarProyectobyBiblioteca() As DataTable
-            Return Me.cln.GetSimpleHelpTableActualizarProyectobyBiblioteca
+            Return Me.m_SubsetDAL.GetSimpleHelpTableActualizarProyectobyBiblioteca
         End Function
 
         ''' <summary>
@@ -633,7 +633,7 @@ Namespace eBook.BusinessLayer.InternalBooks
     Public Class CLS_TaskList
 
 
-        Private clp As DataLayer.InternalBooks.CLS_TaskList
+        Private m_TaskListDAL As DataLayer.InternalBooks.CLS_TaskList
         Public ReadOnly Property BookName As String
             Get
                 Return "eBOOK1_TaskList"
