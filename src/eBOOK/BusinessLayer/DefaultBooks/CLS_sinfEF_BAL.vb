@@ -10,54 +10,54 @@ Namespace eBook.BusinessLayer.DefaultBooks
         Public Sub Create_sinfEF_BooksPHR(ClaveEmpresa As String)
             Dim AssemblyName As String = "PrivoRia"
             Try
-                Dim ao As CLS_BookDatosPHRbal = New CLS_BookDatosPHRbal
+                Dim phrBooksBal As CLS_BookDatosPHRbal = New CLS_BookDatosPHRbal
                 Dim OBal As New CLS_Book
-                Dim binfo As CLS_BookStructure = New CLS_BookStructure
+                Dim bookStructure As CLS_BookStructure = New CLS_BookStructure
                 Dim BookName As String = Facturas.BookName
                 Dim bookinfoppal As CLS_BookInfo = New CLS_Book().GetBook(BookName)
                 ' All nine books reuse the template Id of the main Facturas book. If that book is
                 ' not found, nothing is created and no error is raised.
                 If bookinfoppal IsNot Nothing Then
                     Dim templateid As Integer = bookinfoppal.TemplateId
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 Facturas.FacturasFieldCollection.BookTag,
                                                 ClaveEmpresa, Now.Year)
                     ' Calls run in order. An exception stops the remaining books and is rethrown
                     ' below, with only the original message kept.
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 FacturaDatosAduana.DatosAduanaFieldCollection.BookTag,
                                                 ClaveEmpresa, Now.Year)
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 "",
                                                 ClaveEmpresa, Now.Year)
                     ' The empty tag produces the third book of each year.
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 Facturas.FacturasFieldCollection.BookTag,
                                                 ClaveEmpresa, Now.Year + 1)
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 FacturaDatosAduana.DatosAduanaFieldCollection.BookTag,
                                                 ClaveEmpresa, Now.Year + 1)
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 "",
                                                 ClaveEmpresa, Now.Year + 1)
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 Facturas.FacturasFieldCollection.BookTag,
                                                 ClaveEmpresa, Now.Year - 1)
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 FacturaDatosAduana.DatosAduanaFieldCollection.BookTag,
                                                 ClaveEmpresa, Now.Year - 1)
-                    OBal.VerifyBookStruct(binfo, True)
-                    binfo = ao.GetBookStructure(AssemblyName, templateid,
+                    OBal.VerifyBookStruct(bookStructure, True)
+                    bookStructure = phrBooksBal.GetBookStructure(AssemblyName, templateid,
                                                 "",
                                                 ClaveEmpresa, Now.Year - 1)
-                    OBal.VerifyBookStruct(binfo, True)
+                    OBal.VerifyBookStruct(bookStructure, True)
 
 
                 End If
