@@ -236,12 +236,12 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                     Dim helpBal = New CLS_HELP
                     Dim searchHelp = New CLS_TabEstInfo
                     searchHelp.Description = TITLE_CODIGO_AYUDA_PROCESO
-                    Dim mhelp = helpBal.FindBy(searchHelp)
+                    Dim helpList = helpBal.FindBy(searchHelp)
                     Dim myHelpId As Integer
                     ' When several help lists share this description, the first one returned is
                     ' used.
-                    If Not mhelp Is Nothing AndAlso mhelp.Count > 0 Then
-                        myHelpId = mhelp.Item(0).Id
+                    If Not helpList Is Nothing AndAlso helpList.Count > 0 Then
+                        myHelpId = helpList.Item(0).Id
                     Else
                         ' The search object is reused as the new record, so the saved record keeps
                         ' the Description used for the lookup. Its Code ends with the book Id, for
