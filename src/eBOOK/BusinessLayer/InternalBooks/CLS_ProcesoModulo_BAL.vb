@@ -58,63 +58,63 @@ Namespace eBOOK.BusinessLayer.InternalBooks
         End Property
 
         Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
-            Dim dtReturn As CLS_Template_Field_Collection = New CLS_Template_Field_Collection
+            Dim fieldCollection As CLS_Template_Field_Collection = New CLS_Template_Field_Collection
 
-            Dim helpTemplateRowInfo As CLS_Template_Fields
-            helpTemplateRowInfo = New CLS_Template_Fields
-            helpTemplateRowInfo.Description = NOMBRE_PROCESO
-            helpTemplateRowInfo.SectionType = "E"c
-            helpTemplateRowInfo.isMandatory = True
-            helpTemplateRowInfo.FieldType = SQL_DB_TYPE_TEXT
-            helpTemplateRowInfo.FieldName = NOMBRE_PROCESO
-            helpTemplateRowInfo.Coord_X = 5
+            Dim templateField As CLS_Template_Fields
+            templateField = New CLS_Template_Fields
+            templateField.Description = NOMBRE_PROCESO
+            templateField.SectionType = "E"c
+            templateField.isMandatory = True
+            templateField.FieldType = SQL_DB_TYPE_TEXT
+            templateField.FieldName = NOMBRE_PROCESO
+            templateField.Coord_X = 5
             ' Y is taken before Add, so each field sits 21 units below the previous one: 5, 26,
             ' 47, 68. Reordering these blocks moves the fields on the form.
-            helpTemplateRowInfo.Coord_Y = 5 + (dtReturn.Count * 21)
-            helpTemplateRowInfo.Width = 112
-            dtReturn.Add(helpTemplateRowInfo)
+            templateField.Coord_Y = 5 + (fieldCollection.Count * 21)
+            templateField.Width = 112
+            fieldCollection.Add(templateField)
 
-            helpTemplateRowInfo = New CLS_Template_Fields
-            helpTemplateRowInfo.Description = CODIGO_PROCESO
-            helpTemplateRowInfo.SectionType = "E"c
-            helpTemplateRowInfo.isMandatory = True
-            helpTemplateRowInfo.FieldType = SQL_DB_TYPE_NUMERICO
-            helpTemplateRowInfo.Length = 100
-            helpTemplateRowInfo.TabIndex = 4
-            helpTemplateRowInfo.FieldName = CODIGO_PROCESO
-            helpTemplateRowInfo.Coord_X = 5
-            helpTemplateRowInfo.Coord_Y = 5 + (dtReturn.Count * 21)
-            helpTemplateRowInfo.Width = 112
-            dtReturn.Add(helpTemplateRowInfo)
+            templateField = New CLS_Template_Fields
+            templateField.Description = CODIGO_PROCESO
+            templateField.SectionType = "E"c
+            templateField.isMandatory = True
+            templateField.FieldType = SQL_DB_TYPE_NUMERICO
+            templateField.Length = 100
+            templateField.TabIndex = 4
+            templateField.FieldName = CODIGO_PROCESO
+            templateField.Coord_X = 5
+            templateField.Coord_Y = 5 + (fieldCollection.Count * 21)
+            templateField.Width = 112
+            fieldCollection.Add(templateField)
 
             ' Unlike the other three fields, isMandatory is not set here, so the parent process
             ' may be left empty.
-            helpTemplateRowInfo = New CLS_Template_Fields
-            helpTemplateRowInfo.Description = PROCESO_PADRE
-            helpTemplateRowInfo.SectionType = "E"c
-            helpTemplateRowInfo.FieldType = SQL_DB_TYPE_NUMERICO
-            helpTemplateRowInfo.Length = 5000
-            helpTemplateRowInfo.TabIndex = 8
-            helpTemplateRowInfo.FieldName = PROCESO_PADRE
-            helpTemplateRowInfo.Coord_X = 5
-            helpTemplateRowInfo.Coord_Y = 5 + (dtReturn.Count * 21)
-            helpTemplateRowInfo.Width = 112
-            dtReturn.Add(helpTemplateRowInfo)
+            templateField = New CLS_Template_Fields
+            templateField.Description = PROCESO_PADRE
+            templateField.SectionType = "E"c
+            templateField.FieldType = SQL_DB_TYPE_NUMERICO
+            templateField.Length = 5000
+            templateField.TabIndex = 8
+            templateField.FieldName = PROCESO_PADRE
+            templateField.Coord_X = 5
+            templateField.Coord_Y = 5 + (fieldCollection.Count * 21)
+            templateField.Width = 112
+            fieldCollection.Add(templateField)
 
-            helpTemplateRowInfo = New CLS_Template_Fields
-            helpTemplateRowInfo.Description = RESPONSABLE_PROCESO
-            helpTemplateRowInfo.SectionType = "E"c
-            helpTemplateRowInfo.isMandatory = True
-            helpTemplateRowInfo.FieldType = SQL_DB_TYPE_NUMERICO
-            helpTemplateRowInfo.Length = 100
-            helpTemplateRowInfo.TabIndex = 12
-            helpTemplateRowInfo.FieldName = RESPONSABLE_PROCESO
-            helpTemplateRowInfo.Coord_X = 5
-            helpTemplateRowInfo.Coord_Y = 5 + (dtReturn.Count * 21)
-            helpTemplateRowInfo.Width = 112
-            dtReturn.Add(helpTemplateRowInfo)
+            templateField = New CLS_Template_Fields
+            templateField.Description = RESPONSABLE_PROCESO
+            templateField.SectionType = "E"c
+            templateField.isMandatory = True
+            templateField.FieldType = SQL_DB_TYPE_NUMERICO
+            templateField.Length = 100
+            templateField.TabIndex = 12
+            templateField.FieldName = RESPONSABLE_PROCESO
+            templateField.Coord_X = 5
+            templateField.Coord_Y = 5 + (fieldCollection.Count * 21)
+            templateField.Width = 112
+            fieldCollection.Add(templateField)
 
-            Return dtReturn
+            Return fieldCollection
         End Function
 
 #End Region
