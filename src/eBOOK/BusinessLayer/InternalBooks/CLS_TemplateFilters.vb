@@ -71,11 +71,11 @@ Public Class CLS_TemplateFilters : Inherits CLS_InternalBook
     <System.ComponentModel.CategoryAttribute("Data"), System.ComponentModel.Description("Indica la colección de detalles del filtro."), System.ComponentModel.DisplayName("Detalles"), System.ComponentModel.Browsable(True), System.ComponentModel.ReadOnly(True), System.ComponentModel.Bindable(True), System.ComponentModel.DesignOnly(False)>
     Public Property FilterCollection As List(Of CLS_TemplateFilters_Detail)
 
-    Private Sub Fill(ByVal e As Integer)
+    Private Sub Fill(ByVal id As Integer)
         Try
-            If e > 0 Then
+            If id > 0 Then
                 'llenador director
-                Fill(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters(e))
+                Fill(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters(id))
             End If
         Catch ex As Exception
             Dim msg = String.Format("Declaración errónea: {0}", ex.Message)
@@ -84,13 +84,13 @@ Public Class CLS_TemplateFilters : Inherits CLS_InternalBook
         End Try
     End Sub
 
-    Private Sub Fill(ByVal e As LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters)
+    Private Sub Fill(ByVal source As LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters)
 
         Dim objDetalle As CLS_TemplateFilters_Detail
         Try
-            If e IsNot Nothing Then
+            If source IsNot Nothing Then
                 ' objeto de trabajo
-                objFilter = e
+                objFilter = source
 
 
                 With objFilter
@@ -409,38 +409,38 @@ Public Class CLS_TemplateFilters : Inherits CLS_InternalBook
     ''' Realiza una búsqueda por un objeto Filter de una configuración de una plantilla
     ''' </summary>
     Public Overloads Shared Function FindBy(FilterCfg As CLS_TemplateFilters) As List(Of CLS_TemplateFilters)
-        Dim e As LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters
+        Dim dataFilter As LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters
         Dim Result As List(Of CLS_TemplateFilters) = Nothing
         Dim objTemp1 As CLS_TemplateFilters
         Dim objTempColl As List(Of LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters)
         Try
             If FilterCfg IsNot Nothing Then
                 objTemp1 = New CLS_TemplateFilters
-                e = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters
+                dataFilter = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters
                 With FilterCfg
                     If .FilterDescription.Trim.ToUpper <> objTemp1.FilterDescription.Trim().ToUpper Then
-                        e.FilterDescription = .FilterDescription
+                        dataFilter.FilterDescription = .FilterDescription
                     End If
                     If .FilterId <> objTemp1.FilterId Then
-                        e.FilterId = .FilterId
+                        dataFilter.FilterId = .FilterId
                     End If
                     If .FilterSelection.Trim().ToUpper() <> objTemp1.FilterSelection.Trim().ToUpper() Then
-                        e.FilterSelection = .FilterSelection
+                        dataFilter.FilterSelection = .FilterSelection
                     End If
                     If .ModifiedQuery <> objTemp1.ModifiedQuery Then
-                        e.ModifiedQuery = .ModifiedQuery
+                        dataFilter.ModifiedQuery = .ModifiedQuery
                     End If
                     If .TemplateId <> objTemp1.TemplateId Then
-                        e.TemplateId = .TemplateId
+                        dataFilter.TemplateId = .TemplateId
                     End If
                 End With
-                objTempColl = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters.FindBy(e)
+                objTempColl = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.InternalBooks.CLS_TemplateFilters.FindBy(dataFilter)
 
                 If objTempColl IsNot Nothing AndAlso objTempColl.Count > 0 Then
                     Result = New List(Of CLS_TemplateFilters)
 
-                    For Each e In objTempColl
-                        Result.Add(New CLS_TemplateFilters(e))
+                    For Each dataFilter In objTempColl
+                        Result.Add(New CLS_TemplateFilters(dataFilter))
                     Next
                 End If
             Else
