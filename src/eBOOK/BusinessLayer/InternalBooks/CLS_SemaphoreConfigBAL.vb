@@ -129,7 +129,7 @@ Public Class CLS_SemaphoreConfigBAL
     ''' correction thresholds at 83 to 163.
     ''' </summary>
     Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
-        Dim olst_folder As New CLS_Template_Field_Collection
+        Dim olst_Fields As New CLS_Template_Field_Collection
 
 
         Dim Entity1 As CLS_Template_Fields
@@ -151,7 +151,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.TabIndex = 0
         Entity1.Width = 112
         Entity1.Length = 50
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -167,7 +167,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.SectionType = "E"
         Entity1.TabIndex = 4
         Entity1.Width = 300
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -183,7 +183,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.SectionType = "E"
         Entity1.TabIndex = 10
         Entity1.Width = 300
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -200,7 +200,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.SectionType = "E"
         Entity1.TabIndex = 12
         Entity1.Width = 112
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -217,7 +217,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.SectionType = "E"
         Entity1.TabIndex = 13
         Entity1.Width = 112
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -234,7 +234,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.SectionType = "E"
         Entity1.TabIndex = 14
         Entity1.Width = 112
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
 
         Entity1 = New CLS_Template_Fields
@@ -252,7 +252,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 17
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -268,7 +268,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 18
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -284,7 +284,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 19
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -300,7 +300,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 20
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
 
         Entity1 = New CLS_Template_Fields
@@ -317,7 +317,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 21
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         ' The right column repeats the five colours for the correction percentage. Each FieldName
         ' ends in C, and each field sits at the same Y as its left-column counterpart, so each
@@ -337,7 +337,7 @@ Public Class CLS_SemaphoreConfigBAL
 
         Entity1.SectionType = "E"
         Entity1.TabIndex = 22
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -354,7 +354,7 @@ Public Class CLS_SemaphoreConfigBAL
 
         Entity1.SectionType = "E"
         Entity1.TabIndex = 23
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -370,7 +370,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 24
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
         Entity1 = New CLS_Template_Fields
         Entity1.BaseField = 0
@@ -386,7 +386,7 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 25
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
 
         Entity1 = New CLS_Template_Fields
@@ -403,9 +403,9 @@ Public Class CLS_SemaphoreConfigBAL
         Entity1.Width = 112
         Entity1.SectionType = "E"
         Entity1.TabIndex = 26
-        olst_folder.Add(Entity1)
+        olst_Fields.Add(Entity1)
 
-        Return olst_folder
+        Return olst_Fields
     End Function
 #End Region
 End Class

@@ -118,7 +118,7 @@ Public Class CLS_SubConjuntosIntegradorBAL
     Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
         Dim lst_sectionFields As CLS_Template_Field_Collection = Nothing
         Try
-            Dim olst_folder As New CLS_Template_Field_Collection
+            Dim olst_Fields As New CLS_Template_Field_Collection
 
             ' These fields set no TabIndex, Letter or BaseField, so those keep the defaults of
             ' CLS_Template_Fields. Rows run 20 apart from Y 5 at X 5.
@@ -131,7 +131,7 @@ Public Class CLS_SubConjuntosIntegradorBAL
             Entity2.isMandatory = False
             Entity2.SectionType = "E"
             Entity2.Width = 50
-            olst_folder.Add(Entity2)
+            olst_Fields.Add(Entity2)
 
             Entity2 = New CLS_Template_Fields
             Entity2.Coord_X = 5
@@ -142,7 +142,7 @@ Public Class CLS_SubConjuntosIntegradorBAL
             Entity2.isMandatory = False
             Entity2.SectionType = "E"
             Entity2.Width = 50
-            olst_folder.Add(Entity2)
+            olst_Fields.Add(Entity2)
 
 
             Entity2 = New CLS_Template_Fields
@@ -157,9 +157,9 @@ Public Class CLS_SubConjuntosIntegradorBAL
             Entity2.SectionType = "E"
             Entity2.Width = 100
             Entity2.Length = 500
-            olst_folder.Add(Entity2)
+            olst_Fields.Add(Entity2)
 
-            lst_sectionFields = olst_folder
+            lst_sectionFields = olst_Fields
         Catch ex As Exception
             Dim Msg As String
             Msg = String.Format("Se genero la siguiente excepcion. {0}", ex.Message)
