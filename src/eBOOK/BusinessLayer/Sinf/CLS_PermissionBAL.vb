@@ -10,35 +10,35 @@ Namespace eBook.BusinessLayer.Sinf
 
         Public Function VerifySinfPermissions() As Boolean
             Try
-                Dim bookObj As New ABCP.BusinessLayer.CLS_System
-                Dim bookI As ABCP.EntityObjects.CLS_SystemInfo = bookObj.GetEntityObject("eBookSinf")
-                Dim bookId As Integer = 0
+                Dim systemBal As New ABCP.BusinessLayer.CLS_System
+                Dim systemInfo As ABCP.EntityObjects.CLS_SystemInfo = systemBal.GetEntityObject("eBookSinf")
+                Dim systemId As Integer = 0
 
                 ' A missing record, or one with Id 0 or less, counts as absent. It is then created
                 ' with code and description "eBookSinf".
-                If (bookI Is Nothing) OrElse (bookI.Id <= 0) Then
-                    bookI = New ABCP.EntityObjects.CLS_SystemInfo
-                    bookI.Code = "eBookSinf"
-                    bookI.Description = "eBookSinf"
-                    bookId = bookObj.Save(bookI)
+                If (systemInfo Is Nothing) OrElse (systemInfo.Id <= 0) Then
+                    systemInfo = New ABCP.EntityObjects.CLS_SystemInfo
+                    systemInfo.Code = "eBookSinf"
+                    systemInfo.Description = "eBookSinf"
+                    systemId = systemBal.Save(systemInfo)
                 Else
-                    bookId = bookI.Id
+                    systemId = systemInfo.Id
                 End If
 
                 ' If Save does not return a positive id, no permissions are created.
-                If bookId > 0 Then
+                If systemId > 0 Then
                     Dim per As New ABCP.BusinessLayer.CLS_Permission
                     ' CreateSystemPermission runs only when the lookup for that index returns
                     ' Nothing, so repeated calls add nothing for 0 "Generales" and 1 "Respaldos"
                     ' once they exist.
-                    If (per.GetEntityObject(bookI.Id, 0) Is Nothing) Then
-                        per.CreateSystemPermission(bookId, 0, "Generales", True)
+                    If (per.GetEntityObject(systemInfo.Id, 0) Is Nothing) Then
+                        per.CreateSystemPermission(systemId, 0, "Generales", True)
                     End If
-                    If (per.GetEntityObject(bookI.Id, 1) Is Nothing) Then
-                        per.CreateSystemPermission(bookId, 1, "Respaldos", True)
+                    If (per.GetEntityObject(systemInfo.Id, 1) Is Nothing) Then
+                        per.CreateSystemPermission(systemId, 1, "Respaldos", True)
                     End If
                 End If
-                Return bookId > 0
+                Return systemId > 0
 
             Catch ex As Exception
                 Dim msg As String = String.Format("Error trying to VerifySinfPermissions. {0}", ex.Message)
@@ -53,10 +53,10 @@ Namespace eBook.BusinessLayer.Sinf
         ''' </summary>
         Public Function GetUserPermissionsOverSinf() As CLS_PERMISOS
             Try
-                Dim bookObj As New ABCP.BusinessLayer.CLS_System
-                Dim bookI As ABCP.EntityObjects.CLS_SystemInfo = bookObj.GetEntityObject("eBookSinf")
-                If Not bookI Is Nothing AndAlso bookI.Id > 0 Then
-                    Return CLS_PERMISOS.GetAllPerms_(bookI.Id, [GLOBAL].gUsuario.ID, [GLOBAL].gUsuario.Puesto, [GLOBAL].gUsuario.GroupId)
+                Dim systemBal As New ABCP.BusinessLayer.CLS_System
+                Dim systemInfo As ABCP.EntityObjects.CLS_SystemInfo = systemBal.GetEntityObject("eBookSinf")
+                If Not systemInfo Is Nothing AndAlso systemInfo.Id > 0 Then
+                    Return CLS_PERMISOS.GetAllPerms_(systemInfo.Id, [GLOBAL].gUsuario.ID, [GLOBAL].gUsuario.Puesto, [GLOBAL].gUsuario.GroupId)
                 Else
                     Return Nothing
                 End If
