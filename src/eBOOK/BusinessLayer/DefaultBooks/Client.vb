@@ -1571,9 +1571,9 @@ Public Class Client
         Else
 
             Dim cBook As New CLS_Book
-            Dim BidColAgendaBookId As Integer = cBook.GetId(Client.BookName)
+            Dim ClientBookId As Integer = cBook.GetId(Client.BookName)
 
-            If BidColAgendaBookId > 0 Then
+            If ClientBookId > 0 Then
 
                 SubsetEO = New CLS_SubsetInfo()
                 SubsetEO.AllowEdit = True
@@ -1582,7 +1582,7 @@ Public Class Client
                 SubsetEO.DisplayEmailButton = True
                 SubsetEO.DisplayExcelButton = True
                 SubsetEO.DisplayPreviewButton = True
-                SubsetEO.SourceId = BidColAgendaBookId
+                SubsetEO.SourceId = ClientBookId
                 SubsetEO.SourceType = CLS_SubsetInfo.eSubSetSourceType.Libro
                 SubsetEO.Title = "Subconjunto Clientes"
                 ' Save returns the new id, which the integrador link stores as SubconjuntoId.
