@@ -262,8 +262,7 @@ Public Class Client
     ''' The field name is passed as both the second and the third argument of GetBindingId.
     ''' </summary>
     Public Function GetBindingTable(ByVal FieldName As String) As Integer
-        Dim idHelp As Integer = New eBook.DataLayer.CLS_TAB_EST().GetBindingId(Client.BookName, FieldName, FieldName)
-        Return idHelp
+        Return New eBook.DataLayer.CLS_TAB_EST().GetBindingId(Client.BookName, FieldName, FieldName)
     End Function
 
 
@@ -1348,11 +1347,7 @@ Public Class Client
     ''' </summary>
     Public Function FindBy(ByVal Client As eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo) As List(Of CLS_ClientInfo)
         Try
-            Dim Lista As List(Of CLS_ClientInfo)
-
-            Lista = m_ClientDAL.FindBy(Client)
-
-            Return Lista
+            Return m_ClientDAL.FindBy(Client)
         Catch ex As Exception
             Console.WriteLine(String.Format("Error al Obtener los clientes. {0}", ex.Message))
             Throw ex
@@ -1367,11 +1362,7 @@ Public Class Client
     ''' </summary>
     Public Function FindBy(ByVal Client As eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo, ByVal Transaction As LORVAVEX.PROCNASA.DataAccess.CLS_SqlCommandWithTransaction) As List(Of CLS_ClientInfo)
         Try
-            Dim Lista As List(Of CLS_ClientInfo)
-
-            Lista = m_ClientDAL.FindBy(Client, Transaction)
-
-            Return Lista
+            Return m_ClientDAL.FindBy(Client, Transaction)
         Catch ex As Exception
             Console.WriteLine(String.Format("Error al Obtener los clientes. {0}", ex.Message))
             Throw ex
