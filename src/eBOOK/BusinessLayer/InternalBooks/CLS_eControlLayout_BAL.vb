@@ -81,9 +81,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                 _templateStd.Version = TemplateVersion
                 _templateStd.Description = IInternalBook_BookName
                 _templateStd.Fields = GetTemplateFieldStruct()
-                Dim _bookStructore As CLS_BookStructure
-                _bookStructore = New CLS_BookStructure(AssemblyName, book, description, _templateStd)
-                Return _bookStructore
+                Return New CLS_BookStructure(AssemblyName, book, description, _templateStd)
             Catch ex As Exception
                 Dim errMsg As String = String.Format("Can't init Book structure because:{0}", ex.Message)
                 Console.WriteLine(errMsg)
@@ -262,11 +260,11 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                     info = GetUserLayout([GLOBAL].gUsuario.Login, FormName, LayoutName, ExtraKey)
                 End If
                 If info IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(info.LayoutXml) Then
-                    Return CStr(info.LayoutXml)
+                    Return info.LayoutXml
                 End If
                 info = GetDefaultLayout(FormName, LayoutName, ExtraKey)
                 If info IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(info.LayoutXml) Then
-                    Return CStr(info.LayoutXml)
+                    Return info.LayoutXml
                 End If
                 Return String.Empty
             Catch
