@@ -112,12 +112,11 @@ Namespace eBook.BusinessLayer.InternalBooks
             Try
                 ' Keys are the labels offered as search options, and values are the field names
                 ' they map to.
-                Dim opt = New Hashtable From {
+                Return New Hashtable From {
                     {"Nombre", "SubSet_Name"},
                     {"Fuente", "SubSet_FuentId"},
                     {"Estado", "state"}
                 }
-                Return opt
             Catch ex As Exception
                 Dim msg = String.Format("Error en GetParameterOptions:::{0}", ex.Message)
                 Console.WriteLine(msg)
