@@ -279,7 +279,7 @@ Public Class Client
             field.Coord_Y = 0
             field.Description = "Clave Tipo Moneda SAT"
             field.FieldName = "CveMonedaSAT"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 255
             field.Letter = String.Empty
@@ -296,7 +296,7 @@ Public Class Client
             field.Coord_Y = 0
             field.Description = "Id_Transaction"
             field.FieldName = "Id_Transaction"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 255
             field.Letter = String.Empty
@@ -312,7 +312,7 @@ Public Class Client
             field.Coord_Y = 0
             field.Description = "Tax ID Inter SAT"
             field.FieldName = "Tax_ID_Inter"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 255
             field.Letter = String.Empty
@@ -332,7 +332,7 @@ Public Class Client
             field.Description = "RFC"
             field.Documentation = "Registro Federal del Contribuyente"
             field.FieldName = "RFC"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 20
             field.Letter = String.Empty
@@ -351,7 +351,7 @@ Public Class Client
             field.Description = "Cliente"
             field.Documentation = "Razon Social para información al SAT"
             field.FieldName = "CtaCliente"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 300
             field.Letter = String.Empty
@@ -371,7 +371,7 @@ Public Class Client
             field.Description = "Nombre Comercial"
             field.Documentation = "Nombre con el que el cliente es conocido en el mercado"
             field.FieldName = "CteDes"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 300
             field.Letter = String.Empty
@@ -387,7 +387,7 @@ Public Class Client
             field.Description = "CteCont"
             field.Documentation = "CteCont"
             field.FieldName = "CteCont"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 500
             field.Letter = String.Empty
@@ -403,7 +403,7 @@ Public Class Client
             field.Description = "Cve de Zona"
             field.Documentation = "Cve de Zona"
             field.FieldName = "CteTer"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 300
             field.Letter = String.Empty
@@ -419,7 +419,7 @@ Public Class Client
             field.Description = "Cuidad"
             field.Documentation = "Cuidad"
             field.FieldName = "CteCiu"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 300
             field.Letter = String.Empty
@@ -435,7 +435,7 @@ Public Class Client
             field.Description = "Fraccionamiento"
             field.Documentation = "Fraccionamiento"
             field.FieldName = "Fraccionamiento"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 300
             field.Letter = String.Empty
@@ -451,7 +451,7 @@ Public Class Client
             field.Description = "Estado"
             field.Documentation = "Estado"
             field.FieldName = "Estado"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 300
             field.Letter = String.Empty
@@ -467,7 +467,7 @@ Public Class Client
             field.Description = "Area"
             field.Documentation = "Area"
             field.FieldName = "Area"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 300
             field.Letter = String.Empty
@@ -483,7 +483,7 @@ Public Class Client
             field.Description = "CodPos"
             field.Documentation = "CodPos"
             field.FieldName = "CodPos"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 300
             field.Letter = String.Empty
@@ -499,7 +499,7 @@ Public Class Client
             field.Description = "DisReg"
             field.Documentation = "DisReg"
             field.FieldName = "DisReg"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 300
             field.Letter = String.Empty
@@ -515,7 +515,7 @@ Public Class Client
             field.Description = "Pais"
             field.Documentation = "Pais"
             field.FieldName = "Pais"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 300
             field.Letter = String.Empty
@@ -531,7 +531,7 @@ Public Class Client
             field.Description = "Cve sector"
             field.Documentation = "Cve sector"
             field.FieldName = "Sector"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.Length = 100
             field.Letter = String.Empty
@@ -547,7 +547,7 @@ Public Class Client
             field.Description = "Categoria"
             field.Documentation = "CatVen"
             field.FieldName = "CatVen"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Length = 100
             field.Letter = String.Empty
@@ -563,7 +563,7 @@ Public Class Client
             field.Description = "Mot. Baja Cliente"
             field.Documentation = "MotBalCte"
             field.FieldName = "MotBalCte"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.ActualizaChecka = True
             field.Length = 100
@@ -580,7 +580,7 @@ Public Class Client
             field.Description = "LimiteCred"
             field.Documentation = "LimiteCred"
             field.FieldName = "LimiteCred"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = True
             field.Hide = False
             field.Length = 100
@@ -598,7 +598,7 @@ Public Class Client
             field.Description = "CteOldRfc"
             field.Documentation = "CteOldRfc"
             field.FieldName = "CteOldRfc"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 100
             field.Letter = String.Empty
@@ -615,7 +615,7 @@ Public Class Client
             field.Description = "OtraPersona"
             field.Documentation = "OtraPersona"
             field.FieldName = "OtraPersona"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 100
             field.Letter = String.Empty
@@ -631,7 +631,7 @@ Public Class Client
             field.Description = "Email"
             field.Documentation = "Email"
             field.FieldName = "Email"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = True
             field.IsEmail = True
             field.Length = 500
@@ -648,7 +648,7 @@ Public Class Client
             field.Description = "Observacion"
             field.Documentation = "Observacion"
             field.FieldName = "Observacion"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 255
             field.Letter = String.Empty
@@ -665,7 +665,7 @@ Public Class Client
             field.Description = "Alias"
             field.Documentation = "Alias"
             field.FieldName = "Alias"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Hide = True
             field.Length = 250
@@ -682,7 +682,7 @@ Public Class Client
             field.Description = "No. Exterior"
             field.Documentation = "Razon Social para información al SAT"
             field.FieldName = "CteNum"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 50
             field.Letter = String.Empty
@@ -699,7 +699,7 @@ Public Class Client
             field.Description = "No. Interior"
             field.Documentation = "Razon Social para información al SAT"
             field.FieldName = "CteInt"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Length = 50
             field.Letter = String.Empty
@@ -716,7 +716,7 @@ Public Class Client
             field.Description = "ClaveInterna"
             field.Documentation = "Clave (Id) Publica del cliente"
             field.FieldName = "ClaveInterna"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Hide = True
             field.Length = 4
@@ -734,7 +734,7 @@ Public Class Client
             field.Documentation = "Ultima actualizacion"
             field.DefaultValue = 0
             field.FieldName = "Actualiza"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -751,7 +751,7 @@ Public Class Client
             field.Description = "Registro Activo"
             field.Documentation = "Registro Activo"
             field.FieldName = "RegistroActivo"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -768,7 +768,7 @@ Public Class Client
             field.Description = "Contador de Addendas"
             field.Documentation = "Contador de Addendas"
             field.FieldName = "CTA_ADDENDA"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -785,7 +785,7 @@ Public Class Client
             field.Description = "Notificadores"
             field.Documentation = "Notificadores"
             field.FieldName = "ClienteNotificador"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -802,7 +802,7 @@ Public Class Client
             field.Description = "Cta Hold"
             field.Documentation = "Cta Hold"
             field.FieldName = "IsHold"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -819,7 +819,7 @@ Public Class Client
             field.Description = "Codigo del Sistema"
             field.Documentation = "Codigo del Sistema"
             field.FieldName = "COD_SISTEMA"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -837,7 +837,7 @@ Public Class Client
             field.Description = "Pais"
             field.Documentation = "Tipo de Cambio"
             field.FieldName = "CveCveCta"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 100
@@ -855,7 +855,7 @@ Public Class Client
             field.Description = "DisReg"
             field.Documentation = "Moneda"
             field.FieldName = "Moneda"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 100
@@ -871,7 +871,7 @@ Public Class Client
             field.Description = "CtaNumCue"
             field.Documentation = "CtaNumCue"
             field.FieldName = "CtaNumCue"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Hide = True
             field.Length = 100
@@ -887,7 +887,7 @@ Public Class Client
             field.Description = "DtoSBGAStd"
             field.Documentation = "Descuento a servicios de A&B Buffet"
             field.FieldName = "DtoSBGAStd"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -904,7 +904,7 @@ Public Class Client
             field.Description = "Descuento SBGA"
             field.Documentation = "Descuento a servicios de A&B Buffet"
             field.FieldName = "CTADtoSBGA"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -919,7 +919,7 @@ Public Class Client
             field.Description = "Pagina web"
             field.Documentation = "Pagina web"
             field.FieldName = "PageWeb"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -934,7 +934,7 @@ Public Class Client
             field.Description = "Secuencia"
             field.Documentation = "Secuencia"
             field.FieldName = "sec_logo"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 100
@@ -949,7 +949,7 @@ Public Class Client
             field.Description = "Tipo Cliente"
             field.Documentation = "Tipo Cliente"
             field.FieldName = "TipoCliente"
-            field.FieldType = "44"
+            field.FieldType = FieldTypeEnum.RadioButton
             field.isMandatory = False
             field.Hide = False
             field.Length = 50
@@ -965,7 +965,7 @@ Public Class Client
             field.Description = "Cta. Recibe facturas"
             field.Documentation = "Cta. Recibe Facturas"
             field.FieldName = "RecibeFacturas"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -981,7 +981,7 @@ Public Class Client
             field.Description = "Codigo Banco SAT"
             field.Documentation = "Codigo Banco SAT"
             field.FieldName = "CodigoBanco_SAT"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -1000,7 +1000,7 @@ Public Class Client
             field.Description = "Nombre Banco SAT"
             field.Documentation = "Nombre Banco SAT"
             field.FieldName = "Nombre_Banco_SAT"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Hide = True
             field.Length = 150
@@ -1017,7 +1017,7 @@ Public Class Client
             field.Description = "Cta. Contpaq"
             field.Documentation = "Cta. Contpaq"
             field.FieldName = "Cta_Contpaq"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -1033,7 +1033,7 @@ Public Class Client
             field.Description = "Campo 1 CONTPAQ"
             field.Documentation = "Campo 1 (Extra)"
             field.FieldName = "Campo1CONTPAQ"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -1049,7 +1049,7 @@ Public Class Client
             field.Description = "Campo 2 CONTPAQ"
             field.Documentation = "Campo 2 (Extra)"
             field.FieldName = "Campo2CONTPAQ"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -1065,7 +1065,7 @@ Public Class Client
             field.Description = "SegmentoNV"
             field.Documentation = "Segmento NV"
             field.FieldName = "SegmentoNV"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = False
             field.Length = 10
@@ -1096,7 +1096,7 @@ Public Class Client
             field.Description = "Bodega prods. Compra"
             field.Documentation = "Bodega prods. Compra"
             field.FieldName = "Bodega_Compra"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.DefaultValue = String.Empty
             field.isMandatory = False
             field.Hide = False
@@ -1112,7 +1112,7 @@ Public Class Client
             field.Description = "Bodega prods. No Contratacion"
             field.Documentation = "Bodega prods. No Contratacion"
             field.FieldName = "Bodega_NoContratacion"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.DefaultValue = String.Empty
             field.isMandatory = False
             field.Hide = False
@@ -1125,7 +1125,7 @@ Public Class Client
             field = New eBook.BusinessLayer.CLS_Template_Fields()
             field.Description = "Comentarios"
             field.SectionType = "E"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.Length = 50
             field.TabIndex = 304
             field.FieldName = "Comentarios"
@@ -1140,7 +1140,7 @@ Public Class Client
             field.Description = "Afiliado STAC"
             field.Documentation = "Afiliado STAC"
             field.FieldName = "CTAAfiliadoSTAC"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -1156,7 +1156,7 @@ Public Class Client
             field.Description = "IdMedioCobroSiro"
             field.Documentation = "IdMedioCobroSiro"
             field.FieldName = "IdMedioCobroSiro"
-            field.FieldType = "7"
+            field.FieldType = FieldTypeEnum.TextHelp
             field.isMandatory = False
             field.Hide = True
             field.Length = 50
@@ -1170,7 +1170,7 @@ Public Class Client
             field = New eBook.BusinessLayer.CLS_Template_Fields()
             field.Description = "NombreC"
             field.SectionType = "E"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.Length = 100
             field.TabIndex = 134
             field.FieldName = "NombreC"
@@ -1191,7 +1191,7 @@ Public Class Client
                 .FilterField = String.Empty,
                 .BindingField = "CveEjecutivoVenta",
                 .isKeyField = True,
-                .FieldType = "7",
+                .FieldType = FieldTypeEnum.TextHelp,
                 .Hide = False,
                 .ActualizaChecka = True,
                 .isPassword = False,
@@ -1231,7 +1231,7 @@ Public Class Client
             field.Description = "Mandar a Dayscript"
             field.Documentation = "Mandar a Dayscript"
             field.FieldName = "MandarDayscript"
-            field.FieldType = "6"
+            field.FieldType = FieldTypeEnum.Texto
             field.isMandatory = False
             field.Hide = True
             field.Length = 100
