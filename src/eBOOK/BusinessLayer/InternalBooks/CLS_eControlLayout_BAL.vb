@@ -76,7 +76,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                 Dim book As New CLS_BookInfo()
                 book.Name = IInternalBook_BookName
                 book.Description = BookDescription
-                book.Status = 0
+                book.Status = CLS_BookInfo.eStatus.Active
                 Dim _templateStd = New CLS_Template
                 _templateStd.Version = TemplateVersion
                 _templateStd.Description = IInternalBook_BookName
