@@ -77,11 +77,11 @@ Public Class CLS_SubConjuntosIntegradorBAL
     ''' Returns True for Nothing. Otherwise it throws on the first empty Id, checking the integrator
     ''' before the sub-assembly, so only one message is reported per call.
     ''' </summary>
-    Private Function val_No_vacio(ByVal e As CLS_SubConjuntosIntegradorInfo) As Boolean
+    Private Function val_No_vacio(ByVal info As CLS_SubConjuntosIntegradorInfo) As Boolean
         Dim Msg As String
         Try
-            If e IsNot Nothing Then
-                With e
+            If info IsNot Nothing Then
+                With info
                     If String.IsNullOrEmpty(.IntegradorId) Then Throw New Exception("El Id del Integrador No puede quedar vacío.")
                     If String.IsNullOrEmpty(.SubconjuntoId) Then Throw New Exception("El Id del SubConjunto no puede quedar vacío.")
                 End With
