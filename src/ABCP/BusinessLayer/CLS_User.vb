@@ -52,7 +52,7 @@ Public Class CLS_User
         Dim CurrentId As Integer
         Dim ReturnValue As Integer
         Dim rec As CLS_RelGroupUserInfo
-        Dim rbg As CLS_RelGroupUser
+        Dim membershipData As CLS_RelGroupUser
 
         ' ConfigurationIsValid returns True or throws, so invalid input never reaches the return
         ' below with 0.
@@ -67,12 +67,12 @@ Public Class CLS_User
                 If (UserInfo.MemberOf IsNot Nothing) Then
                     If UserInfo.MemberOf.Count > 0 Then
                         ' Registrar los grupos a los que pertenece
-                        rbg = New LORVAVEX.MINETRA.CoreFoundation.ABCP.DataLayer.CLS_RelGroupUser(Me.ConnectionString)
+                        membershipData = New LORVAVEX.MINETRA.CoreFoundation.ABCP.DataLayer.CLS_RelGroupUser(Me.ConnectionString)
                         ' The insert must run before this loop because each membership row needs
                         ' the new user's Id. A null or empty MemberOf writes no group rows.
                         For Each rec In UserInfo.MemberOf
                             rec.UserId = CurrentId
-                            rbg.Insert(rec)
+                            membershipData.Insert(rec)
                         Next
                     End If
                 End If
