@@ -311,7 +311,7 @@ Namespace CRM.BusinessLayer
         Public Shared Function VerifyCompaniesByCoreBusinessReport() As Integer
             Dim BusinessObject As New CLS_ReportBAL
             Dim ReportInfo As CLS_ReportInfo
-            Dim CompaniesByCoreBusinessBookTable As CLS_PasswordsTable
+            Dim PasswordsBusinessObject As CLS_PasswordsTable
             Dim Questions As List(Of CLS_ReportQuestionInfo)
             Dim QuestionInfo As CLS_ReportQuestionInfo
 
@@ -327,7 +327,7 @@ Namespace CRM.BusinessLayer
                     .SQLStatement = CLS_BasicReportsDAL.GetCompaniesByCoreBusinessReportScript
                 End With
 
-                CompaniesByCoreBusinessBookTable = New CLS_PasswordsTable
+                PasswordsBusinessObject = New CLS_PasswordsTable
                 Questions = New List(Of CLS_ReportQuestionInfo)
                 QuestionInfo = New CLS_ReportQuestionInfo
                 With QuestionInfo
