@@ -698,7 +698,7 @@ Namespace Estuder.BusinessLayer
         ''' </summary>
         Public Function Pre_ProcessTask_Item(ByVal step_ As Integer) As Integer
             Dim headLog As Integer
-            Dim default_value As Boolean
+            Dim varFound As Boolean
             Try
                 ' Returns -1 when no items are loaded or step_ is past the last item.
                 If Not _MenuItems Is Nothing AndAlso step_ < MenuItems.Length Then
@@ -729,8 +729,8 @@ Namespace Estuder.BusinessLayer
 
                             Dim xx As Integer
                             Dim buffer As String = String.Empty
-                            Dim buffer2() As String
-                            Dim elems_ As String
+                            Dim nameAndValue() As String
+                            Dim varValue As String
 
                             ' Each assignment must end with ';'. The loop reads only segments 0 to
                             ' Length-2, so text after the last ';' is never applied. "a=x;b=y;"
@@ -740,36 +740,36 @@ Namespace Estuder.BusinessLayer
                             For xx = 1 To vars_.Length - 1
                                 buffer = String.Empty
 
-                                buffer2 = vars_(xx - 1).Split("=")
+                                nameAndValue = vars_(xx - 1).Split("=")
                                 ' Only the first two '=' count. With "a=b=c", parts 1 and 2 are
                                 ' joined with LiteralEndOfLine to form the value, and anything
                                 ' after a third '=' is dropped.
-                                If buffer2.Length > 2 Then
+                                If nameAndValue.Length > 2 Then
                                     ' valor del elemento con &&
-                                    buffer2(1) = buffer2(1) & LiteralEndOfLine & buffer2(2)
+                                    nameAndValue(1) = nameAndValue(1) & LiteralEndOfLine & nameAndValue(2)
                                 End If
 
-                                If buffer2.Length >= 2 Then
-                                    Dim varstep As String = buffer2(0)
+                                If nameAndValue.Length >= 2 Then
+                                    Dim varName As String = nameAndValue(0)
                                     ' A value starting with LiteralInstruction is a literal with
                                     ' its first and last characters removed. Any other value names
                                     ' an existing session variable, whose content is copied into
-                                    ' varstep.
-                                    If buffer2(1).Length > 0 AndAlso buffer2(1).Substring(0, 1) = LiteralInstruction Then
+                                    ' varName.
+                                    If nameAndValue(1).Length > 0 AndAlso nameAndValue(1).Substring(0, 1) = LiteralInstruction Then
                                         Try
                                             ' A one-character literal makes Substring fail, so the
                                             ' value becomes an empty string instead of aborting
                                             ' the step.
-                                            elems_ = buffer2(1).Substring(1, buffer2(1).Length - 2)
+                                            varValue = nameAndValue(1).Substring(1, nameAndValue(1).Length - 2)
                                         Catch ex As Exception
-                                            elems_ = String.Empty
+                                            varValue = String.Empty
                                         End Try
                                     Else
-                                        buffer = buffer2(1)
-                                        elems_ = _sessionVars.getVar(buffer, default_value)
+                                        buffer = nameAndValue(1)
+                                        varValue = _sessionVars.getVar(buffer, varFound)
                                     End If
 
-                                    _sessionVars.putVar(varstep, elems_)
+                                    _sessionVars.putVar(varName, varValue)
 
                                 End If
 
