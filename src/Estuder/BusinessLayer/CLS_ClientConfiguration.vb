@@ -85,14 +85,14 @@ Public Class CLS_ClientConfiguration
                         ' Keeps only the file name. With no backslash, LastIndexOf gives -1, so
                         ' the whole name is used; C:\img\fondo.png becomes <current
                         ' dir>\fondo.png.
-                        Dim directoryApp As String = IO.Path.Combine(Environment.CurrentDirectory, fullDBImage.Substring(fullDBImage.LastIndexOf("\") + 1))
-                        If IO.File.Exists(directoryApp) Then
-                            result = directoryApp
+                        Dim localImagePath As String = IO.Path.Combine(Environment.CurrentDirectory, fullDBImage.Substring(fullDBImage.LastIndexOf("\") + 1))
+                        If IO.File.Exists(localImagePath) Then
+                            result = localImagePath
                         Else
                             Dim imageBytes As Byte() = configClientDL.GetImageData()
                             If imageBytes IsNot Nothing AndAlso imageBytes.Length > 0 Then
-                                PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(directoryApp, imageBytes)
-                                result = directoryApp
+                                PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(localImagePath, imageBytes)
+                                result = localImagePath
                             End If
                         End If
                     End If
