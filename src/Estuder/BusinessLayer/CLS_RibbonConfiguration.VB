@@ -1,17 +1,17 @@
 Namespace Estuder.BusinessLayer
 Public Class CLS_RibbonConfiguration
-    Private mdl As New LORVAVEX.MINETRA.CoreFoundation.Estuder.DataLayer.CLS_RibbonConfiguration
+    Private ribbonDataLayer As New LORVAVEX.MINETRA.CoreFoundation.Estuder.DataLayer.CLS_RibbonConfiguration
     Public Function GetSimpleTable() As DataTable
-        Return mdl.GetSimpleTable
+        Return ribbonDataLayer.GetSimpleTable
     End Function
     Public Function GetUnassignedOptionMenu() As DataTable
-        Return mdl.GetUnassignedOptionMenu
+        Return ribbonDataLayer.GetUnassignedOptionMenu
     End Function
     Public Function GetOptionMenu() As DataTable
-        Return mdl.GetOptionMenu
+        Return ribbonDataLayer.GetOptionMenu
     End Function
     Public Function PageAlreadyExists(PageName As String) As Boolean
-        Return mdl.PageAlreadyExists(PageName)
+        Return ribbonDataLayer.PageAlreadyExists(PageName)
     End Function
     Public Function GetMenuOptionId(OptionName As String, Menu As DataTable) As Integer
         If (Not Menu Is Nothing) AndAlso Menu.Rows.Count > 0 Then
@@ -40,14 +40,14 @@ Public Class CLS_RibbonConfiguration
         End If
     End Function
     Public Function InsertChild(RibbonConfigurationInfo As LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo) As Integer
-        Return mdl.InsertChild(RibbonConfigurationInfo)
+        Return ribbonDataLayer.InsertChild(RibbonConfigurationInfo)
     End Function
 
     Public Function InsertParent(RibbonConfigurationInfo As LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo) As Integer
-        Return mdl.InsertParent(RibbonConfigurationInfo)
+        Return ribbonDataLayer.InsertParent(RibbonConfigurationInfo)
     End Function
     Public Function GetPageConfiguration(PageName As String, Optional ProgramCode As String = Nothing)
-        Return mdl.GetPageConfiguration(PageName, ProgramCode)
+        Return ribbonDataLayer.GetPageConfiguration(PageName, ProgramCode)
     End Function
     Public Function RibbonAddPage(PageName As String, ProgramCode As String) As Integer
         Dim oRibbonConfigurationInfo As New EntityObjects.CLS_RibbonConfigurationInfo
@@ -57,7 +57,7 @@ Public Class CLS_RibbonConfiguration
             .Order = 0
             .ItemType = 0
             .ProgramCode = ProgramCode
-            .Id = mdl.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
+            .Id = ribbonDataLayer.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
             If .Id <= 0 Then
                 .Id = InsertParent(oRibbonConfigurationInfo)
             End If
@@ -72,16 +72,16 @@ Public Class CLS_RibbonConfiguration
             .Order = Order
             .ItemType = 1
             .ProgramCode = ProgramCode
-            .Id = mdl.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
+            .Id = ribbonDataLayer.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
         End With
         If oRibbonConfigurationInfo.Id <= 0 Then
             oRibbonConfigurationInfo.Id = InsertParent(oRibbonConfigurationInfo)
         Else
-            Dim savedOrder As Integer = mdl.RibbonGetFieldValue(oRibbonConfigurationInfo.Id, ea.aox(1960342480))
+            Dim savedOrder As Integer = ribbonDataLayer.RibbonGetFieldValue(oRibbonConfigurationInfo.Id, ea.aox(1960342480))
             ' Verificar si el nuevo orden es diferente del orden guardado
             If oRibbonConfigurationInfo.Order <> savedOrder Then
                 ' Actualizar el orden del grupo si ha cambiado
-                mdl.RibbonUpdateOrder(oRibbonConfigurationInfo.Id, oRibbonConfigurationInfo.Order)
+                ribbonDataLayer.RibbonUpdateOrder(oRibbonConfigurationInfo.Id, oRibbonConfigurationInfo.Order)
             End If
         End If
         Return oRibbonConfigurationInfo.Id
@@ -92,35 +92,35 @@ Public Class CLS_RibbonConfiguration
         For Each MenuOption As String In MenuOptions
             oRibbonConfigurationInfo = New EntityObjects.CLS_RibbonConfigurationInfo
             With oRibbonConfigurationInfo
-                .MenuOptionId = mdl.GetOptionMenu(MenuOption, ProgramCode)
+                .MenuOptionId = ribbonDataLayer.GetOptionMenu(MenuOption, ProgramCode)
                 .Descripcion = MenuOption
                 .ItemType = 2
                 .Order = Order
                 .ParentId = GroupId
                 .ProgramCode = ProgramCode
-                .Id = mdl.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
+                .Id = ribbonDataLayer.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
             End With
             If oRibbonConfigurationInfo.Id <= 0 Then
                 oRibbonConfigurationInfo.Id = InsertChild(oRibbonConfigurationInfo)
             Else
-                Dim savedOrder As Integer = mdl.RibbonGetFieldValue(oRibbonConfigurationInfo.Id, ea.aox(1960342480))
+                Dim savedOrder As Integer = ribbonDataLayer.RibbonGetFieldValue(oRibbonConfigurationInfo.Id, ea.aox(1960342480))
                 ' Verificar si el nuevo orden es diferente del orden guardado
                 If oRibbonConfigurationInfo.Order <> savedOrder Then
                     ' Actualizar el orden del grupo si ha cambiado
-                    mdl.RibbonUpdateOrder(oRibbonConfigurationInfo.Id, oRibbonConfigurationInfo.Order)
+                    ribbonDataLayer.RibbonUpdateOrder(oRibbonConfigurationInfo.Id, oRibbonConfigurationInfo.Order)
                 End If
             End If
             Order += 1
         Next
     End Sub
     Public Sub RibbonRemoveEmptyGroups(PageId As Integer)
-        mdl.RibbonRemoveEmptyGroups(PageId)
+        ribbonDataLayer.RibbonRemoveEmptyGroups(PageId)
     End Sub
     Public Sub RibbonRemoveMissingItems(GroupId As Integer, CurrentOptionsList As List(Of String))
-        mdl.RibbonRemoveMissingItems(GroupId, CurrentOptionsList)
+        ribbonDataLayer.RibbonRemoveMissingItems(GroupId, CurrentOptionsList)
     End Sub
     Public Sub RibbonFixGroupProgramCode(PageId As Integer, ProgramCode As String)
-        mdl.RibbonFixGroupProgramCode(PageId, ProgramCode)
+        ribbonDataLayer.RibbonFixGroupProgramCode(PageId, ProgramCode)
     End Sub
     Public Sub RibbonCleanObsoleteGroup(PageId As Integer, GroupName As String, ProgramCode As String)
         Dim oRibbonConfigurationInfo As New EntityObjects.CLS_RibbonConfigurationInfo
@@ -130,16 +130,16 @@ Public Class CLS_RibbonConfiguration
             .ParentId = PageId
             .Order = 9999
             .ProgramCode = ProgramCode
-            .Id = mdl.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
+            .Id = ribbonDataLayer.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
         End With
         If oRibbonConfigurationInfo.Id > 0 Then
             RibbonRemoveMissingItems(oRibbonConfigurationInfo.Id, Nothing)
-            mdl.RibbonUpdateOrder(oRibbonConfigurationInfo.Id, oRibbonConfigurationInfo.Order)
+            ribbonDataLayer.RibbonUpdateOrder(oRibbonConfigurationInfo.Id, oRibbonConfigurationInfo.Order)
         End If
     End Sub
     Public Function RibbonGetElementById(Id As Integer) As EntityObjects.CLS_RibbonConfigurationInfo
         Try
-            Return mdl.RibbonGetElementById(Id)
+            Return ribbonDataLayer.RibbonGetElementById(Id)
         Catch ex As Exception
             Throw New Exception(String.Format(ea.aox(1960342500), ex.Message))
         End Try
@@ -147,7 +147,7 @@ Public Class CLS_RibbonConfiguration
     Public Function RibbonGetElementId(RibbonConfigurationInfo As LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo) As Integer
         Try
             With RibbonConfigurationInfo
-                Return mdl.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
+                Return ribbonDataLayer.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
             End With
         Catch ex As Exception
             Throw New Exception(String.Format(ea.aox(1960342276), ex.Message))
@@ -155,7 +155,7 @@ Public Class CLS_RibbonConfiguration
     End Function
     Public Function FindProgramCodeItem(ItemId As Integer) As String
         Try
-            Return mdl.FindProgramCodeItem(ItemId)
+            Return ribbonDataLayer.FindProgramCodeItem(ItemId)
         Catch ex As Exception
             Throw New Exception(String.Format(ea.aox(1960341636), ex.Message))
         End Try
@@ -165,9 +165,9 @@ Public Class CLS_RibbonConfiguration
             If (Not RibbonConfigurationInfo Is Nothing) Then
                 If RibbonConfigurationInfo.Id > 0 Then
 
-                    Return mdl.UpdateParent(RibbonConfigurationInfo)
+                    Return ribbonDataLayer.UpdateParent(RibbonConfigurationInfo)
                 Else
-                    Return mdl.InsertParent(RibbonConfigurationInfo)
+                    Return ribbonDataLayer.InsertParent(RibbonConfigurationInfo)
                 End If
             End If
         Catch ex As Exception
@@ -177,7 +177,7 @@ Public Class CLS_RibbonConfiguration
     Public Function SaveChild(RibbonConfigurationInfo As EntityObjects.CLS_RibbonConfigurationInfo) As Integer
         Try
             If RibbonConfigurationInfo.Id > 0 Then
-                Return mdl.UpdateChild(RibbonConfigurationInfo)
+                Return ribbonDataLayer.UpdateChild(RibbonConfigurationInfo)
             Else
                 Return InsertChild(RibbonConfigurationInfo)
             End If
@@ -188,7 +188,7 @@ Public Class CLS_RibbonConfiguration
     Public Sub RibbonRemoveItems(ListItems As List(Of Integer))
         Try
             If ListItems IsNot Nothing AndAlso ListItems.Count > 0 Then
-                mdl.RibbonRemoveItems(ListItems)
+                ribbonDataLayer.RibbonRemoveItems(ListItems)
             End If
         Catch ex As Exception
             Throw New Exception(String.Format(ea.aox(1960342337), ex.Message))
@@ -197,7 +197,7 @@ Public Class CLS_RibbonConfiguration
     Public Sub RibbonRemoveItems(PrograCode As String, ListItems As List(Of Integer))
         Try
             If ListItems IsNot Nothing AndAlso ListItems.Count > 0 Then
-                mdl.RibbonRemoveItems(PrograCode, ListItems)
+                ribbonDataLayer.RibbonRemoveItems(PrograCode, ListItems)
             End If
         Catch ex As Exception
             Throw New Exception(String.Format(ea.aox(1960342337), ex.Message))
@@ -205,7 +205,7 @@ Public Class CLS_RibbonConfiguration
     End Sub
     Public Sub RibbonRemoveEmtyPagesAndGroups()
         Try
-            mdl.RibbonRemoveEmtyPagesAndGroups()
+            ribbonDataLayer.RibbonRemoveEmtyPagesAndGroups()
         Catch ex As Exception
             Throw New Exception(String.Format(ea.aox(1960342372), ex.Message))
         End Try
