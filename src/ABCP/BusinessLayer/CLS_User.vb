@@ -111,9 +111,7 @@ Public Class CLS_User
     ''' Obtiene una tabla de ayuda para seleccionar a la entidad
     ''' </summary>
     Public Function GetSimpleHelpTable() As Data.DataTable
-        Dim HelpTable As Data.DataTable
-        HelpTable = Me.DataAccess.GetSimpleHelpTable()
-        Return HelpTable
+        Return Me.DataAccess.GetSimpleHelpTable()
     End Function
 #End Region
 #Region "Grupos de Usuarios"

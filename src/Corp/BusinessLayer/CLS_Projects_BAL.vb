@@ -28,8 +28,7 @@ Public Class CLS_Projects_BAL
                 Dim entity As New CLS_Project
                 Dim Result As New List(Of CLS_ProjectInfo)
                 For Each Row As DataRow In dt.Rows
-                    Dim row_entityInfo As CLS_ProjectInfo = entity.GetEntityObjectDecrypt(Row)
-                    Result.Add(row_entityInfo)
+                    Result.Add(entity.GetEntityObjectDecrypt(Row))
                 Next
 
                 Return Result
@@ -96,8 +95,7 @@ Public Class CLS_Projects_BAL
                 Dim entity As New CLS_Project
                 Dim Result As New List(Of CLS_ProjectInfo)
                 For Each Row As DataRow In dt.Rows
-                    Dim row_entityInfo As CLS_ProjectInfo = entity.GetEntityObjectDecrypt(Row)
-                    Result.Add(row_entityInfo)
+                    Result.Add(entity.GetEntityObjectDecrypt(Row))
                 Next
 
                 Return Result
