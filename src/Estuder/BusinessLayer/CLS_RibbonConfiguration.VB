@@ -24,14 +24,14 @@ Public Class CLS_RibbonConfiguration
     Public Function CreateRibbonPageOptions(PageName As String, OptionNames As List(Of String), ProgramCode As String) As Boolean
         If (Not OptionNames Is Nothing) AndAlso OptionNames.Count > 0 Then
             If Not PageAlreadyExists(PageName) Then
-                Dim iParent As Integer = InsertParent(New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo With {.Descripcion = PageName, .ItemType = 0, .ParentId = 0, .ProgramCode = ProgramCode})
-                Dim iChild As Integer = InsertParent(New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo With {.Descripcion = PageName, .ItemType = 1, .ParentId = iParent, .ProgramCode = ProgramCode})
+                Dim iParent As Integer = InsertParent(New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo With {.Descripcion = PageName, .ItemType = EntityObjects.CLS_RibbonConfigurationInfo.eTypeItem.Pages, .ParentId = 0, .ProgramCode = ProgramCode})
+                Dim iChild As Integer = InsertParent(New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo With {.Descripcion = PageName, .ItemType = EntityObjects.CLS_RibbonConfigurationInfo.eTypeItem.Group, .ParentId = iParent, .ProgramCode = ProgramCode})
                 Dim dtOptionMenu As DataTable = GetOptionMenu()
                 Dim index As Integer = 0
                 For Each OptionName As String In OptionNames
                     Dim iOptionId As Integer = GetMenuOptionId(OptionName, dtOptionMenu)
                     If iOptionId > 0 Then
-                        InsertChild(New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo With {.Descripcion = OptionName, .ItemType = 2, .MenuOptionId = iOptionId, .Order = index, .ParentId = iChild, .ProgramCode = ProgramCode})
+                        InsertChild(New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_RibbonConfigurationInfo With {.Descripcion = OptionName, .ItemType = EntityObjects.CLS_RibbonConfigurationInfo.eTypeItem.Item, .MenuOptionId = iOptionId, .Order = index, .ParentId = iChild, .ProgramCode = ProgramCode})
                         index += 1 'Incrementar el índice
                     End If
                 Next
@@ -55,7 +55,7 @@ Public Class CLS_RibbonConfiguration
             .Descripcion = PageName
             .ParentId = 0
             .Order = 0
-            .ItemType = 0
+            .ItemType = EntityObjects.CLS_RibbonConfigurationInfo.eTypeItem.Pages
             .ProgramCode = ProgramCode
             .Id = ribbonDataLayer.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
             If .Id <= 0 Then
@@ -70,7 +70,7 @@ Public Class CLS_RibbonConfiguration
             .Descripcion = GroupName
             .ParentId = PageId
             .Order = Order
-            .ItemType = 1
+            .ItemType = EntityObjects.CLS_RibbonConfigurationInfo.eTypeItem.Group
             .ProgramCode = ProgramCode
             .Id = ribbonDataLayer.RibbonGetElementId(.ProgramCode, .ItemType, .Descripcion, .ParentId)
         End With
@@ -94,7 +94,7 @@ Public Class CLS_RibbonConfiguration
             With oRibbonConfigurationInfo
                 .MenuOptionId = ribbonDataLayer.GetOptionMenu(MenuOption, ProgramCode)
                 .Descripcion = MenuOption
-                .ItemType = 2
+                .ItemType = EntityObjects.CLS_RibbonConfigurationInfo.eTypeItem.Item
                 .Order = Order
                 .ParentId = GroupId
                 .ProgramCode = ProgramCode
@@ -126,7 +126,7 @@ Public Class CLS_RibbonConfiguration
         Dim oRibbonConfigurationInfo As New EntityObjects.CLS_RibbonConfigurationInfo
         With oRibbonConfigurationInfo
             .Descripcion = GroupName
-            .ItemType = 1
+            .ItemType = EntityObjects.CLS_RibbonConfigurationInfo.eTypeItem.Group
             .ParentId = PageId
             .Order = 9999
             .ProgramCode = ProgramCode
