@@ -160,23 +160,23 @@ Public Class LicensingTests
     <Fact>
     Public Sub SatelliteRegistryKeepsItsRows()
         Using db As New TestDatabase
-            Dim dal As New CLS_SatelliteBAL
-            Assert.True(dal.RegisterSatellite("SAT1", "1.0"))
-            Assert.True(dal.RegisterSatellite("SAT2", "2.0", New Date(2030, 1, 31)))
+            Dim satellites As New CLS_SatelliteBAL
+            Assert.True(satellites.RegisterSatellite("SAT1", "1.0"))
+            Assert.True(satellites.RegisterSatellite("SAT2", "2.0", New Date(2030, 1, 31)))
             ' Without a date a satellite expires the day it is registered; codes compare case-insensitively.
-            Assert.Equal(Today, dal.GetSatellite("sat1").ExpirationDate.Date)
-            Assert.Equal(New Date(2030, 1, 31), dal.GetSatellite("SAT2").ExpirationDate)
-            Assert.True(dal.RegisterSatelliteSerialKey("SAT1", "KEY-1"))
-            Assert.True(dal.RegisterSatelliteSerialKey("SAT2", "KEY-2", New Date(2031, 1, 31)))
-            Assert.Equal({"KEY-1", "KEY-2"}, {dal.GetSatellite("SAT1").SerialKey, dal.GetSatellite("SAT2").SerialKey})
-            Assert.Equal(1, dal.UpdateSatellite("SAT2", New Date(2032, 1, 31), Today, False))
-            Assert.Equal(New Date(2032, 1, 31), dal.GetSatellite("SAT2").ExpirationDate)
-            Assert.Equal({"SAT1"}, dal.GetSatellites().Select(Function(s) s.ProgramCode))
-            Assert.Equal({"SAT1", "SAT2"}, dal.GetAllSatellites().Select(Function(s) s.ProgramCode))
-            Assert.True(dal.UnregisterSatellite("SAT1"))
-            Assert.Null(dal.GetSatellite("SAT1"))
-            Assert.False(dal.RegisterSatelliteSerialKey("SAT1", "KEY-1"))
-            AssertRefused("", "GetSatelliteSerialKey", Assert.ThrowsAny(Of Exception)(Function() dal.GetSatelliteSerialKey("SAT2", "KEY-2")))
+            Assert.Equal(Today, satellites.GetSatellite("sat1").ExpirationDate.Date)
+            Assert.Equal(New Date(2030, 1, 31), satellites.GetSatellite("SAT2").ExpirationDate)
+            Assert.True(satellites.RegisterSatelliteSerialKey("SAT1", "KEY-1"))
+            Assert.True(satellites.RegisterSatelliteSerialKey("SAT2", "KEY-2", New Date(2031, 1, 31)))
+            Assert.Equal({"KEY-1", "KEY-2"}, {satellites.GetSatellite("SAT1").SerialKey, satellites.GetSatellite("SAT2").SerialKey})
+            Assert.Equal(1, satellites.UpdateSatellite("SAT2", New Date(2032, 1, 31), Today, False))
+            Assert.Equal(New Date(2032, 1, 31), satellites.GetSatellite("SAT2").ExpirationDate)
+            Assert.Equal({"SAT1"}, satellites.GetSatellites().Select(Function(s) s.ProgramCode))
+            Assert.Equal({"SAT1", "SAT2"}, satellites.GetAllSatellites().Select(Function(s) s.ProgramCode))
+            Assert.True(satellites.UnregisterSatellite("SAT1"))
+            Assert.Null(satellites.GetSatellite("SAT1"))
+            Assert.False(satellites.RegisterSatelliteSerialKey("SAT1", "KEY-1"))
+            AssertRefused("", "GetSatelliteSerialKey", Assert.ThrowsAny(Of Exception)(Function() satellites.GetSatelliteSerialKey("SAT2", "KEY-2")))
         End Using
     End Sub
 
