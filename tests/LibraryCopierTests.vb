@@ -198,8 +198,8 @@ Public Class LibraryCopierTests
             Dim menuItem = menus.SaveItem(New CLS_MenuInfo With {.ParentId = menus.SaveItem(New CLS_MenuInfo With {.Code = "1", .ProgramCode = "VTA", .IsActive = True}, Nothing), .Code = "1a", .IsActive = True}, Nothing)
             Dim ribbon As New CLS_RibbonConfiguration
             Dim page = ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Descripcion = "Inicio", .ProgramCode = "VTA"})
-            Dim group = ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Descripcion = "Reportes", .ItemType = 1, .ParentId = page})
-            Dim item = ribbon.SaveChild(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = 2, .ParentId = group, .MenuOptionId = menuItem})
+            Dim group = ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Descripcion = "Reportes", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Group, .ParentId = page})
+            Dim item = ribbon.SaveChild(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Item, .ParentId = group, .MenuOptionId = menuItem})
             InstallProgram(target, "VTA")
             Dim chk = Copier(source)
             chk.Ribbon = ribbon.GetSimpleTable()

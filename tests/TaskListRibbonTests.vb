@@ -276,12 +276,12 @@ Public Class TaskListRibbonTests
             InsertOption(db, ventas, 1, "Ventas")
             InsertOption(db, InsertMenu(db, "VTA"), 1, "Bancos")
             Dim page = ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Descripcion = "Inicio", .ProgramCode = "VTA"})
-            Dim group = ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Descripcion = "Reportes", .ItemType = 1, .ParentId = page, .Order = 1})
-            Dim info As New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = 2, .ParentId = group, .MenuOptionId = ventas}
+            Dim group = ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Descripcion = "Reportes", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Group, .ParentId = page, .Order = 1})
+            Dim info As New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Item, .ParentId = group, .MenuOptionId = ventas}
             Dim item = ribbon.SaveChild(info)
             info.Id = item : info.Order = 4
             Assert.Equal(item, ribbon.SaveChild(info))
-            Assert.Equal(group, ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Id = group, .Descripcion = "Informes", .ItemType = 1, .ParentId = page, .Order = 1}))
+            Assert.Equal(group, ribbon.SaveParents(New CLS_RibbonConfigurationInfo With {.Id = group, .Descripcion = "Informes", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Group, .ParentId = page, .Order = 1}))
             Assert.Equal(0, ribbon.SaveParents(Nothing))
 
             Assert.Equal({"Inicio", "Informes", "Ventas"}, ribbon.GetSimpleTable().Rows.Cast(Of DataRow).Select(Function(r) r("Description")))
@@ -295,8 +295,8 @@ Public Class TaskListRibbonTests
             Dim element = ribbon.RibbonGetElementById(item)
             Assert.Equal({"Ventas", "4", group.ToString, ventas.ToString}, {element.Descripcion, element.Order.ToString, element.ParentId.ToString, element.MenuOptionId.ToString})
             Assert.Null(ribbon.RibbonGetElementById(0))
-            Assert.Equal(item, ribbon.RibbonGetElementId(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = 2, .ParentId = group}))
-            Assert.Equal(0, ribbon.RibbonGetElementId(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = 2, .ParentId = page}))
+            Assert.Equal(item, ribbon.RibbonGetElementId(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Item, .ParentId = group}))
+            Assert.Equal(0, ribbon.RibbonGetElementId(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Item, .ParentId = page}))
             Assert.Equal("VTA", ribbon.FindProgramCodeItem(page))
             Assert.Equal("", ribbon.FindProgramCodeItem(group))
 
@@ -329,7 +329,7 @@ Public Class TaskListRibbonTests
             Assert.Empty(Items(db, old))
             Assert.Equal(9999, ribbon.RibbonGetElementById(old).Order)
 
-            Dim ventas = ribbon.RibbonGetElementId(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = 2, .ParentId = group, .ProgramCode = "VTA"})
+            Dim ventas = ribbon.RibbonGetElementId(New CLS_RibbonConfigurationInfo With {.Descripcion = "Ventas", .ItemType = CLS_RibbonConfigurationInfo.eTypeItem.Item, .ParentId = group, .ProgramCode = "VTA"})
             ribbon.RibbonRemoveItems("VTA", New List(Of Integer))
             Assert.Equal(2, Items(db, group).Length)
             ribbon.RibbonRemoveItems("VTA", {ventas}.ToList)
