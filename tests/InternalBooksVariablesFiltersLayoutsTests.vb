@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.InternalBooks
 
-Public Class InternalBooks9bTests
+Public Class InternalBooksVariablesFiltersLayoutsTests
 
     ''' <summary>Creates the book's tables through the engine, named after the book as for a fixed header table.</summary>
     Private Shared Sub Install(ByVal Book As IInternalBook)

@@ -9,7 +9,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.ABCP.BusinessLayer
 ''' Internal books: header/detail imports, integrator configurations, journal policies and
 ''' process modules.
 ''' </summary>
-Public Class InternalBooks9aTests
+Public Class InternalBooksImportIntegratorPolicyTests
 
     ''' <summary>Creates the book's tables through the engine, named after the book as for a fixed header table.</summary>
     Private Shared Function Install(Book As IInternalBook) As Integer
