@@ -124,6 +124,11 @@ Public Class LibraryCopierTests
             ' Overwriting takes the caller's statement.
             Assert.Equal("SELECT 1", Reports(target).GetReport(chk.CopyReport(id, "Ventas SQL", target.System, "SELECT 1", True)).SQLStatement)
             Assert.Equal("Error, el reporte que selecciono no existe en base de datos", Assert.Throws(Of Exception)(Function() chk.CopyReport(id + 1, "x", target.System, Nothing, False)).Message)
+
+            ' A book listed with its kind names that table of the book.
+            Dim detail = "<Books>" & vbCrLf & "Ventas|DETAIL" & vbCrLf & "</Books>"
+            Dim detailCopy = chk.CopyReport(Report(source, "Detalle de ventas", detail & vbCrLf & "SELECT * FROM Ventas"), "Detalle 2024", target.System, Nothing, False)
+            Assert.Equal(detail & vbCrLf & "SELECT * FROM DETAIL2", Reports(target).GetReport(detailCopy).SQLStatement)
         End Using
     End Sub
 
@@ -137,6 +142,11 @@ Public Class LibraryCopierTests
 
             ' Inventario's HEADER2 and DETAIL2 are the target's Ventas tables: the copy gets its own.
             Assert.Equal("SELECT * FROM HEADER3 H, DETAIL3 D", New CLS_ChkLibrary_BAL().GetReportString("select * from HEADER2 h, DETAIL2 d", source.System, target.System, True))
+            ' Book 1's table is not taken for the start of book 12's.
+            For n = 3 To 12
+                Book(source, "Libro" & n)
+            Next
+            Assert.Equal("SELECT * FROM HEADER2 A, HEADER12 B", New CLS_ChkLibrary_BAL().GetReportString("select * from HEADER1 a, HEADER12 b", source.System, target.System, True))
         End Using
     End Sub
 
@@ -149,7 +159,7 @@ Public Class LibraryCopierTests
             Dim menus = Menu(source)
             Dim root = menus.SaveItem(New CLS_MenuInfo With {.Code = "1", .ProgramCode = "VTA", .IsActive = True}, Nothing)
             Dim item = menus.SaveItem(New CLS_MenuInfo With {.ParentId = root, .Code = "1a", .IsActive = True},
-                New CLS_MenuOptionInfo With {.ItemType = reportType, .ShortDescription = "Ventas", .LongDescription = CStr(ventas), .Parameters = String.Empty})
+                New CLS_MenuOptionInfo With {.ItemType = reportType, .ShortDescription = "Ventas", .LongDescription = CStr(ventas), .Parameters = "nameReporte=Ventas|"})
             Dim other = menus.SaveItem(New CLS_MenuInfo With {.Code = "2", .ProgramCode = "CXC", .IsActive = True}, Nothing)
             Dim otherItem = menus.SaveItem(New CLS_MenuInfo With {.ParentId = other, .Code = "2a", .IsActive = True}, Nothing)
             InstallProgram(target, "VTA")
@@ -167,6 +177,10 @@ Public Class LibraryCopierTests
             ' An item of a program the target lacks is not copied.
             Assert.Equal(0, CInt(chk.SaveMenu(otherItem, source.Config, target.Config, False)))
             Assert.Equal(2, Rows("SELECT Id FROM MENU", target.Estuder).Length)
+
+            ' A root item among siblings whose codes all end in a digit keeps its code and its own program.
+            Assert.Equal(1, CInt(chk.SaveMenu(root, source.Config, target.Config, True)))
+            Assert.Equal({"1|0|1|VTA", copied & "|1|1-1|VTA"}, Rows("SELECT Id, ParentId, Code, ProgramCode FROM MENU ORDER BY Id", target.Estuder))
         End Using
     End Sub
 
@@ -188,6 +202,15 @@ Public Class LibraryCopierTests
             Dim targetBooks As New CLS_Book With {.ConnectionString = target.System}
             Assert.Equal(3, targetBooks.GetId("Almacen"))
             Assert.Equal({copied(0) & "|2", copied(1) & "|3"}, Rows("SELECT MenuId, LongDescription FROM MENU_FILE ORDER BY MenuId", target.Estuder))
+
+            ' A view over Ventas is copied with the parent view the target lacks, both on the target's Ventas.
+            Dim baseView = New CLS_View With {.ConnectionString = source.System, .Description = "Base", .BookId = 1}.Save()
+            Dim view = New CLS_View With {.ConnectionString = source.System, .Description = "Ventas del mes", .BookId = 1, .ParentTemplate = baseView}.Save()
+            Dim viewItem = menus.SaveItem(New CLS_MenuInfo With {.ParentId = root, .Code = "1c", .IsActive = True},
+                New CLS_MenuOptionInfo With {.ItemType = OptionType(target, source, "OP5"), .ShortDescription = "Ventas del mes", .LongDescription = CStr(view), .Parameters = String.Empty})
+            chk = Copier(source)
+            chk.SaveMenu(viewItem, source.Config, target.Config, False)
+            Assert.Equal({"1|Base|2|0", "2|Ventas del mes|2|1"}, Rows("SELECT Id, Description, BookId, ParentTemplate FROM VIEWS ORDER BY Id", target.System))
         End Using
     End Sub
 
@@ -227,8 +250,9 @@ Public Class LibraryCopierTests
                 Install(library, New CLS_TemplateFilters)
             Next
             Book(target, "Pedidos")
-            Dim clientesTable = New CLS_Book With {.ConnectionString = source.System}.GetBook(Book(source, "Clientes")).HeaderTableName
-            Dim targetTable = New CLS_Book With {.ConnectionString = target.System}.GetBook(Book(target, "Clientes")).HeaderTableName
+            Dim clientesBook = New CLS_Book With {.ConnectionString = source.System}.GetBook(Book(source, "Clientes"))
+            Dim targetBook = New CLS_Book With {.ConnectionString = target.System}.GetBook(Book(target, "Clientes"))
+            Dim clientesTable = clientesBook.HeaderTableName, targetTable = targetBook.HeaderTableName
             Call New CLS_View With {.ConnectionString = target.System, .Description = "Otra"}.Save()
             Dim view = New CLS_View With {.ConnectionString = source.System, .Description = "Vista clientes"}.Save()
             [GLOBAL].CONFIG.SystemConnectionString = target.System
@@ -254,6 +278,10 @@ Public Class LibraryCopierTests
             Assert.Equal(copied, chk.GetOrCreateHelp(clientes, source.System, target.System, False))
             Assert.Equal(info.FilterId, chk.GetOrCreateFilter(filter, source.System, target.System, False))
             Assert.Single(Rows("SELECT Id FROM TAB_EST", target.System))
+
+            ' A help on a detail table names the target's detail table of the same book.
+            Dim detail = chk.GetOrCreateHelp(Help(source, "Detalle clientes", clientesBook.DetailTableName), source.System, target.System, False)
+            Assert.Equal(targetBook.DetailTableName, New CLS_HELP With {.ConnectionString = target.System}.GetHelp(detail).TableName)
         End Using
     End Sub
 
@@ -290,13 +318,14 @@ Public Class LibraryCopierTests
             Call New CLS_EmailTemplate With {.ConnectionString = target.System}.Save(New CLS_EmailTemplateInfo With {.Name = "Bienvenida"})
             Dim aviso = New CLS_EmailTemplate With {.ConnectionString = source.System}.Save(New CLS_EmailTemplateInfo With {.Name = "Aviso"})
             Dim subset = New CLS_SubSet With {.ConnectionString = source.System}.Save(New CLS_SubsetInfo With {.Code = "CARTERA", .Title = "Cartera vencida",
-                .SourceType = CLS_SubsetInfo.eSubSetSourceType.Report, .SourceId = Report(source, "Cartera", "select 2"), .EmailTemplate = aviso})
+                .SourceType = CLS_SubsetInfo.eSubSetSourceType.Report, .SourceId = Report(source, "Cartera", "select 2"), .EmailTemplate = aviso,
+                .SourceDetail = True, .SourceTypeDetail = CLS_SubsetInfo.eSubSetSourceType.Report, .SourceIdDetail = Report(source, "Ventas", "select 1")})
             Dim chk As New CLS_ChkLibrary_BAL
 
             Dim copied = chk.GetOrCreateDefaultSubset(subset, source.System, target.System, False)
-            ' The source is the target's report of the same name; the e-mail template is copied.
+            ' The sources are the target's reports of the same names; the e-mail template is copied.
             Dim info = New CLS_SubSet With {.ConnectionString = target.System}.GetSubSetConfiguration(copied)
-            Assert.Equal({"CARTERA", "Cartera vencida", CStr(cartera)}, {info.Code, info.Title, CStr(info.SourceId)})
+            Assert.Equal({"CARTERA", "Cartera vencida", CStr(cartera), "1"}, {info.Code, info.Title, CStr(info.SourceId), CStr(info.SourceIdDetail)})
             Assert.Equal("Aviso", New CLS_EmailTemplate With {.ConnectionString = target.System}.GetEmailTemplate(info.EmailTemplate).Name)
 
             ' Found by its code, it is not copied again.
@@ -321,6 +350,10 @@ Public Class LibraryCopierTests
             ' Found by its key, it is not copied again.
             Assert.Equal(copied, chk.GetOrCreateCicloFirmas(cycle, source.System, target.System, True))
             Assert.Equal(2, Rows("SELECT Id FROM CONF_REPORTES", target.System).Length)
+
+            ' A cycle without a batch report is copied without one.
+            Dim noBatches = cycles.Save(New CLS_CicloDeFirmasInfo With {.Clave = "CF2", .ReporteDevolucion = cycles.GetEntityObject(cycle).ReporteDevolucion})
+            Assert.Equal(0, New CLS_CicloDeFirmasBAL With {.ConnectionString = target.System}.GetEntityObject(chk.GetOrCreateCicloFirmas(noBatches, source.System, target.System, False)).ReporteLotes)
         End Using
     End Sub
 

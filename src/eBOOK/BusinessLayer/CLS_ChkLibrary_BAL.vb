@@ -306,6 +306,7 @@ Public Class CLS_ChkLibrary_BAL
                             If tipo.Contains("DETAIL") Then
                                 NewtableBookNam = Me.GetDetailtableName(s(0).Trim.Replace("<", String.Empty).Replace(">", String.Empty))
                             End If
+                            tipo = s(0).Trim
                         End If
                     Else
                         ' Entries without "|" take the kind from their own text and default to the
@@ -321,7 +322,7 @@ Public Class CLS_ChkLibrary_BAL
                         End If
                     End If
                     If Not String.IsNullOrEmpty(NewtableBookNam) Then
-                        ' For "|" entries the text replaced in the SQL is the part after "|". For
+                        ' For "|" entries the text replaced in the SQL is the part before "|". For
                         ' plain entries it is the whole trimmed entry.
                         NewSQLFileText = NewSQLFileText.Replace(tipo, NewtableBookNam)
                     Else
@@ -431,9 +432,9 @@ Public Class CLS_ChkLibrary_BAL
             ' ParentId is replaced on the next line.
             MenuInfo.Code = Me.GetCodeMenu(MenuInfo.ParentId, MenuInfo.Id, MenuInfo.ProgramCode)
             MenuInfo.ParentId = ParentId
-            ' The item takes the inherited program code. When nothing was inherited, this sets it
-            ' to an empty string.
-            MenuInfo.ProgramCode = ProgramCode
+            ' The item takes the inherited program code. When nothing was inherited, it keeps its
+            ' own.
+            If Not String.IsNullOrEmpty(ProgramCode) Then MenuInfo.ProgramCode = ProgramCode
             Dim Idsave As Integer = CreateOrUpdateMenuItem(MenuInfo, OldConfig99Info, NewConfig99Info, Overwrite)
             ''agregar el nuevo id  a la lista madre
             Me.MenusItemsUpdate(Idsave)
@@ -490,13 +491,12 @@ Public Class CLS_ChkLibrary_BAL
                 ''Busco reporte 
                 If MenuOption.Parameters.Contains("nameReporte=") Then
                     ' "nameReporte=" is 12 characters long. The removal runs from the key through
-                    ' the next "|" and one character after it, then the key is appended with the
-                    ' target ProjectCode. For example, in "a|nameReporte=X|b" the part
-                    ' "nameReporte=X|b" is removed and "nameReporte=<ProjectCode>|" is added at
-                    ' the end.
+                    ' the next "|", then the key is appended with the target ProjectCode. For
+                    ' example, in "a|nameReporte=X|b|" the part "nameReporte=X|" is removed and
+                    ' "nameReporte=<ProjectCode>|" is added at the end.
                     indext = MenuOption.Parameters.IndexOf("nameReporte=")
                     indlast = MenuOption.Parameters.IndexOf("|", indext + 12)
-                    length = indlast + 2 - indext
+                    length = indlast + 1 - indext
                     MenuOption.Parameters = MenuOption.Parameters.Remove(indext, length)
                     MenuOption.Parameters &= "nameReporte=" & NewConfig99Info.ProjectCode & "|"
                 ElseIf MenuOption.Parameters.Contains("path=") Then
@@ -941,9 +941,8 @@ Public Class CLS_ChkLibrary_BAL
                 ' siblings sorted as "2-1a", "2-1b", "2-3" get "2-1", "2-2" and "2-3".
                 Dim ult1 As String = item("Code").ToString.Substring(item("Code").ToString.Length - 1, 1)
                 If Not MyRegex.IsMatch(ult1) Then
-                    ' When no sibling code ends in a letter, lastCode is still Nothing here.
-                    ' Nothing gets assigned, and the lookup of IdItem below throws
-                    ' KeyNotFoundException.
+                    ' When no sibling code ends in a letter, lastCode is still Nothing here, and
+                    ' the first of these siblings starts the sequence as above.
                     If lastCode IsNot Nothing AndAlso Not IsDBNull(lastCode) AndAlso CStr(lastCode).Length > 0 Then
                         ''si existe 1 pasamos al codigo alfanumerico siguiente    ejemplo 1-1a  a el siguiente 1-1b 
                         Dim carray() As Char = CStr(lastCode).ToCharArray
@@ -952,6 +951,9 @@ Public Class CLS_ChkLibrary_BAL
                         If Not DicLastCodes.Keys.Contains(item("Id")) Then
                             DicLastCodes.Add(item("Id"), lastCode)
                         End If
+                    Else
+                        lastCode = If(ParentId = 0, "1", String.Format("{0}-1", Menus.Select(String.Format("Id='{0}'", ParentId))(0)("Code")))
+                        DicLastCodes.Add(item("Id"), lastCode)
                     End If
                 End If
             Next
@@ -1279,7 +1281,7 @@ Public Class CLS_ChkLibrary_BAL
             End If
             header.Id = viewId
             ' The parent link is remapped by the parent's Description. If the target lacks that
-            ' parent, ParentTemplate becomes whatever GetId returns for it.
+            ' parent, it is saved there first.
             If header.ParentTemplate > 0 Then
                 If parentViewId > 0 Then
                     header.ParentTemplate = parentViewId
@@ -1287,11 +1289,9 @@ Public Class CLS_ChkLibrary_BAL
                     viejoParent.Id = 0
                     viejoParent.ConnectionString = NewConnectionString
                     viejoParent.BookId = ReplaceMenuItemBaseW5(viejoParent.BookId, Config99InfoOldSystem, NewConnectionString, False)
+                    viejoParent.Save()
                     header.ParentTemplate = viewbal.GetId(viejoParent.Description)
                 End If
-            End If
-            If header.BookId > 0 Then
-                header.BookId = ReplaceMenuItemBaseW5(header.BookId, Config99InfoOldSystem, NewConnectionString, False)
             End If
             ' Saved through the target connection. Returns header.Id as it stands after Save.
             header.ConnectionString = NewConnectionString
@@ -1316,7 +1316,7 @@ Public Class CLS_ChkLibrary_BAL
     ''' <returns>Id del reporte</returns>
     Private Function ReplaceMenuItemReporte(ByVal Id As Integer, ByVal OldConnectionString As String, ByVal NewConnectionString As String, ByVal OverWrite As Boolean) As Integer
         Try
-            If String.IsNullOrEmpty(CStr(Id)) Then
+            If Id <= 0 Then
                 Return 0
             End If
 
@@ -1436,17 +1436,17 @@ Public Class CLS_ChkLibrary_BAL
                 Dim bal As New CLS_Book With {.ConnectionString = OldConnectionString}
                 Dim NameTable As String
 
-                ' Table names like HEADER12 carry the source book id. The book name is read from
-                ' the source and turned into the target's header table name, so HEADER12 becomes
-                ' the target header table of book 12's name. Other names go through
-                ' GetHeaderTableName with no connection string.
+                ' Table names like HEADER12 or DETAIL12 carry the source book id. The book name is
+                ' read from the source and turned into the target's table name of the same kind, so
+                ' HEADER12 becomes the target header table of book 12's name. Other names go
+                ' through GetHeaderTableName with no connection string.
                 If SqlTab.TableName.ToUpper.Contains("HEADER") Or SqlTab.TableName.ToUpper.Contains("DETAIL") Then
-                    NameTable = bal.GetBookName(Convert.ToInt32(SqlTab.TableName.ToUpper.Replace("HEADER", String.Empty)))
+                    NameTable = bal.GetBookName(Convert.ToInt32(SqlTab.TableName.ToUpper.Replace("HEADER", String.Empty).Replace("DETAIL", String.Empty)))
                 Else : NameTable = GetHeaderTableName(SqlTab.TableName)
                 End If
 
                 If Not String.IsNullOrEmpty(NameTable) Then
-                    SqlTab.TableName = GetHeaderTableName(NameTable, NewConnectionString)
+                    SqlTab.TableName = If(SqlTab.TableName.ToUpper.Contains("DETAIL"), GetDetailtableName(NameTable, NewConnectionString), GetHeaderTableName(NameTable, NewConnectionString))
                 End If
 
 
@@ -1671,7 +1671,7 @@ Public Class CLS_ChkLibrary_BAL
             SubsetInfo.SourceId = SourceId
 
             If SubsetInfo.SourceDetail Then
-                Dim SourceIdDetail As Integer = SubsetInfo.SourceIdDetail = NewSubSet.GetSourceIdDetail(SubsetInfo.SourceType, SourceName)
+                Dim SourceIdDetail As Integer = NewSubSet.GetSourceIdDetail(SubsetInfo.SourceTypeDetail, SourceNameDetail)
                 If SourceIdDetail <= 0 Then
                     SourceIdDetail = ReplaceMenuItemParameters(CInt(SubsetInfo.SourceTypeDetail), SubsetInfo.SourceIdDetail, OldConnectionString, NewConnectionString, False)
                 End If
@@ -1849,9 +1849,10 @@ Public Class CLS_ChkLibrary_BAL
                 Me.ReplaceMenuItemBaseW5(dic(bk), OldConnectionString, NewConnectionString, False)
                 ' The book was copied by name just above, so the target table name exists when it
                 ' is asked for.
+                ' A token is replaced only where no digit follows, so HEADER1 leaves HEADER12 alone.
                 If bk.Contains("HEADER") Then
-                    SQL = SQL.ToUpper.Replace(bk, GetHeaderTableName(dic(bk), NewConnectionString))
-                Else : SQL = SQL.ToUpper.Replace(bk, GetDetailtableName(dic(bk), NewConnectionString))
+                    SQL = Regex.Replace(SQL.ToUpper, bk & "(?!\d)", CStr(GetHeaderTableName(dic(bk), NewConnectionString)))
+                Else : SQL = Regex.Replace(SQL.ToUpper, bk & "(?!\d)", CStr(GetDetailtableName(dic(bk), NewConnectionString)))
                 End If
             Next
             Return SQL.ToUpper
