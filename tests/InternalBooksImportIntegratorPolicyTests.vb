@@ -166,7 +166,7 @@ Public Class InternalBooksImportIntegratorPolicyTests
             Assert.DoesNotContain(items, Function(i) i.Code = " ")
             Assert.All(items, Sub(i) Assert.Equal({"eIntegratorConfig", "CommandButton"}, {i.PageName, i.Type}))
             Assert.Equal("Sincronizar", items.First(Function(i) i.Code = "SYNC").Description)
-            Assert.Equal("Agrupar IVA EN EL TAB AGRUPACIONES DE IMPUESTOS", items.First(Function(i) i.Code = "IVA").Description)
+            Assert.Equal("Agrupar IVA EN EL TAB AGRUPACIONES DE IMPUESTOS", items.Single(Function(i) i.Code = "IVA").Description)
             Assert.Empty(integrators.GetAllProcessButtons(0))
         End Using
     End Sub

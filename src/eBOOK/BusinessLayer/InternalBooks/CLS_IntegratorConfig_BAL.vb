@@ -432,7 +432,8 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                     End With
                     Dim bPcButons As New InternalBooks.CLS_Button
                     ' This first query runs before ProgramSectionName is set, so it filters only
-                    ' on program name and configuration id.
+                    ' on program name and configuration id; its tax-grouping buttons are left out
+                    ' below, as the second query brings them.
                     Dim Agrupaciones As List(Of CLS_ButtonInfo) = bPcButons.FindBy(Criteria)
                     ' The same Criteria object is reused, so this second query keeps the program
                     ' name and configuration id filters and adds the tax-grouping section filter
@@ -440,7 +441,7 @@ Namespace eBOOK.BusinessLayer.InternalBooks
                     Criteria.ProgramSectionName = CLS_ButtonInfo.eSectionProgramName.eImpuestos_Agrupaciones.ToString()
                     Dim Agrupaciones_Impuestos As List(Of CLS_ButtonInfo) = bPcButons.FindBy(Criteria)
                     If Agrupaciones IsNot Nothing AndAlso Agrupaciones.Count > 0 Then
-                        AllButtons.AddRange(Agrupaciones)
+                        AllButtons.AddRange(Agrupaciones.Where(Function(b) b.ProgramSectionName <> Criteria.ProgramSectionName))
                     End If
                     If Agrupaciones_Impuestos IsNot Nothing AndAlso Agrupaciones_Impuestos.Count > 0 Then
                         AllButtons.AddRange(Agrupaciones_Impuestos)
