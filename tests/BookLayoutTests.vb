@@ -17,6 +17,7 @@ Public Class BookLayoutTests
         Assert.Equal(43 + 7 + 3 + 6, names.Count)
         Assert.Contains("CLS_RH_Materia", names)
         Assert.Contains("CLS_IND_HIST_EMBUDO", names)
+        Assert.Contains(CLS_RH_FORMACION_ACADEMICA.GetTemplateFieldStruct().Cast(Of CLS_Template_Fields), Function(f) f.Description = "Promedio" AndAlso f.FieldName = "Promedio")
     End Sub
 
     <Theory, MemberData(NameOf(LayoutBooks))>
@@ -27,6 +28,7 @@ Public Class BookLayoutTests
         Assert.False(String.IsNullOrEmpty(bookName))
         Assert.Equal(bookName, CStr(t.GetProperty("BookName").GetValue(Activator.CreateInstance(t))))
         Assert.True(fields.Count > 0)
+        Assert.Equal(fields.Count, fields.Cast(Of CLS_Template_Fields).Select(Function(f) f.FieldName).Distinct.Count)
         For Each f As CLS_Template_Fields In fields
             Assert.False(String.IsNullOrWhiteSpace(f.FieldName))
             Assert.False(String.IsNullOrEmpty(f.FieldType))

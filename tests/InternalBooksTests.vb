@@ -45,6 +45,8 @@ Public Class InternalBooksTests
                 Assert.True(book IsNot Nothing AndAlso book.IsInternalBook, declared.BookName)
                 Assert.Equal(declared.Version, New CLS_Template(book.TemplateId).Version)
                 Assert.True(DAL.Functions.getTableSchema(book.HeaderTableName).Columns.Contains(declared.GetTemplateFieldStruct()(0).FieldName.Trim), declared.BookName)
+                Dim keys = declared.GetTemplateFieldStruct().Cast(Of CLS_Template_Fields).Select(Function(f) f.SectionType & f.FieldName).ToList
+                Assert.True(keys.Count = keys.Distinct.Count, declared.BookName)
             Next
             Assert.Equal("iDigitalizador_Doctos_HIS", books.GetBook("iDigitalizador_Doctos").DetailTableName)
             Dim progress = CType(verification.ProgressTable.Rows(0), ProgressTableRow)

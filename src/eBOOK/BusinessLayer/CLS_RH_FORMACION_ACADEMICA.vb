@@ -169,7 +169,7 @@ Public Class CLS_RH_FORMACION_ACADEMICA
             tf.Coord_X = 5
             tf.Coord_Y = 185
             tf.Description = "Promedio"
-            tf.FieldName = "Especialidad"
+            tf.FieldName = "Promedio"
             tf.FieldType = "Texto"
             tf.isMandatory = False
             tf.Length = 50

@@ -57,7 +57,7 @@ Namespace eBook.BusinessLayer
                     ' Description is the label shown on the form and FieldName is the key of the
                     ' field. The keys "Nombre" and "Observaciones" appear in several books of this
                     ' file.
-                    .FieldName = "Nombre"
+                    .FieldName = "Director"
                     .FieldType = "Cadena"
                     .isMandatory = True
                     .Length = 50

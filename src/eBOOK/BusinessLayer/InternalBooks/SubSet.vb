@@ -197,7 +197,7 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' </summary>
         Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
             ' Header fields (SectionType "E") sit in one column at X = 5. Their Y steps by 20 from
-            ' 5 to 425 and their TabIndex steps by 5 from 0 to 100. Detail fields (SectionType
+            ' 5 to 425, leaving 305 free, and their TabIndex steps by 5 from 0 to 100. Detail fields (SectionType
             ' "D") all use X = 0 and Y = 0, with TabIndex 0, 4, 8, 12 and 16. Inserting or moving
             ' a header field means shifting the Y and TabIndex of every field after it.
             Dim Collection As CLS_Template_Field_Collection
@@ -413,20 +413,6 @@ Namespace eBook.BusinessLayer.InternalBooks
                 TmplFieldInfo = New CLS_Template_Fields
                 TmplFieldInfo.Coord_X = 5
                 TmplFieldInfo.Coord_Y = 285
-                TmplFieldInfo.Description = "cod_Notigrama"
-                TmplFieldInfo.FieldName = "SubSet_Notigrama"
-                TmplFieldInfo.FieldType = "AlfaNumerico"
-                TmplFieldInfo.isMandatory = False
-                TmplFieldInfo.Length = 50
-                TmplFieldInfo.Letter = "CG"
-                TmplFieldInfo.Read_Only = False
-                TmplFieldInfo.SectionType = "E"c
-                TmplFieldInfo.TabIndex = 70
-                Collection.Add(TmplFieldInfo)
-
-                TmplFieldInfo = New CLS_Template_Fields
-                TmplFieldInfo.Coord_X = 5
-                TmplFieldInfo.Coord_Y = 305
                 TmplFieldInfo.Description = "cod_Notigrama"
                 TmplFieldInfo.FieldName = "SubSet_Notigrama"
                 TmplFieldInfo.FieldType = "AlfaNumerico"
