@@ -78,6 +78,9 @@ Public Class DefaultBooksClientTests
             Assert.Equal({"0041", "0042"}, Column(clients.GetSimpleHelpTable(), "CtaCliente"))
             Assert.Equal({"ACME Viajes"}, Column(clients.GetClientsByClave("0041"), "CteDes"))
             Assert.Equal({"0043", "0042"}, {Client.GetNextClientCode(), Column(Client.cxc_ObtenClientesSinCuenta(), "CtaCliente")(1)})
+            ' Past four digits no code is handed out.
+            clients.Save(New CLS_ClientInfo With {.CtaCliente = "9999", .RFC = "GAM030303EF3", .CteDes = "Gamma"})
+            Assert.Throws(Of Exception)(Function() Client.GetNextClientCode())
         End Using
     End Sub
 

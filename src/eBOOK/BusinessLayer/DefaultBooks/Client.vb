@@ -1394,18 +1394,17 @@ Public Class Client
                     ' "0042", and 999 gives "1000".
                     UltimoNumControl = CType(Result, Integer) + 1
                     ' From 10000 on, and also when the result is not numeric, no branch returns,
-                    ' so the caller receives Nothing instead of a code.
+                    ' so the exception below is raised instead of a code.
                     If UltimoNumControl < 10000 Then
 
                         Return UltimoNumControl.ToString("0000")
                     End If
 
                 End If
-            Else
-                ' This exception is caught just below and wrapped again, so callers see its text
-                ' after "Error al Obtener consecutivo de programaciones.".
-                Throw New Exception("No se pudo generar el siguiente clientecod")
             End If
+            ' This exception is caught just below and wrapped again, so callers see its text
+            ' after "Error al Obtener consecutivo de programaciones.".
+            Throw New Exception("No se pudo generar el siguiente clientecod")
         Catch ex As Exception
             Dim msg As String = String.Format("Error al Obtener consecutivo de programaciones. {0}", ex.Message)
             Console.WriteLine(msg)
