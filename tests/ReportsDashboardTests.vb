@@ -223,6 +223,9 @@ Public Class ReportsDashboardTests
             Assert.Equal({"Ingresos Ingresos - - -", "01. Mostrador 4000|01 100 80 0.666666666666667", "02. Web 4000|02 50 70 0.333333333333333", "  - - -", "Total Ingresos 4000 150 150 1"},
                          down.Rows.Cast(Of DataRow).Select(Function(r) Values(r, "Encabezado", "Nivel", "Importe", "Presupuesto", "Importedesempeño")))
             Assert.Equal(12, dash.GetDrillDownTable("4000|02", String.Empty, Nothing, String.Empty))
+            ' A base past the 32-bit range still gives a ratio.
+            total.Rows(0)(0) = 3000000000.0
+            Assert.Equal(100 / 3000000000.0, CDbl(dash.GetDrillDownTable("4000", String.Empty, total, "Ingresos").Rows(1)("Importedesempeño")), 12)
         End Using
     End Sub
 

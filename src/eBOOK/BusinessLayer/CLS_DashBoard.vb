@@ -1030,7 +1030,7 @@ Namespace eBook.BusinessLayer
           For Each COLORI In SaldoOriginal.Columns
             Try
               Destino(COLORI.ColumnName.Trim) = IIf(Not IsDBNull(SaldoOriginal.Rows(0)(COLORI.ColumnName.Trim)) AndAlso Not Double.IsNaN(SaldoOriginal.Rows(0)(COLORI.ColumnName.Trim)), SaldoOriginal.Rows(0)(COLORI.ColumnName.Trim), 0)
-              ' The base is tested after CInt, which rounds half to even. Any base from -0.5 to
+              ' The base is tested after CLng, which rounds half to even. Any base from -0.5 to
               ' 0.5 therefore counts as zero and gives a ratio of 0, while a base of 0.6 is
               ' divided by as 0.6.
               If Not IsDBNull(SaldoOriginal.Rows(0)(COLORI.ColumnName.Trim)) AndAlso
@@ -1039,7 +1039,7 @@ Namespace eBook.BusinessLayer
                 SaldoAcumulado.Rows.Count > 0 AndAlso
                 Not IsDBNull(SaldoAcumulado.Rows(0)(COLORI.ColumnName.Trim)) AndAlso
                 IsNumeric(SaldoAcumulado.Rows(0)(COLORI.ColumnName.Trim)) AndAlso
-                CInt(SaldoAcumulado.Rows(0)(COLORI.ColumnName.Trim)) <> 0 Then
+                CLng(SaldoAcumulado.Rows(0)(COLORI.ColumnName.Trim)) <> 0 Then
                 Destino(COLORI.ColumnName.Trim & "desempeño") = SaldoOriginal.Rows(0)(COLORI.ColumnName.Trim) / SaldoAcumulado.Rows(0)(COLORI.ColumnName.Trim)
               Else
                 Destino(COLORI.ColumnName.Trim & "desempeño") = 0
