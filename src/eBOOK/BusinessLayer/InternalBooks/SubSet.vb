@@ -197,9 +197,10 @@ Namespace eBook.BusinessLayer.InternalBooks
         ''' </summary>
         Public Function GetTemplateFieldStruct() As CLS_Template_Field_Collection Implements IInternalBook.GetTemplateFieldStruct
             ' Header fields (SectionType "E") sit in one column at X = 5. Their Y steps by 20 from
-            ' 5 to 425, leaving 305 free, and their TabIndex steps by 5 from 0 to 100. Detail fields (SectionType
-            ' "D") all use X = 0 and Y = 0, with TabIndex 0, 4, 8, 12 and 16. Inserting or moving
-            ' a header field means shifting the Y and TabIndex of every field after it.
+            ' 5 to 425, leaving 305 free, and their TabIndex steps by 5 from 0 to 100. Detail
+            ' fields (SectionType "D") all use X = 0 and Y = 0, with TabIndex 0, 4, 8, 12 and 16.
+            ' Inserting or moving a header field means shifting the Y and TabIndex of every field
+            ' after it.
             Dim Collection As CLS_Template_Field_Collection
             Try
                 Collection = New CLS_Template_Field_Collection
